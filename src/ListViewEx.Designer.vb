@@ -1,0 +1,9 @@
+Partial Class ListViewEx
+
+    Private Sub InitializeComponent()
+
+        Me.SuspendLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+End Class
