@@ -31,6 +31,10 @@ Public Class Announcements
             "</div>"
     End Sub
 
+    Private Sub Announcements_Load(sender As Object, e As EventArgs)
+        UpdateAnnouncements(HoldFileOrUrl, ProgInfo.Id.ToString, ModInfo.Orgcode)
+    End Sub
+
     Private Sub GbxAnnouncements_Click(sender As Object, e As EventArgs) Handles GbxAnnouncements.Click
         UpdateAnnouncements(HoldFileOrUrl, ProgInfo.Id.ToString, ModInfo.Orgcode)
     End Sub

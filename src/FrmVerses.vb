@@ -24,7 +24,7 @@ Public Class FrmVerses
 
     Private Sub FrmVerses_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.Text = "Verses from " & TextData.Chapters(PublicChapterx).Full
-        Dim Rng As New Range
+        Dim Rng As New NamespaceMain.Range
         ButClear.Image = ImageListGetImage(Rng.Iml10x10, "Clear")
         Dim Ref As Integer = TextData.Chapters(PublicChapterx).RefxLow
         Dim RefHigh As Integer = TextData.Chapters(PublicChapterx).RefxHigh
@@ -38,7 +38,7 @@ Public Class FrmVerses
     End Sub
 
     Dim CE As Boolean
-    Private Sub ClbVerses_ItemCheck(sender As Object, e As ItemCheckEventArgs)
+    Private Sub ClbVerses_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles ClbVerses.ItemCheck
         If Loaded = True Then
             If CE = True Then Exit Sub
             CE = True

@@ -89,8 +89,8 @@ Partial Friend Module Rsc
                         FenvavoFlipFlag = True
                     Case EnumResource.FenvavoColorCodedPages
                         Select Case CurrentConfig
-                            Case FenvavoColorCodedPagesICubedCsv, FenvavoColorCodedPagesIPod,
-                                FenvavoColorCodedPagesURLs
+                            Case EnumFenvavoColorCodedPagesConfig.ICubedCsv, EnumFenvavoColorCodedPagesConfig.IPod,
+                                EnumFenvavoColorCodedPagesConfig.URLs
                                 FenvavoFlipFlag = True
                         End Select
                 End Select

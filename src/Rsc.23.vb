@@ -290,7 +290,7 @@ Partial Module Rsc
                For cnt As Int32 = 0 To col.Count - 1
                   Dim newEntry As New ModSt.StructEntry
                   newEntry = InEntry
-                  newEntry.Refxs = New List(Of Int32)
+                  newEntry.Refxs = New Int32() {}
                   newEntry.TextTag = col.Item(cnt)
                   If cnt > 0 Then newEntry.FenvavoContinuation = True
                   InEntrys.Add(newEntry)

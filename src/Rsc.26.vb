@@ -15,7 +15,6 @@ Partial Module Rsc
 
 #Region "Constantsx"
 
-    Public Const PathRuleBooks = "C:\Users\Owner\Documents\Documents\Quiz League\Rule Books"
 
 #End Region
 

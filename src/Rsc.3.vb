@@ -371,7 +371,7 @@ Partial Module Rsc
         LsvEx.Items(0).Checked = True
     End Sub
 
-    Private Sub ResourceLsvAdd(Lsv As ListView, Group As EnumResourceType, Resource As EnumResource, Config As Integer, Descrip As String, OrgCodexValid() As EnumOrgcodex)
+    Private Sub ResourceLsvAdd(Lsv As ListView, Group As EnumResourceType, Resource As EnumResource, Config As Integer, Descrip As String, ParamArray OrgCodexValid() As EnumOrgcodex)
         ' Replace removes every "Package" in the text, not only the leading one. For example,
         ' "PackageAuxPages" becomes "AuxPages".
         If Descrip.StartsWith("Package") Then Descrip = Descrip.Replace("Package", "")

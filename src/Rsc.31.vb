@@ -423,7 +423,7 @@ Partial Module Rsc
 
                                 Dim MessageLine As String
                                 MessageLine = "├X" & (LayoutOffsetX + BookEndSecHead).ToString & "┤" & RtzColorx(EnumSettingsColors.Black, CalcTextRed) & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontMessage.Size, StudyTextFontMessage.Bold, StudyTextFontMessage.Italic, StudyTextFontMessage.Underline)
-                                For Each str In StudyTextLines(IX).MessageBeforeLines
+                                For Each str As String In StudyTextLines(IX).MessageBeforeLines
                                     StringA = MessageLine & str
                                     PrintLines(e.Graphics, {StringA}, 0)
                                 Next
@@ -1008,7 +1008,7 @@ Partial Module Rsc
 
                                 Dim MessageLine As String
                                 MessageLine = "├X" & (LayoutOffsetX + BookEndSecHead + TextStartIndentx).ToString & "┤" & RtzColorx(EnumSettingsColors.Black, CalcTextRed) & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontMessage.Size, StudyTextFontMessage.Bold, StudyTextFontMessage.Italic, StudyTextFontMessage.Underline)
-                                For Each str In StudyTextLines(IX).MessageAfterLines
+                                For Each str As String In StudyTextLines(IX).MessageAfterLines
                                     StringA = MessageLine & str
                                     PrintLines(e.Graphics, {StringA}, 0)
                                 Next

@@ -7,20 +7,7 @@ Partial Module Rsc
 #End Region
 #Region "_StudyText"
    '***UnDeclared Variables
-   Dim LayoutOffsetX As Integer,
-StudyTextNotesPrinted As Integer,
-StudyTextNotesWordsPrinted As Integer,
-StudyTextNotesMerged As Integer,
-StudyTextPairs() As ModSt.StructEntry,
-StudyTextLines() As StructStudyTextLine,
-StudyTextFontsizeChapter As Single,
-StudyTextEndnotes As List(Of StructStudyTextEndNote),
-StudyTextInsertsIndex As Integer,
-   FenvavoColorCodedPagesConfig As EnumFenvavoColorCodedPagesConfig,
-   FenvavoColorCodedPagesBibleOrder As Boolean,
-   SubsetDivisionRefs As List(Of String),
-   StudyTextNotesKeysPopped As List(Of Integer),
-   FenvavoColorCodedItems As List(Of ModSt.StructTextData.StructVerse)
+   Dim LayoutOffsetX As Integer
 #End Region
 #Region "_StudyText"
 #Region "Print Page"

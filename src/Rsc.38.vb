@@ -5,7 +5,6 @@ Imports System.Drawing.Printing
 
 Partial Module Rsc
 
-    Private Const FenvavoWorkbook_HeaderHeight As Single = 40.0!
 
 #Region "_2022_FenvavoWorkbook"
 

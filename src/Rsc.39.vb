@@ -13,7 +13,6 @@ Partial Module Rsc
 
     'FENVAVO Workbook Units
 
-    Private Const FenvavoWorkbook_HeaderHeight As Single = 40.0!
 
     'FenvavoWorkbook_Blanks
 

@@ -79,7 +79,7 @@ Partial Friend Module Rsc
 
     End Function
 
-    Private Function VerbiagesPrint(g As Graphics, Scale As Single, Verbiages As List(Of StructVerbiage), Xstart As Integer, Width As Integer, Ystart As Single) As List(Of String)
+    Private Function VerbiagesPrint(g As Graphics, Scale As Single, Verbiages As List(Of StructVerbiage), Xstart As Integer, Width As Integer, Optional Ystart As Single = 0) As List(Of String)
 
         Dim FormattedLines As New List(Of String)
 
@@ -282,7 +282,7 @@ Partial Friend Module Rsc
     End Function
 
     Private Sub VerbiageImagePrint(g As Graphics, DocSize As Size, Scale As Single,
-                                   Verbiage As StructVerbiage, AddOrgcode As Boolean)
+                                   Verbiage As StructVerbiage, Optional AddOrgcode As Boolean = False)
         'Skipped Verbiages can use this sub to add text-free graphics.
 
         'PREPEND PATH

@@ -313,6 +313,13 @@ Partial Module Rsc
         PackageLeaderGuideSampler
         PackageFenvavoWorkBook
         PackageFenvavoStudyPkg
+        Breakdowns
+        ChapterPrint
+        ScoreSheet
+        ScoreSheetBlank
+        SpellCheck
+        Study
+        StudyDifficult
     End Enum
     Private Enum EnumResourceType
         Samples
@@ -328,6 +335,7 @@ Partial Module Rsc
     End Enum
     Private Enum EnumCustomConfig
         SITS
+        AlphabeticalQuotesForSituations
     End Enum
     Public Enum EnumFenvavoColorCodedPagesConfig
         FullSizeRegular
@@ -340,6 +348,10 @@ Partial Module Rsc
         AlphaFullSizeRegular
         AlphaFullSizeJumbo
         AlphaPocket
+        [Default]
+        ICubedCsv
+        IPod
+        URLs
     End Enum
     Public Structure StructResourceParams  'For any resource.
         Dim PrintAction As PrintAction    'Indicates if Printing or Previewing
@@ -408,6 +420,18 @@ Partial Module Rsc
         Image
         Org
         Insert
+        About
+        App
+        Chart
+        ColGroupMax
+        ColNames
+        ColWidths
+        Divider
+        Instructions
+        PageLimit
+        RepeatOnPage
+        RowHeightFactor
+        RowMax
     End Enum
     Private Enum EnumStudyTextConfig
         VXV_BW
@@ -419,6 +443,23 @@ Partial Module Rsc
         FITB_VXV_COLOR
         FITB_PAR_BW
         FITB_PAR_COLOR
+        FITB_PAR
+        FITB_VXV
+        FitbDeluxe
+        FitbResponse
+        PAR
+        ParBW
+        ParBuie
+        ParEcleshamMC
+        ParWms
+        PointText
+        PpBW
+        PpHcsb
+        RecogText
+        Study
+        VERSE_NBR
+        VXV
+        VxVEcleshamMC
     End Enum
     Private Enum EnumStudyTextFormatType
         Fill
@@ -428,6 +469,7 @@ Partial Module Rsc
         OutBlock
         List
         Box
+        None
     End Enum
     Private Enum EnumStudyTextIndentx
         None
@@ -520,6 +562,8 @@ Partial Module Rsc
     Private Enum EnumFenvavoStudyScripturesConfig
         ByChrono
         BySection
+        Landscape
+        Portrait
     End Enum
     Public Enum EnumFenvavoWorkbookConfig
         StudyQuizzes
@@ -603,6 +647,8 @@ Partial Module Rsc
     Private Enum EnumRapidFireConfig
         WithVerses
         WithoutVerses
+        RelayOrderScoreLog
+        UpToAndThru
     End Enum
     Public Structure StructMemoryVerseLines
         Dim QuestionLines As List(Of String)
@@ -627,6 +673,9 @@ Partial Module Rsc
         QuotesWithRef
         QuotesWithoutRef
         Questions
+        Club150b
+        Club300b
+        Verses
     End Enum
 #End Region
 #Region "Xrefs"
@@ -662,6 +711,9 @@ Partial Module Rsc
         Stacked
         ColumnsQuestionAndAnswer
         ColumnsQuestionOnly
+        DiscussionStacked
+        QuestionTextSeparateAnswers
+        QuestionTextStackedAnswers
     End Enum
     Private Enum EnumSqTestConfig
         Random
@@ -695,6 +747,8 @@ Partial Module Rsc
         TwoColumns
         TwoColumnsLists
         SingleColumn
+        DoubleColumnList
+        SingleColumnList
     End Enum
 
     ''' <summary>

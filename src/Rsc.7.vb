@@ -2,7 +2,6 @@ Imports System.Drawing.Printing
 Partial Module Rsc
 
 #Region "App Specific"
-    Const FenvavoWorkbook_HeaderHeight = 40.0F
 
 
 #Region "Leader Guide"

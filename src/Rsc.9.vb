@@ -5,7 +5,7 @@ Partial Module Rsc
 #Region "Leader Guide"
 
     Private Sub LeaderGuide_PrintPage_DrawBlock(g As Graphics, VertHeading As String, Heading As String, Verbiages As List(Of String), Bullets As Boolean, Fontsize As Single, BoldFlag As Boolean, Xstart As Single, Width As Single,
-                                                Ystart As Single, MinimumHeight As Single, MaximumHeight As Single, DrawBubble As Boolean, ByRef ActualHeight As Single)
+                                                Ystart As Single, Optional MinimumHeight As Single = 0, Optional MaximumHeight As Single = 0, Optional DrawBubble As Boolean = False, Optional ByRef ActualHeight As Single = 0)
 
         ' Absolute page X, moved 35 left of the block so the vertical heading sits beside it.
         Dim X As Single = ModRtz.PrintMarginLeft + ModRtz.PrintGutterLeft + Xstart - 35                                             'Adjust Xstart as required
@@ -278,7 +278,7 @@ Partial Module Rsc
 
     End Sub
 
-    Private Sub DrawTextVertical(g As Graphics, OutlineColor As Color, Color As Color, Font As Font, Align As ModCommon.EnumAlign, Title As String, DocSize As Size, Xstart As Single, Ystart As Single, ByRef Width As Single)
+    Private Sub DrawTextVertical(g As Graphics, OutlineColor As Color, Color As Color, Font As Font, Align As ModCommon.EnumAlign, Title As String, DocSize As Size, Xstart As Single, Ystart As Single, Optional ByRef Width As Single = 0)
 
         ' With DirectionVertical, the measured width is the length of the text down the page.
         ' Callers use it to place what follows below it.

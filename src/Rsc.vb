@@ -84,7 +84,7 @@ Partial Friend Module Rsc
     Private PackageResources As New List(Of EnumResource) 'set in BuildPackage
     Private PackageConfigs As New List(Of Integer) 'set in BuildPackage
     Private PackageCount As Integer
-    Private CurrentConfig As Integer 'used by Blanks, SqTest, and KeywordTest to pass current config to FrmParams
+    Friend CurrentConfig As Integer 'used by Blanks, SqTest, and KeywordTest to pass current config to FrmParams
     Private PackageColor As Boolean
     Private PrintMarginLeftAdjust As Integer
     Private PrintMarginTopAdjust As Integer

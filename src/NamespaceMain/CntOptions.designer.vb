@@ -26,13 +26,13 @@ Partial Class CntOptions
         Me.ChkOptionsUnique = New System.Windows.Forms.CheckBox()
         Me.ChkOptionsNewPage = New System.Windows.Forms.CheckBox()
         Me.GbxFilter = New System.Windows.Forms.GroupBox()
-        Me.LsvExFilter0 = New NorvoVex.NamespaceMain.ListViewEx()
-        Me.LsvExFilter1 = New NorvoVex.NamespaceMain.ListViewEx()
-        Me.GrdExFilter = New NorvoVex.NamespaceMain.DataGridViewExWordPattern()
+        Me.LsvExFilter0 = New NorvoVex.ListViewEx()
+        Me.LsvExFilter1 = New NorvoVex.ListViewEx()
+        Me.GrdExFilter = New NorvoVex.DataGridViewExWordPattern()
         Me.GbxRange = New System.Windows.Forms.GroupBox()
         Me.RangeControl1 = New NorvoVex.NamespaceMain.Range()
         Me.GbxConfig = New System.Windows.Forms.GroupBox()
-        Me.LsvExConfig = New NorvoVex.NamespaceMain.ListViewEx()
+        Me.LsvExConfig = New NorvoVex.ListViewEx()
         Me.ButXClose = New DevComponents.DotNetBar.ButtonX()
         Me.ButXGo = New DevComponents.DotNetBar.ButtonX()
         Me.LabXDirections = New DevComponents.DotNetBar.LabelX()
@@ -133,7 +133,7 @@ Partial Class CntOptions
         'LsvExFilter0
         '
         Me.LsvExFilter0.CheckboxFromSelected = True
-        Me.LsvExFilter0.CheckboxStyle = NorvoVex.NamespaceMain.ListViewEx.EnumCheckboxStyle.AllClears
+        Me.LsvExFilter0.CheckboxStyle = NorvoVex.ListViewEx.EnumCheckboxStyle.AllClears
         Me.LsvExFilter0.FullRowSelect = True
         Me.LsvExFilter0.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.LsvExFilter0.HideSelection = False
@@ -154,7 +154,7 @@ Partial Class CntOptions
         'LsvExFilter1
         '
         Me.LsvExFilter1.CheckboxFromSelected = True
-        Me.LsvExFilter1.CheckboxStyle = NorvoVex.NamespaceMain.ListViewEx.EnumCheckboxStyle.AllClears
+        Me.LsvExFilter1.CheckboxStyle = NorvoVex.ListViewEx.EnumCheckboxStyle.AllClears
         Me.LsvExFilter1.FullRowSelect = True
         Me.LsvExFilter1.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.LsvExFilter1.HideSelection = False
@@ -247,7 +247,7 @@ Partial Class CntOptions
         Me.LsvExConfig.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.LsvExConfig.CheckBoxes = True
         Me.LsvExConfig.CheckboxFromSelected = True
-        Me.LsvExConfig.CheckboxStyle = NorvoVex.NamespaceMain.ListViewEx.EnumCheckboxStyle.Radio
+        Me.LsvExConfig.CheckboxStyle = NorvoVex.ListViewEx.EnumCheckboxStyle.Radio
         Me.LsvExConfig.FullRowSelect = True
         Me.LsvExConfig.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.LsvExConfig.HideSelection = False

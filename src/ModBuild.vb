@@ -1,0 +1,2 @@
+Public Module ModBuild
+End Module

@@ -1,0 +1,2 @@
+Public Module ModRtfImage
+End Module

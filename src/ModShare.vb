@@ -1,0 +1,2 @@
+Public Module ModShare
+End Module

@@ -1,0 +1,2 @@
+Public Module ModSpellCheck
+End Module

@@ -1,0 +1,2 @@
+Public Module ModValid
+End Module
