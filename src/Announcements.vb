@@ -79,7 +79,7 @@ Public Class Announcements
                         Case Else
                     End Select
                 Next
-                If ProgIdFound And OrgcodeFound Then TextS.Add(Text)
+                If ProgIdFound And OrgcodeFound Then TextS.Add(Text) Else ColorS.RemoveAt(ColorS.Count - 1)
             Next
             If TextS.Count > 0 Then
                 For Ptr = 0 To TextS.Count - 1

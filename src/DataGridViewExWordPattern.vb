@@ -48,7 +48,7 @@ Public Class DataGridViewExWordPattern
         Handles MyBase.CellValueChanged
         ' Pattern letters in column 2 are stored upper-case, and empty values are left alone.
         If e.ColumnIndex = 2 And Not MyBase.Columns(e.ColumnIndex).ReadOnly Then
-            If MyBase.Rows(e.RowIndex).Cells(e.ColumnIndex).Value <> "" Then
+            If MyBase.Rows(e.RowIndex).Cells(e.ColumnIndex).Value <> UCase(MyBase.Rows(e.RowIndex).Cells(e.ColumnIndex).Value) Then
                 MyBase.Rows(e.RowIndex).Cells(e.ColumnIndex).Value =
                     MyBase.Rows(e.RowIndex).Cells(e.ColumnIndex).Value.ToString.ToUpper
             End If

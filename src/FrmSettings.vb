@@ -73,9 +73,15 @@ Public Class FrmSettings
             TabAdd("My Stuff", ChkMyStuff)
         End If
         If PublicDriver OrElse Tabs.TabPages.Count = 0 Then
-            ' The text driver ModSt reads is the one the program has; it is shown chosen
-            LstDriver.Items.Add(ModSt.FileDriver("", False))
-            LstDriver.SelectedIndex = 0
+            ' The text, and for an organization with divisions each division's text (the text and the division's name)
+            Dim Driver As String = ModSt.FileDriver("", False)
+            Dim Division As EnumDivision = DivisionFromString(Driver)
+            Dim Base As String = If(Division = EnumDivision.None, Driver, Driver.Replace(" " & DivisionDescrip(Division), ""))
+            LstDriver.Items.Add(Base)
+            For Each D As EnumDivision In [Enum].GetValues(GetType(EnumDivision))
+                If D.ToString.StartsWith(ModInfo.Orgcode & "_") Then LstDriver.Items.Add(Base & " " & DivisionDescrip(D))
+            Next
+            LstDriver.SelectedItem = Driver
             LstDriver.Enabled = PublicDriver
             TabAdd("Driver", LstDriver)
         End If
@@ -127,6 +133,7 @@ Public Class FrmSettings
             Next
             SettingsSave(0, SettingsLocalFile, SettingsLocal)
         End If
+        If PublicDriver Then ModSt.FileDriver(CStr(LstDriver.SelectedItem), True)
         DialogResult = DialogResult.OK
     End Sub
 End Class

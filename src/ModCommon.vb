@@ -380,7 +380,7 @@ Public Module ModCommon
     Public Sub HelpShow(Owner As Form)
         Dim Path As String = PathProgFilesCommonInstallFiles & "\" & ProgInfo.Id.ToString & " Help.html"
         If File.Exists(Path) Then
-            Process.Start(Path.Replace("\"c, IO.Path.DirectorySeparatorChar))
+            ShellOpen(Path.Replace("\"c, IO.Path.DirectorySeparatorChar))
         Else
             MessageBox.Show(Owner, "Help file not found: " & Path, ProgTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
@@ -394,7 +394,12 @@ Public Module ModCommon
     Public Sub InternetBrowser(Url As String, Args As String, Page As EnumInternetPage)
         If Url = "" Then Url = WebSite & If(Page = EnumInternetPage.Home, "", "/" & Page.ToString.ToLower)
         If Args <> "" Then Url &= "?" & Args
-        Process.Start(Url)
+        ShellOpen(Url)
+    End Sub
+
+    ''' <summary>Opens a file or web address with the system's launcher; Mono's shell start cannot on Linux, so there xdg-open is started.</summary>
+    Private Sub ShellOpen(Target As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Process.Start("xdg-open", Quotes(Target)) Else Process.Start(Target)
     End Sub
 
     Public Sub InfoResources()
@@ -460,7 +465,7 @@ Public Module ModCommon
         Dim Percent As Integer = If(Max > 0, CInt(100L * Math.Min(Math.Max(Value, 0), Max) \ Max), -1)
         Dim Label As String = If(Max <= 0, "", If(Text <> "", Text, Value.ToString & " of " & Max.ToString))
         If Percent = StatusProgress.Value And Label = StatusProgressLabel.Text And StatusProgress.Available = (Max > 0) Then Exit Sub
-        StatusProgress.Available = Max > 0
+        StatusProgress.Visible = Max > 0 ' (Mono's Available would leave the bar drawn)
         StatusProgress.Maximum = 100
         StatusProgress.Value = Math.Max(Percent, 0)
         StatusProgressLabel.Text = Label

@@ -127,8 +127,12 @@ Public Module ModPrint
     ''' </summary>
     Public Sub PdocBeginPrint(Pdoc As PrintDocument, Action As PrintAction, PaperSize As EnumPaperSize, Landscape As Boolean, LeftAdjust As Integer, TopAdjust As Integer, ByRef MarginLeft As Single, ByRef MarginTop As Single, Pdf As Boolean)
         With Pdoc.DefaultPageSettings
-            .PaperSize = PdocPaperSize(PaperSize)
-            .Landscape = Landscape
+            ' Mono's preview draws a page on the paper upright whatever Landscape says: a previewed
+            ' landscape page gets the paper turned instead.
+            Dim Paper As Printing.PaperSize = PdocPaperSize(PaperSize)
+            Dim Turn As Boolean = Landscape AndAlso Pdoc.PrintController IsNot Nothing AndAlso Pdoc.PrintController.IsPreview
+            .PaperSize = If(Turn, New Printing.PaperSize(Paper.PaperName, Paper.Height, Paper.Width), Paper)
+            .Landscape = Landscape And Not Turn
             Dim Hard As Integer = 0
             If Action = PrintAction.PrintToPrinter AndAlso Not Pdf Then Hard = CInt(Math.Max(.HardMarginX, .HardMarginY))
             PdocBeginPrint_CalcMargins(PaperSize, LeftAdjust, TopAdjust, MarginLeft, MarginTop, Hard)

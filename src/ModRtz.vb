@@ -17,7 +17,7 @@ Imports System.Text.RegularExpressions
 '''   ZDividerThin/Thick/Dot~colour~x1~x2  rule         ZColumnline style~x~y~height  vertical rule
 '''   ZDrawRectangle/ZDrawRounded§w~h~back~border~pen~0~radius  shape  ZBorder style~l~r~t~b~  frame
 '''   ZMemoryDot§type~width~colour~number~  memory dot and verse number
-'''   RtzBlank format~prompt, RtzBlankBig ..  blank to fill in       Bub col~row~number~answer  bubbles
+'''   RtzBlank format~prompt, RtzBlankBig ..  blank to fill in       Bub col~row~number~answer  answer bubble
 ''' Positions are page units from PrintMarginLeft + PrintGutterLeft and from PrintMarginTop.
 ''' </summary>
 Public Module ModRtz
@@ -285,11 +285,13 @@ Public Module ModRtz
         Dim LineText, Placed As Boolean, LineStartX As Single = Single.NaN, WordEnd As Single, SegEnd As Single = Single.NaN
         Dim SegStart As RtzState = S.Copy()
         Dim Limit As Func(Of Single) = Function() If(NoWrap Or Width <= 0, Single.MaxValue, If(Rel, If(Single.IsNaN(LineStartX), S.X, LineStartX) + Width, Width))
+        ' A blank to fill in (├RtzBlank..┤) takes its place on the line as a word does.
+        Dim IsWord As Func(Of String, Boolean) = Function(T) (T(0) <> CodeOpen OrElse T.StartsWith(CodeOpen & "RtzBlank")) AndAlso T <> vbTab AndAlso T.Trim <> ""
         Dim StepText As Action(Of String) =
             Sub(T As String)
-                If T(0) <> CodeOpen AndAlso T <> vbTab AndAlso T.Trim <> "" AndAlso Single.IsNaN(LineStartX) Then LineStartX = S.X
+                If IsWord(T) AndAlso Single.IsNaN(LineStartX) Then LineStartX = S.X
                 RtzStep(g, T, S, 0)
-                If T(0) <> CodeOpen AndAlso T <> vbTab AndAlso T.Trim <> "" Then SegEnd = S.X
+                If IsWord(T) Then SegEnd = S.X
             End Sub
         Dim Commit As Action =
             Sub()
@@ -316,7 +318,7 @@ Public Module ModRtz
                 SegStart = S.Copy()
                 Continue For
             End If
-            Dim IsCode As Boolean = T(0) = CodeOpen
+            Dim IsCode As Boolean = T(0) = CodeOpen AndAlso Not IsWord(T)
             If T = vbTab OrElse (IsCode AndAlso RtzIsPosition(T)) Then Commit() : Gaps.Clear()
             Seg.Add(T)
             StepText(T)
@@ -625,24 +627,21 @@ Public Module ModRtz
         End Using
     End Sub
 
-    ''' <summary>Question Nbr and its answer bubbles A-D at column, row of a grid from the line top.</summary>
+    ''' <summary>Question Nbr and its answer bubble (the answer code in it, when given) at column, row of a grid below the line top.</summary>
     Private Sub RtzBubbles(g As Graphics, A() As String, S As RtzState, Mode As Integer)
         If A.Length < 3 Then Return
         Dim H As Single = S.Font.GetHeight(g), RowH As Single = H * 1.5F, Row As Integer = CInt(RtzNum(A(1)))
-        S.Extra = Math.Max(S.Extra, Row * RowH)
+        S.Extra = Math.Max(S.Extra, Row * RowH + H * 0.3F)
         If Mode <> 2 Then Return
-        Dim X As Single = (RtzNum(A(0)) - 1) * 185, Y As Single = S.Y + (Row - 1) * RowH
-        Dim Answer As String = If(A.Length > 3, A(3).Trim.ToUpper, "")
+        Dim X As Single = (RtzNum(A(0)) - 1) * 185, Y As Single = S.Y + (Row - 1) * RowH + H * 0.3F
         RtzDrawText(g, A(2) & ".", New RtzState With {.X = X + 28 - RtzWidth(g, A(2) & ".", S.Font), .Y = Y, .Font = S.Font}, Color.Black)
-        Using Small As New Font(S.Font.FontFamily, S.Font.Size * 0.7F), F As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
-            For I As Integer = 0 To 3
-                Dim Letter As String = ChrW(AscW("A"c) + I)
-                Dim R As New RectangleF(PX(X + 34 + I * H * 1.4F), PY(Y) + H * 0.05F, H * 0.9F, H * 0.9F)
-                If Letter = Answer Then g.FillEllipse(Brushes.Black, R)
-                g.DrawEllipse(Pens.Black, R)
-                g.DrawString(Letter, Small, If(Letter = Answer, Brushes.White, Brushes.Black), R, F)
-            Next
-        End Using
+        Dim R As New RectangleF(PX(X + 34), PY(Y) - H * 0.1F, H * 1.2F, H * 1.2F)
+        g.DrawEllipse(Pens.Black, R)
+        If A.Length > 3 AndAlso A(3).Trim <> "" Then
+            Using Bold As New Font(S.Font, FontStyle.Bold), F As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+                g.DrawString(A(3).Trim, Bold, Brushes.Black, R, F)
+            End Using
+        End If
     End Sub
 
 #End Region

@@ -982,17 +982,15 @@ Partial Public Module ModSt
     End Function
 
     ''' <summary>The entries at verse Refx (-1 any) that cover word Wpos (-1 any) and whose text matches
-    ''' Text ("" any) by Match (51 begins with, 52 ends with, 53 contains, else equals); Nothing when none.</summary>
+    ''' Text ("" any) by Match (51 begins with, 52 ends with, 53 contains, else equals), holding only
+    ''' their locations there (all at Refx -1); Nothing when none.</summary>
     Public Function EntryFilter(Entrys() As StructEntry, Refx As Integer, Wpos As Integer, Match As Integer, Text As String) As StructEntry()
         If Entrys Is Nothing Then Return Nothing
         Dim List As New List(Of StructEntry)
         For Each E In Entrys
             If E.Locations Is Nothing Then Continue For
-            Dim Hit As Boolean = Refx < 0
-            For Each L In E.Locations
-                If L.Refx = Refx AndAlso (Wpos < 0 OrElse (Wpos >= L.Wpos AndAlso Wpos <= Math.Max(L.WposTo, L.Wpos + L.Wlen - 1))) Then Hit = True
-            Next
-            If Hit AndAlso (Text = "" OrElse WordMatch(E.Text, Text, Match)) Then List.Add(E)
+            If Refx >= 0 Then E.Locations = Array.FindAll(E.Locations, Function(L) L.Refx = Refx AndAlso (Wpos < 0 OrElse (Wpos >= L.Wpos AndAlso Wpos <= Math.Max(L.WposTo, L.Wpos + L.Wlen - 1))))
+            If E.Locations.Length > 0 AndAlso (Text = "" OrElse WordMatch(E.Text, Text, Match)) Then List.Add(E)
         Next
         Return If(List.Count = 0, Nothing, List.ToArray)
     End Function
@@ -1214,9 +1212,10 @@ Partial Public Module ModSt
     End Function
 
     ''' <summary>Fills the list view with one item per list id (text = description, tag = list id
-    ''' number), checking the one of CheckedListid (-1 none). ToggleRow puts first an "All" row tagged "-1".</summary>
+    ''' number) in one column, checking the one of CheckedListid (-1 none). ToggleRow puts first an "All" row tagged "-1".</summary>
     Public Sub ListidSellist(Lsv As ListViewEx, Listids As List(Of EnumListid), CheckedListid As Integer, ToggleRow As Boolean)
-        Lsv.Items.Clear()
+        Lsv.Items.Clear() : Lsv.Columns.Clear() : Lsv.Columns.Add("")
+        LsvColWidth(Lsv, 0, True)
         If ToggleRow Then Lsv.Items.Add(New ListViewItem("All") With {.Tag = "-1"})
         For Each Listid In Listids
             Dim Item As New ListViewItem(ListidDescrip(Listid)) With {.Tag = CInt(Listid).ToString, .Checked = CInt(Listid) = CheckedListid}

@@ -275,10 +275,7 @@ Partial Module Rsc
                 Dim Left As Integer = ParseStarx
                 Dim Rite As Integer = ParseStarx
 
-                ' Growth stops as soon as either edge word is reached, not only when both are. A
-                ' star at word 2 can therefore end with a one-word window if the first step goes
-                ' left.
-                While Left <> 1 And Rite <> Parses.GetUpperBound(0) And QCt <> 6
+                While (Left <> 1 Or Rite <> Parses.GetUpperBound(0)) And QCt <> 6
                     Select Case ModCommon.RandomGet(0, 1)
                         Case 0 : If Left > 1 Then Left -= 1 : QCt += 1
                         Case 1 : If Rite < Parses.GetUpperBound(0) Then Rite += 1 : QCt += 1

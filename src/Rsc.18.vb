@@ -448,11 +448,12 @@ Partial Module Rsc
 
     Private Sub FlashcardsBorder_Init(TempConfig As EnumFlashcardsConfig)
         FlashcardsConfig = TempConfig
+        FlashcardsPrinted = 0
 
         Dim Entrys As New List(Of ModSt.StructEntry)
 
         Select Case FlashcardsConfig
-            Case EnumFlashcardsConfig.Club150b, EnumFlashcardsConfig.Club300b
+            Case EnumFlashcardsConfig.Club150b, EnumFlashcardsConfig.Club300b, EnumFlashcardsConfig.QuotesWithRef, EnumFlashcardsConfig.QuotesWithoutRef
                 ' HoldRefxs must be assigned before this call; each reference becomes one entry.
                 For Idx = 0 To HoldRefxs.GetUpperBound(0)
                     Dim HoldEntry As New ModSt.StructEntry

@@ -89,7 +89,7 @@ Partial Module Rsc
 					Body = String.Empty
 					Dim HalflineCount As Integer
 					Select Case FlashcardsConfig
-						Case EnumFlashcardsConfig.QuotesWithRef, EnumFlashcardsConfig.Verses
+						Case EnumFlashcardsConfig.QuotesWithRef, EnumFlashcardsConfig.QuotesWithoutRef, EnumFlashcardsConfig.Verses
 							Dim DataHilite As New ModSt.StructHiliteMode
 							DataHilite.Mode = EnumHiliteMode.None
 							DataHilite.Refxs = ModSt.RefxsInit(HoldEntrys(N).Locations(0).Refx)
@@ -177,7 +177,7 @@ Partial Module Rsc
 		End Select
 		ReportTitle &= " – " & JumpConfig.ToString.Replace("Reverse", "")
 		Select Case InResourceParams.PaperSize
-			Case EnumPaperSize.SplitTablet
+			Case EnumPaperSize.SplitTablet, EnumPaperSize.Letter
 				Fontsize = 9
 				FontsizeText = 11
 				ColWidthX = 725

@@ -21,6 +21,14 @@ Partial Module Rsc
 #End Region
 
 #Region "Print events"
+    ''' <summary>Prints Text (Rtz) at PrintY across the margins when it fits above the footer; else prints nothing and returns False.</summary>
+    Private Function PrintRtzIfFits(e As PrintPageEventArgs, Text As String) As Boolean
+        Dim LineArray() As String = RtzParse(e.Graphics, True, Text, e.MarginBounds.Width, 0, 0, False, False)
+        If LineArray.Length * PrintFont.GetHeight(e.Graphics) + PrintY > e.MarginBounds.Height - PrintFooterHeight - PrintFooterGap Then Return False
+        PrintLines(e.Graphics, LineArray, 0)
+        Return True
+    End Function
+
     Private Sub EndPrint(sender As Object, e As PrintEventArgs)
         ' Puts back the colors BeginPrint swapped for the basic layout.
         SettingsColors(0, 10).Color = ColorHold(0)
@@ -74,13 +82,11 @@ Partial Module Rsc
             Else
                 Text &= Sq.Answer
             End If
-            Dim LineArray() As String = RtzParse(e.Graphics, True, Text, e.MarginBounds.Width, 0, 0, False, False)
-            If LineArray.Length * PrintFont.GetHeight(e.Graphics) + PrintY > e.MarginBounds.Height - PrintFooterHeight - PrintFooterGap Then
+            If Not PrintRtzIfFits(e, Text) Then
                 IStart = i
                 e.HasMorePages = True
                 Exit For
             End If
-            PrintLines(e.Graphics, LineArray, 0)
         Next
         If e.HasMorePages = False Then IStart = IMax + 1
         PrintFooter(e, ModListViewExReport.EnumReportsFooter.Permitted, "", EnumSettingsFonts.Standard, e.MarginBounds.Width, e.MarginBounds.Height, True, False)
@@ -120,7 +126,8 @@ Partial Module Rsc
             PrintLines(e.Graphics, LinesLeft, 0)
             Dim YLeft As Single = PrintY
             PrintY = Y
-            PrintLines(e.Graphics, LinesRight, ColWidth + 20)
+            RtzLinesX(LinesRight, ColWidth + 20)
+            PrintLines(e.Graphics, LinesRight, 0)
             PrintY = Math.Max(YLeft, PrintY)
         Next
         If e.HasMorePages = False Then IStart = Last + 1
@@ -137,13 +144,11 @@ Partial Module Rsc
         PrintHeader(e, ResourceDescrip(EnumResource.SectionList), InResourceParams.Subtitle, "", PageCount, e.MarginBounds.Width, 0, True, False, False)
         For i As Integer = IStart To IMax
             Dim Text As String = RtzFontx(EnumSettingsFonts.Text, 11, 0, 0, 0) & TextData.Sections(i).RefRange & vbTab & TextData.Sections(i).Heading
-            Dim LineArray() As String = RtzParse(e.Graphics, True, Text, e.MarginBounds.Width, 0, 0, False, False)
-            If LineArray.Length * PrintFont.GetHeight(e.Graphics) + PrintY > e.MarginBounds.Height - PrintFooterHeight - PrintFooterGap Then
+            If Not PrintRtzIfFits(e, Text) Then
                 IStart = i
                 e.HasMorePages = True
                 Exit For
             End If
-            PrintLines(e.Graphics, LineArray, 0)
         Next
         If e.HasMorePages = False Then IStart = IMax + 1
         PrintFooter(e, ModListViewExReport.EnumReportsFooter.Permitted, "", EnumSettingsFonts.Standard, e.MarginBounds.Width, e.MarginBounds.Height, True, False)
@@ -250,13 +255,11 @@ Partial Module Rsc
         For i As Integer = IStart To IMax
             Dim Refs As String = String.Join(", ", HoldEntrys(i).Refxs.Select(Function(Refx) RefxFormat(Refx, 0, EnumRefStyle.Mini)))
             Dim Text As String = RtzFontx(EnumSettingsFonts.Text, 10, 0, 0, 0) & "├\b1┤" & HoldEntrys(i).Text & "├\b0┤  " & Refs
-            Dim LineArray() As String = RtzParse(e.Graphics, True, Text, e.MarginBounds.Width, 0, 0, False, False)
-            If LineArray.Length * PrintFont.GetHeight(e.Graphics) + PrintY > e.MarginBounds.Height - PrintFooterHeight - PrintFooterGap Then
+            If Not PrintRtzIfFits(e, Text) Then
                 IStart = i
                 e.HasMorePages = True
                 Exit For
             End If
-            PrintLines(e.Graphics, LineArray, 0)
         Next
         If e.HasMorePages = False Then IStart = IMax + 1
         PrintFooter(e, ModListViewExReport.EnumReportsFooter.Permitted, "", EnumSettingsFonts.Standard, e.MarginBounds.Width, e.MarginBounds.Height, True, False)
