@@ -53,11 +53,13 @@ Public Class FrmVerses
 
     Private Sub ButClear_Click(sender As Object, e As EventArgs) Handles ButClear.Click
         Dim I As Integer
+        CE = True
         For I = 0 To ClbVerses.Items.Count - 1
             If ClbVerses.GetItemChecked(I) = True Then
                 ClbVerses.SetItemChecked(I, False)
             End If
         Next
+        CE = False
     End Sub
 End Class
 

@@ -130,7 +130,14 @@ Public Module ModQues
 
     ''' <summary>Shows on the database label which questions are loaded.</summary>
     Public Sub QuesUpdateDatabase(Lab As Label)
-        Lab.Text = QuesDescrip()
+        QuesLabSet(Lab, QuesDescrip())
+    End Sub
+
+    ''' <summary>Sets the text of the label (autosized, anchored right), keeping its right edge as Windows does.</summary>
+    Private Sub QuesLabSet(Lab As Label, Text As String)
+        Dim Right As Integer = Lab.Right
+        Lab.Text = Text
+        Lab.Left = Right - Lab.Width
     End Sub
 
     Public Sub QuesVersionCheckDoWork(sender As Object, e As ComponentModel.DoWorkEventArgs)
@@ -140,7 +147,7 @@ Public Module ModQues
     Public Sub QuesVersionCheckRunWorkerCompleted(sender As Object, e As ComponentModel.RunWorkerCompletedEventArgs)
         If e.Error IsNot Nothing OrElse QuesVersionCheckLab Is Nothing Then Return
         Dim Version As Integer = CInt(e.Result)
-        If Version > QuesQi.Version Then QuesVersionCheckLab.Text = QuesDescrip() & " (version " & Version & " on the server)"
+        If Version > QuesQi.Version Then QuesLabSet(QuesVersionCheckLab, QuesDescrip() & " (version " & Version & " on the server)")
     End Sub
 
     ''' <summary>The newest version of the organization's question files on the server; -1 when there is none or no server.</summary>

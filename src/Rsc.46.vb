@@ -55,9 +55,10 @@ Partial Module Rsc
         If SqTestConfig = EnumSqTestConfig.Random Then
             SqTestSqs = SqTestSqs.OrderBy(Function(Sq) RandomGet(0, 10000)).ToList
         End If
-        ' The questions come first, then the answer key with one entry per question.
+        ' The questions come first, then the answer key with one entry per question. With none,
+        ' IMax is 0 so that ResourceInit shows the message.
         SqTestAnswerKeyStart = SqTestSqs.Count
-        IMax = SqTestSqs.Count * 2 - 1
+        IMax = Math.Max(SqTestSqs.Count * 2 - 1, 0)
         If SqTestSqs.Count = 0 Then ResourceInvalidMessage = "No study questions found for the selected verses."
     End Sub
 
@@ -66,7 +67,7 @@ Partial Module Rsc
         Dim Heading As String = If(IStart >= SqTestAnswerKeyStart, "Answer Key", InResourceParams.Subtitle)
         PrintHeader(e, ResourceDescrip(EnumResource.SqTest), Heading, "", PageCount, e.MarginBounds.Width, 0, True, False, False)
         Dim LineIndent As Integer = 30
-        For i As Integer = IStart To IMax
+        For i As Integer = IStart To SqTestSqs.Count * 2 - 1
             UpdateProgress(True, i, IMax, "")
             ' In the answer key, a new page starts where the questions end.
             If i = SqTestAnswerKeyStart AndAlso i > IStart Then
@@ -80,7 +81,7 @@ Partial Module Rsc
             If i < SqTestAnswerKeyStart Then
                 Text &= "├\b1┤" & RefxFormat(Sq.Refx, 0, EnumRefStyle.Mini) & "├\b0┤ " & Sq.Question & vbLf & "├Li" & LineIndent.ToString & "┤" & StringCreate("_", 60) & "├Halfline┤"
             Else
-                Text &= Sq.Answer
+                Text &= SqFormat(Sq.Answer, Nothing, EnumSqBullet.None, LineIndent, LineIndent, LineIndent, 0, EnumSettingsFonts.Text, FontSize, False, False, True, True)
             End If
             If Not PrintRtzIfFits(e, Text) Then
                 IStart = i

@@ -1,0 +1,208 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Data.SQLite
+Imports System.Runtime.Remoting.Messaging
+Imports System.Runtime.Remoting.Proxies
+
+''' <summary>Announcements, FrmOrg, FrmDbPassword, ModSpelling and ListViewEx as the program starts them.</summary>
+Public Class PartsTests
+
+    ''' <summary>
+    ''' Mono's WebBrowser has no engine here and drops DocumentText; this engine in its place keeps
+    ''' the last page set (Page) and the last address navigated to (Address).
+    ''' </summary>
+    Private Class PageKeeper
+        Inherits RealProxy
+        Private ReadOnly Root As PageKeeper
+        Friend Page, Address As String
+
+        Private Sub New(T As Type, Root As PageKeeper)
+            MyBase.New(T)
+            Me.Root = If(Root, Me)
+        End Sub
+
+        Friend Shared Function Attach(Browser As WebBrowser) As PageKeeper
+            Dim Host = GetType(WebBrowserBase).GetField("webHost", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim Keeper As New PageKeeper(Host.FieldType, Nothing)
+            Host.SetValue(Browser, Keeper.GetTransparentProxy)
+            Return Keeper
+        End Function
+
+        Public Overrides Function Invoke(Msg As IMessage) As IMessage
+            Dim M = CType(Msg, IMethodCallMessage), T = CType(M.MethodBase, MethodInfo).ReturnType
+            Dim Result As Object = If(T.IsValueType And T IsNot GetType(Void), Activator.CreateInstance(T), Nothing)
+            Select Case M.MethodName
+                Case "set_OuterHTML" : Root.Page = CStr(M.GetArg(0))
+                Case "get_OuterHTML" : Result = Root.Page
+                Case "Go" : Root.Address = CStr(M.GetArg(0))
+                Case Else : If T.IsInterface Then Result = New PageKeeper(T, Root).GetTransparentProxy
+            End Select
+            Return New ReturnMessage(Result, Nothing, 0, M.LogicalCallContext, M)
+        End Function
+    End Class
+
+    Private Shared Sub Raise(C As Control, Name As String, e As EventArgs)
+        GetType(Control).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C, {e})
+    End Sub
+
+    <Fact>
+    Public Sub StartShowsTheAnnouncementsOfThisProgramAndOrganization()
+        Dim Main = StartTests.StartAs("BQF")
+        Try
+            Dim Ann = Application.OpenForms.Cast(Of Form).SelectMany(Function(F) F.Controls.OfType(Of Announcements)).Single
+            Dim Keeper = PageKeeper.Attach(Ann.WebBroAnnouncement)
+            Raise(Ann.GbxAnnouncements, "OnClick", EventArgs.Empty)
+            Assert.Contains("<ul style=""padding-left: 16px;"">" & vbLf & "<li><p style=""background-color:SeaGreen; color:white"">Version 2 of the BQF questions is on the server.</p></li>" & vbCrLf & vbLf & "</ul>", Keeper.Page)
+        Finally
+            Main.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnnouncementsKeepThoseOfTheProgramAndOrganizationElseShowTheHost()
+        StartTests.StartAs("BBT").Close()
+        Dim Host = FtpConnectInfoGet(EnumFtpConnectTo.BrideRexCom).Hostname, Xml = Host & "/announcements/2026.xml"
+        Dim Ann As New Announcements, Keeper = PageKeeper.Attach(Ann.WebBroAnnouncement)
+        Ann.UpdateAnnouncements("", "", "")
+        Assert.Contains(">New study questions", Keeper.Page)
+        Assert.DoesNotContain("BQF", Keeper.Page)
+        Assert.DoesNotContain("Georg", Keeper.Page)
+        Ann.UpdateAnnouncements(Xml, "Georg", "BQF")
+        Assert.Contains("background-color:Firebrick; color:white"">Georg users", Keeper.Page)
+        Assert.DoesNotContain("BQF questions", Keeper.Page)
+        Ann.UpdateAnnouncements(Xml, "", "BQF")
+        Assert.Contains("SeaGreen; color:white"">Version 2", Keeper.Page)
+        Assert.Contains("Firebrick; color:white"">Georg users", Keeper.Page)
+        Keeper.Page = Nothing
+        Ann.UpdateAnnouncements(Xml, "NorvoVex", "PH")
+        Assert.Null(Keeper.Page)
+        Assert.Equal(Host, Keeper.Address)
+    End Sub
+
+    <Fact>
+    Public Sub DebugStartPicksTheTextInFrmOrg()
+        Dim Cwd = Environment.CurrentDirectory, Tmp = Path.Combine(Path.GetTempPath, Path.GetRandomFileName)
+        Directory.CreateDirectory(Path.Combine(Tmp, "C:/Users/Builder/Documents/GARVIRIO Projects/Graphics/Covers/2026"))
+        Environment.CurrentDirectory = Tmp
+        DebugMode = True
+        Dim Main As NamespaceMain.FrmMain = Nothing, Stayed As Boolean
+        Try
+            Ui.RunClosingDialogs(Sub() Main = StartTests.StartAs("BBT"),
+                Function(F)
+                    Dim Org = TryCast(F, FrmOrg)
+                    If Org Is Nothing Then Return False
+                    Org.BeginInvoke(Sub()
+                                        Global.NorvoVex.My.MySettings.Default.StartSeasonAndSub = ""
+                                        Org.Close()
+                                        Stayed = Org.Visible
+                                        Dim Cell = Org.LsvExOrg.Items.Cast(Of ListViewItem).Single(Function(I) I.SubItems("Orgcode").Text = "BQF").SubItems("Col2026").Bounds
+                                        Raise(Org.LsvExOrg, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, Cell.X + 5, Cell.Y + 5, 0))
+                                    End Sub)
+                    Return True
+                End Function)
+            Assert.True(Stayed)
+            Assert.Contains(": Select a text.", Ui.Dialogs)
+            Assert.Equal("BQF", Global.NorvoVex.My.MySettings.Default.StartOrgcode)
+            Assert.Equal(EnumOrgcodex.BQF, ModInfo.Orgcodex)
+            Assert.Equal("2026", ModInfo.SeasonAndSub)
+            Assert.True(AdminMode)
+            Assert.EndsWith("2026 BQF", PathProgFiles)
+        Finally
+            Main?.Close()
+            DebugMode = False : UseOrgForModes = False : AdminModeFromOrg = False : AdminMode = False
+            Environment.CurrentDirectory = Cwd
+        End Try
+    End Sub
+
+    ''' <summary>A copy of SqBBT.datadb whose Control row asks for Password.</summary>
+    Private Shared Function LockedDb(Password As String) As String
+        Dim File = Path.Combine(Path.GetTempPath, Path.GetRandomFileName & ".datadb")
+        IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ProgFiles", "2026 BBT", "SqBBT.datadb"), File)
+        Using Cn As New SQLiteConnection("Data Source=" & File), Cmd As New SQLiteCommand("UPDATE Control SET Password = @P", Cn)
+            Cn.Open()
+            Cmd.Parameters.AddWithValue("@P", Password)
+            Cmd.ExecuteNonQuery()
+        End Using
+        Return File
+    End Function
+
+    ''' <summary>Opens File with ModSql.SQLiteConn, typing each of Tries into the password dialog and clicking OK; Remove ticks "Don't ask again".</summary>
+    Private Shared Function Open(File As String, Remove As Boolean, ParamArray Tries() As String) As SQLiteConnection
+        Dim Cn As SQLiteConnection = Nothing
+        Ui.RunClosingDialogs(Sub() Cn = ModSql.SQLiteConn(File),
+            Function(F)
+                Dim Pw = TryCast(F, FrmDbPassword)
+                If Pw Is Nothing Then Return False
+                Pw.BeginInvoke(Sub()
+                                   Pw.ChkRemove.Checked = Remove
+                                   For Each T In Tries
+                                       If Pw.DialogResult <> DialogResult.OK Then Pw.TxtPassword.Text = T : Pw.ButExOk.PerformClick()
+                                   Next
+                                   If Pw.DialogResult <> DialogResult.OK Then Pw.ButExCancel.PerformClick()
+                               End Sub)
+                Return True
+            End Function)
+        Return Cn
+    End Function
+
+    <Fact>
+    Public Sub LockedDatabaseAsksForItsPasswordOncePerSession()
+        StartTests.StartAs("BBT").Close()
+        Dim File = LockedDb("james")
+        Using Cn = Open(File, False, "wrong", "James")
+            Assert.NotNull(Cn)
+        End Using
+        Assert.Equal({ProgTitle() & ": Invalid password."}, Ui.Dialogs)
+        Using Cn = Open(File, False)
+            Assert.NotNull(Cn)
+        End Using
+        Assert.Empty(Ui.Dialogs)
+    End Sub
+
+    <Fact>
+    Public Sub PasswordDialogRefusesWrongAndCancelAndCanRemoveThePassword()
+        StartTests.StartAs("BBT").Close()
+        Dim File = LockedDb("james")
+        Assert.Null(Open(File, False, "jame", "jamess", ""))
+        Assert.Equal(3, Ui.Dialogs.Where(Function(D) D.EndsWith("Invalid password.")).Count)
+        Using Cn = Open(File, True, "JAMES")
+            Assert.NotNull(Cn)
+        End Using
+        DbPasswordsOk.Clear()
+        Using Cn = Open(File, False)
+            Assert.NotNull(Cn)
+        End Using
+        Assert.Empty(Ui.Dialogs)
+    End Sub
+
+    <Fact>
+    Public Sub SpellingListsWordsOfNeitherTextNorDictionary()
+        StartTests.StartAs("BBT").Close()
+        SpellingInit()
+        Assert.Equal({"Misspelling in Ques 1: Jmaes in 1:1", "Misspelling in Ques 1: breathren in 1:1"},
+                     SpellingCheck("Ques 1", "Jmaes, a servant of God, to the 12 tribes' breathren: a well-beloved Bible book.", "1:1"))
+        Assert.True(SpellingAdd("breathren"))
+        Assert.False(SpellingAdd("Breathren"))
+        SpellingInit()
+        Assert.Equal({"Misspelling in Q: Jmaes"}, SpellingCheck("Q", "Jmaes breathren", ""))
+    End Sub
+
+    <Fact>
+    Public Sub ConfigListKeepsOneChoiceChecked()
+        Dim Main = StartTests.StartAs("BBT")
+        Try
+            Dim Options = Ui.ClickTile(Main, Rsc.EnumResource.Crosswords), Lsv = Options.LsvExConfig
+            Dim Checked = Function() Lsv.CheckedItems.Cast(Of ListViewItem).Select(Function(I) I.Index).ToArray
+            Dim Other = If(Checked()(0) = 0, 1, 0)
+            Lsv.Items(Other).Selected = True
+            Assert.Equal({Other}, Checked())
+            Assert.Equal(CInt(Val(Lsv.Items(Other).Tag)), Rsc.CurrentConfig)
+            Assert.Equal(Color.LightSteelBlue, Lsv.Items(Other).BackColor)
+            Lsv.Items(Other).Selected = True
+            Assert.Equal({Other}, Checked())
+        Finally
+            Main.Close()
+        End Try
+    End Sub
+
+End Class
