@@ -414,9 +414,10 @@ Public Module ModCommon
         If AdForm Is Nothing OrElse AdForm.IsDisposed Then
             AdForm = New Form With {.Text = ProgTitle() & " Announcements", .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink,
                 .FormBorderStyle = FormBorderStyle.FixedToolWindow, .StartPosition = FormStartPosition.CenterScreen, .ShowInTaskbar = False}
-            AdForm.Controls.Add(New Announcements)
+            AdForm.Controls.Add(New Announcements) ' it reads them when first shown
+        Else
+            DirectCast(AdForm.Controls(0), Announcements).UpdateAnnouncements("", ProgInfo.Id.ToString, ModInfo.Orgcode)
         End If
-        DirectCast(AdForm.Controls(0), Announcements).UpdateAnnouncements("", ProgInfo.Id.ToString, ModInfo.Orgcode)
         AdForm.Show()
         AdForm.BringToFront()
     End Sub

@@ -190,7 +190,7 @@ Public Module ModPrint
                                          Index += 1
                                          e.HasMorePages = Index < Pages.Length
                                      End Sub
-        Using Dialog As New PrintPreviewDialog With {.Document = Replay, .WindowState = FormWindowState.Maximized}
+        Using Dialog As New PrintPreviewDialog With {.Document = Replay, .StartPosition = FormStartPosition.Manual, .Bounds = Screen.PrimaryScreen.WorkingArea, .WindowState = FormWindowState.Maximized}
             Dialog.ShowDialog()
         End Using
     End Sub

@@ -133,9 +133,13 @@ Public Module ModQues
         QuesLabSet(Lab, QuesDescrip())
     End Sub
 
-    ''' <summary>Sets the text of the label (autosized, anchored right), keeping its right edge as Windows does.</summary>
+    ''' <summary>
+    ''' Sets the text of the label (autosized, anchored right), keeping its right edge as Windows
+    ''' does. Mono's TextRenderer sizes the bordered label too low for its own text, so GDI+ text is used.
+    ''' </summary>
     Private Sub QuesLabSet(Lab As Label, Text As String)
         Dim Right As Integer = Lab.Right
+        Lab.UseCompatibleTextRendering = True
         Lab.Text = Text
         Lab.Left = Right - Lab.Width
     End Sub
