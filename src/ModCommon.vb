@@ -398,7 +398,7 @@ Public Module ModCommon
     End Sub
 
     ''' <summary>Opens a file or web address with the system's launcher; Mono's shell start cannot on Linux, so there xdg-open is started.</summary>
-    Private Sub ShellOpen(Target As String)
+    Public Sub ShellOpen(Target As String)
         If Environment.OSVersion.Platform = PlatformID.Unix Then Process.Start("xdg-open", Quotes(Target)) Else Process.Start(Target)
     End Sub
 

@@ -230,7 +230,7 @@ Partial Public Class FrmMain
         Select Case CurrentResource
             Case Rsc.EnumResource.Commentary
                 ' Commentary opens a PDF directly and never shows the options panel.
-                Process.Start((PathProgFiles & "\Commentary.pdf").Replace("\"c, IO.Path.DirectorySeparatorChar))
+                ShellOpen((PathProgFiles & "\Commentary.pdf").Replace("\"c, IO.Path.DirectorySeparatorChar))
                 Exit Select
 
             Case Else
