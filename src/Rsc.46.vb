@@ -142,9 +142,14 @@ Partial Module Rsc
     End Sub
 
     Private Sub SectionList_PrintPage(ByVal e As PrintPageEventArgs)
-        PrintHeader(e, ResourceDescrip(EnumResource.SectionList), InResourceParams.Subtitle, "", PageCount, e.MarginBounds.Width, 0, True, False, False)
+        PrintItemsPage(e, ResourceDescrip(EnumResource.SectionList), Function(i) RtzFontx(EnumSettingsFonts.Text, 11, 0, 0, 0) & TextData.Sections(i).RefRange & vbTab & TextData.Sections(i).Heading)
+    End Sub
+
+    ''' <summary>A page of one Rtz text per item from IStart on under the header Title; what does not fit goes on the next page.</summary>
+    Private Sub PrintItemsPage(e As PrintPageEventArgs, Title As String, ItemText As Func(Of Integer, String))
+        PrintHeader(e, Title, InResourceParams.Subtitle, "", PageCount, e.MarginBounds.Width, 0, True, False, False)
         For i As Integer = IStart To IMax
-            Dim Text As String = RtzFontx(EnumSettingsFonts.Text, 11, 0, 0, 0) & TextData.Sections(i).RefRange & vbTab & TextData.Sections(i).Heading
+            Dim Text As String = ItemText(i)
             If Not PrintRtzIfFits(e, Text) Then
                 IStart = i
                 e.HasMorePages = True
@@ -252,18 +257,9 @@ Partial Module Rsc
 
     Private Sub FenvavoStudyPkg_Entrys_PrintPage(ByVal e As PrintPageEventArgs)
         ' Each entry with the references where it is found.
-        PrintHeader(e, ResourceDescrip(InResourceParams.Resource), InResourceParams.Subtitle, "", PageCount, e.MarginBounds.Width, 0, True, False, False)
-        For i As Integer = IStart To IMax
-            Dim Refs As String = String.Join(", ", HoldEntrys(i).Refxs.Select(Function(Refx) RefxFormat(Refx, 0, EnumRefStyle.Mini)))
-            Dim Text As String = RtzFontx(EnumSettingsFonts.Text, 10, 0, 0, 0) & "├\b1┤" & HoldEntrys(i).Text & "├\b0┤  " & Refs
-            If Not PrintRtzIfFits(e, Text) Then
-                IStart = i
-                e.HasMorePages = True
-                Exit For
-            End If
-        Next
-        If e.HasMorePages = False Then IStart = IMax + 1
-        PrintFooter(e, ModListViewExReport.EnumReportsFooter.Permitted, "", EnumSettingsFonts.Standard, e.MarginBounds.Width, e.MarginBounds.Height, True, False)
+        PrintItemsPage(e, ResourceDescrip(InResourceParams.Resource),
+                       Function(i) RtzFontx(EnumSettingsFonts.Text, 10, 0, 0, 0) & "├\b1┤" & HoldEntrys(i).Text & "├\b0┤  " &
+                           String.Join(", ", HoldEntrys(i).Refxs.Select(Function(Refx) RefxFormat(Refx, 0, EnumRefStyle.Mini))))
     End Sub
 #End Region
 
