@@ -368,6 +368,10 @@ Public Module ModCommon
     Public Sub UpdateAboutInfo(LabAbout As Label, LnkWeb As LinkLabel)
         LabAbout.Text = OrgcodexName(ModInfo.Orgcodex, True)
         LnkWeb.Text = WebSite.Replace("https://", "")
+        ' Mono draws a right-aligned link only in a box of its own size: size it, keeping its right edge
+        Dim Right As Integer = LnkWeb.Right
+        LnkWeb.AutoSize = True
+        LnkWeb.Left = Right - LnkWeb.Width
     End Sub
 
     ''' <summary>Shows the text driver on its button.</summary>
