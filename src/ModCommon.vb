@@ -324,31 +324,31 @@ Public Module ModCommon
         SeasonList.Sort()
         If SeasonList.Count > Count Then SeasonList.RemoveRange(0, SeasonList.Count - Count)
         For Each Orgcodex As EnumOrgcodex In [Enum].GetValues(GetType(EnumOrgcodex))
-            Il.Images.Add(Orgcodex.ToString, CoverBlank(ImageSize, ControlPaint.LightLight(OrgcodexColor(Orgcodex)), False))
+            Il.Images.Add(Orgcodex.ToString, CoverBlank(ImageSize, ControlPaint.LightLight(OrgcodexColor(Orgcodex))))
             For Each Season In SeasonList
-                Dim Current As Boolean = Season = CurrentSeasonAndSub And Orgcodex.ToString = CurrentOrgcode
-                Dim Img As Image = CoverBlank(ImageSize, OrgcodexColor(Orgcodex), Current)
+                Dim Img As Image = CoverBlank(ImageSize, OrgcodexColor(Orgcodex))
                 Dim Dir As New DirectoryInfo(SystemProgramFilesDirectory & "\" & Season & " " & Orgcodex.ToString)
-                If Dir.Exists Then
-                    For Each Fi In Dir.GetFiles("Cover.*")
-                        Using Fs As FileStream = Fi.OpenRead, Cover As Image = Image.FromStream(Fs), G As Graphics = Graphics.FromImage(Img)
-                            G.DrawImage(Cover, New Rectangle(Point.Empty, ImageSize))
-                            If Current Then G.DrawRectangle(New Pen(Color.Gold, 4), 2, 2, ImageSize.Width - 4, ImageSize.Height - 4)
-                        End Using
-                        Exit For
-                    Next
-                End If
+                Using G As Graphics = Graphics.FromImage(Img)
+                    If Dir.Exists Then
+                        For Each Fi In Dir.GetFiles("Cover.*")
+                            Using Fs As FileStream = Fi.OpenRead, Cover As Image = Image.FromStream(Fs)
+                                G.DrawImage(Cover, New Rectangle(Point.Empty, ImageSize))
+                            End Using
+                            Exit For
+                        Next
+                    End If
+                    If Season = CurrentSeasonAndSub And Orgcodex.ToString = CurrentOrgcode Then G.DrawRectangle(New Pen(Color.Gold, 4), 2, 2, ImageSize.Width - 4, ImageSize.Height - 4)
+                End Using
                 Il.Images.Add(Season & "_" & Orgcodex.ToString.ToLower, Img)
             Next
         Next
         Return Il
     End Function
 
-    Private Function CoverBlank(ImageSize As Size, Back As Color, Framed As Boolean) As Image
+    Private Function CoverBlank(ImageSize As Size, Back As Color) As Image
         Dim Bmp As New Bitmap(ImageSize.Width, ImageSize.Height)
         Using G As Graphics = Graphics.FromImage(Bmp)
             G.Clear(Back)
-            If Framed Then G.DrawRectangle(New Pen(Color.Gold, 4), 2, 2, ImageSize.Width - 4, ImageSize.Height - 4)
         End Using
         Return Bmp
     End Function
@@ -523,12 +523,17 @@ Public Module ModCommon
         End Using
     End Sub
 
-    Private Function RoundedPath(R As Rectangle, Radius As Integer) As GraphicsPath
+    ''' <summary>R with its corners rounded by arcs of Diameter; a plain rectangle for 0.</summary>
+    Friend Function RoundedPath(R As RectangleF, Diameter As Single) As GraphicsPath
         Dim Path As New GraphicsPath
-        Path.AddArc(R.X, R.Y, Radius, Radius, 180, 90)
-        Path.AddArc(R.Right - Radius, R.Y, Radius, Radius, 270, 90)
-        Path.AddArc(R.Right - Radius, R.Bottom - Radius, Radius, Radius, 0, 90)
-        Path.AddArc(R.X, R.Bottom - Radius, Radius, Radius, 90, 90)
+        If Diameter <= 0 Then
+            Path.AddRectangle(R)
+            Return Path
+        End If
+        Path.AddArc(R.X, R.Y, Diameter, Diameter, 180, 90)
+        Path.AddArc(R.Right - Diameter, R.Y, Diameter, Diameter, 270, 90)
+        Path.AddArc(R.Right - Diameter, R.Bottom - Diameter, Diameter, Diameter, 0, 90)
+        Path.AddArc(R.X, R.Bottom - Diameter, Diameter, Diameter, 90, 90)
         Path.CloseFigure()
         Return Path
     End Function

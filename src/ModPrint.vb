@@ -204,7 +204,7 @@ Public Module ModPrint
         PdocBeginPrint_CalcMargins(PaperSize, LeftAdjust, TopAdjust, PrintMarginLeft, PrintMarginTop, 0)
         PrintPageStart = PageStart
         PrintPagesDone = 0
-        Dim LineHeight As Single = PrintFooterFont().GetHeight(100)
+        Dim LineHeight As Single = PrintFontOf(EnumSettingsFonts.Standard, 8).GetHeight(100)
         PrintFooterHeight = If(FooterFlag, 2 * LineHeight + 6, 0)
         PrintFooterGap = If(FooterFlag, LineHeight / 2, 0)
         If Reset Then
@@ -217,9 +217,10 @@ Public Module ModPrint
         End If
     End Sub
 
-    Private Function PrintFooterFont() As Font
+    ''' <summary>The font RtzFontx makes, the PrintFont kept as it is.</summary>
+    Private Function PrintFontOf(Fontx As EnumSettingsFonts, Size As Single, Optional Bold As Integer = 0) As Font
         Dim HoldFont As Font = PrintFont
-        RtzFontx(EnumSettingsFonts.Standard, 8)
+        RtzFontx(Fontx, Size, Bold)
         Dim F As Font = PrintFont
         PrintFont = HoldFont
         Return F
@@ -281,11 +282,7 @@ Public Module ModPrint
 
     ''' <summary>The height PrintHeaderAlternating takes: its title line and the rule below.</summary>
     Public Function PrintHeaderAlternatingHeight() As Single
-        Dim HoldFont As Font = PrintFont
-        RtzFontx(EnumSettingsFonts.ReportHead, 11, -1)
-        Dim Height As Single = PrintFont.GetHeight(100) + 8
-        PrintFont = HoldFont
-        Return Height
+        Return PrintFontOf(EnumSettingsFonts.ReportHead, 11, -1).GetHeight(100) + 8
     End Function
 
     ''' <summary>

@@ -319,11 +319,12 @@ Public Module ModRtz
                 Continue For
             End If
             Dim IsCode As Boolean = T(0) = CodeOpen AndAlso Not IsWord(T)
-            If T = vbTab OrElse (IsCode AndAlso RtzIsPosition(T)) Then Commit() : Gaps.Clear()
+            Dim IsPosition As Boolean = T = vbTab OrElse (IsCode AndAlso RtzIsPosition(T))
+            If IsPosition Then Commit() : Gaps.Clear()
             Seg.Add(T)
             StepText(T)
             ' Text placed at or past the edge by a position code stays on its line.
-            If (T = vbTab OrElse (IsCode AndAlso RtzIsPosition(T))) AndAlso S.X >= Limit() Then Placed = True
+            If IsPosition AndAlso S.X >= Limit() Then Placed = True
             If Not IsCode AndAlso T <> vbTab Then
                 If T.Trim = "" Then
                     Commit()
@@ -603,17 +604,7 @@ Public Module ModRtz
     ''' <summary>A filled and bordered rectangle or rounded rectangle; colour -1 is not drawn.</summary>
     Private Sub RtzShape(g As Graphics, R As RectangleF, Round As Boolean, Radius As Single, Back As Integer, Border As Integer, PenWidth As Single)
         If R.Width <= 0 OrElse R.Height <= 0 Then Return
-        Using Path As New GraphicsPath
-            Dim D As Single = 2 * Math.Min(Radius, Math.Min(R.Width, R.Height) / 2)
-            If Round AndAlso D > 0 Then
-                Path.AddArc(R.X, R.Y, D, D, 180, 90)
-                Path.AddArc(R.Right - D, R.Y, D, D, 270, 90)
-                Path.AddArc(R.Right - D, R.Bottom - D, D, D, 0, 90)
-                Path.AddArc(R.X, R.Bottom - D, D, D, 90, 90)
-                Path.CloseFigure()
-            Else
-                Path.AddRectangle(R)
-            End If
+        Using Path As GraphicsPath = RoundedPath(R, If(Round, 2 * Math.Min(Radius, Math.Min(R.Width, R.Height) / 2), 0))
             If Back >= 0 Then
                 Using B As New SolidBrush(RtzColorOf(Back))
                     g.FillPath(B, Path)

@@ -100,11 +100,8 @@ Public Module ModSql
     ''' when none is checked.
     ''' </summary>
     Public Function SqlLsv(Lsv As ListView) As String
-        Dim Values As New List(Of String)
-        For Each Item As ListViewItem In Lsv.CheckedItems
-            If CStr(Item.Tag) <> "-1" Then Values.Add(CInt(Val(Item.Tag)).ToString)
-        Next
-        Return If(Values.Count = 0, "1=1", CStr(Lsv.Tag) & " IN (" & String.Join(",", Values) & ")")
+        Dim Values() As Integer = QuesLsvToCategory(Lsv)
+        Return If(Values.Length = 0, "1=1", CStr(Lsv.Tag) & " IN (" & String.Join(",", Values) & ")")
     End Function
 
     ''' <summary>The database's Control row; empty when it has none.</summary>

@@ -649,21 +649,9 @@ Partial Public Module ModSt
         Return BibleFormattingPurge(Text)
     End Function
 
-    ''' <summary>Words of plain text as ParseText counts them: runs of letters and digits, with inner
-    ''' apostrophes and hyphens.</summary>
+    ''' <summary>Words of plain text as ParseText counts them (ParseGeneric's words).</summary>
     Private Function SplitWords(Text As String) As List(Of String)
-        Dim Words As New List(Of String)
-        Dim Sb As New System.Text.StringBuilder
-        For I As Integer = 0 To Text.Length - 1
-            Dim Ch As Char = Text(I)
-            If Char.IsLetterOrDigit(Ch) OrElse ("'’-".IndexOf(Ch) >= 0 AndAlso Sb.Length > 0 AndAlso I < Text.Length - 1 AndAlso Char.IsLetterOrDigit(Text(I + 1))) Then
-                Sb.Append(Ch)
-            ElseIf Sb.Length > 0 Then
-                Words.Add(Sb.ToString) : Sb.Clear()
-            End If
-        Next
-        If Sb.Length > 0 Then Words.Add(Sb.ToString)
-        Return Words
+        Return ParseGeneric(Text).Skip(1).Select(Function(P) P.Word).ToList
     End Function
 
     ''' <summary>JumpBeg: words needed from the start to tell a verse from all others; JumpEnd: the
@@ -807,6 +795,11 @@ Partial Public Module ModSt
         Return Flags
     End Function
 
+    ''' <summary>The location of the one word Wpos of verse Refx.</summary>
+    Private Function WordLocation(Refx As Integer, Wpos As Integer) As StructLocation
+        Return New StructLocation With {.Refx = Refx, .Wpos = Wpos, .Wlen = 1, .RefxTo = Refx, .WposTo = Wpos, .Locator = TextData.Verses(Refx)._Locator}
+    End Function
+
     ''' <summary>Whether Word matches Text: Match 51 begins with, 52 ends with, 53 contains, else equals
     ''' (the word pattern list ids; case ignored).</summary>
     Private Function WordMatch(Word As String, Text As String, Match As Integer) As Boolean
@@ -829,7 +822,7 @@ Partial Public Module ModSt
             For Wpos As Integer = 1 To VerseWordxs(Refx).Length
                 Dim Wx As Integer = VerseWordxs(Refx)(Wpos - 1)
                 Dim Take As Boolean = If(SearchBy = EnumSearchBy.WordxPattern, TextData.Wordxs(Wx).Word Like LikePattern, WordxKey < 0 OrElse Wx = WordxKey)
-                If Take Then List.Add(New StructConcord With {.WordxKey = Wx, .Location = New StructLocation With {.Refx = Refx, .Wpos = Wpos, .Wlen = 1, .RefxTo = Refx, .WposTo = Wpos, .Locator = TextData.Verses(Refx)._Locator}})
+                If Take Then List.Add(New StructConcord With {.WordxKey = Wx, .Location = WordLocation(Refx, Wpos)})
             Next
         Next
         If Alpha Then List.Sort(New IComparerSortConcord(EnumSortOrder.Alpha))
@@ -857,7 +850,7 @@ Partial Public Module ModSt
                 Dim Wx As Integer = VerseWordxs(Refx)(Wpos - 1)
                 Dim Occurs As Integer = TextData.Wordxs(Wx).Occurs
                 If Occurs < OccursMin OrElse Occurs > OccursMax Then Continue For
-                Dim L As New StructLocation With {.Refx = Refx, .Wpos = Wpos, .Wlen = 1, .RefxTo = Refx, .WposTo = Wpos, .Locator = TextData.Verses(Refx)._Locator}
+                Dim L As StructLocation = WordLocation(Refx, Wpos)
                 Dim Ix As Integer
                 If Not Chrono AndAlso ByWord.TryGetValue(Wx, Ix) Then
                     Dim E = Entrys(Ix)
@@ -955,7 +948,7 @@ Partial Public Module ModSt
             For Wpos As Integer = 1 To VerseWordxs(Refx).Length
                 Dim Wx As Integer = VerseWordxs(Refx)(Wpos - 1)
                 Dim Len As Integer = TextData.Wordxs(Wx).Word.Length
-                If Len >= LengthMin AndAlso (LengthMax = 0 OrElse Len <= LengthMax) AndAlso Not Firsts.ContainsKey(Wx) Then Firsts(Wx) = New StructLocation With {.Refx = Refx, .Wpos = Wpos, .Wlen = 1, .RefxTo = Refx, .WposTo = Wpos, .Locator = TextData.Verses(Refx)._Locator}
+                If Len >= LengthMin AndAlso (LengthMax = 0 OrElse Len <= LengthMax) AndAlso Not Firsts.ContainsKey(Wx) Then Firsts(Wx) = WordLocation(Refx, Wpos)
             Next
         Next
         Dim Keys() As Integer = Firsts.Keys.ToArray
@@ -1024,16 +1017,11 @@ Partial Public Module ModSt
                 Dim V = TextData.Verses(Refx)
                 Dim Ws As List(Of String) = SplitWords(V.Text)
                 Dim Jump As Integer = If(Endings, V.JumpEnd - 1, V.JumpBeg)
-                Dim Text As String
-                If WholeVerse Then
-                    Text = String.Join(" ", Ws.Take(Jump)) & JumpMark & " " & String.Join(" ", Ws.Skip(Jump))
-                Else
-                    Text = String.Join(" ", If(Endings, Ws.Skip(V.JumpEnd - 1), Ws.Take(V.JumpBeg)))
-                End If
+                Dim Jumped As String = String.Join(" ", If(Endings, Ws.Skip(V.JumpEnd - 1), Ws.Take(V.JumpBeg)))
+                Dim Text As String = If(WholeVerse, String.Join(" ", Ws.Take(Jump)) & JumpMark & " " & String.Join(" ", Ws.Skip(Jump)), Jumped)
                 Dim L As New StructLocation With {.Refx = Refx, .Wpos = If(Endings, V.JumpEnd, 1), .Locator = V._Locator}
                 L.WposTo = If(Endings, V.Words, V.JumpBeg) : L.Wlen = L.WposTo - L.Wpos + 1
-                Entrys.Add(New StructEntry With {.Key = Refx, .Text = Text.Trim, .Locations = {L}, .Refxs = {Refx}, .Value = Jump,
-                                                 .DisplayAlt = String.Join(" ", If(Endings, Ws.Skip(V.JumpEnd - 1), Ws.Take(V.JumpBeg)))})
+                Entrys.Add(New StructEntry With {.Key = Refx, .Text = Text.Trim, .Locations = {L}, .Refxs = {Refx}, .Value = Jump, .DisplayAlt = Jumped})
             Next
         End If
         Dim Result() As StructEntry = Entrys.ToArray

@@ -162,7 +162,7 @@ Namespace NamespaceMain
             Dim Chapterxs() As Integer = RangeChapterxs(Range)
             If Chapterxs.Length = 0 Then Chapterxs = {1}
             ItemSelect(CboChapterFrom, Chapterxs.Min) : ItemSelect(CboChapterTo, Chapterxs.Max)
-            Dim Startx As Integer = If(Range.Type = EnumRangeType.Breakdown, Range.Breakdownx, BreakdownFirst(Chapterxs(0)))
+            Dim Startx As Integer = If(Range.Type = EnumRangeType.Breakdown, Range.Breakdownx, Math.Max(RefxBreakdownx(TextData.Chapters(Chapterxs(0)).RefxLow), 1))
             ItemSelect(CboBreakFrom, Startx) : ItemSelect(CboBreakTo, Startx)
             Dim RefxLow, RefxHigh As Integer
             RangeRefxLowHigh(Range, RefxLow, RefxHigh)
@@ -178,14 +178,6 @@ Namespace NamespaceMain
             Changed = Typex <> Math.Min(CInt(Range.Type), 2)
             RowsEnable()
         End Sub
-
-        ''' <summary>First breakdown that holds the chapter's first verse (for a start in the list).</summary>
-        Private Function BreakdownFirst(Chapterx As Integer) As Integer
-            For Breakdownx As Integer = 1 To TextData.Breakdowns.GetUpperBound(0)
-                If TextData.Breakdowns(Breakdownx).Refxs IsNot Nothing AndAlso TextData.Breakdowns(Breakdownx).Refxs.Contains(TextData.Chapters(Chapterx).RefxLow) Then Return Breakdownx
-            Next
-            Return 1
-        End Function
 
         Private Sub ItemSelect(Box As ComboBox, ItemData As Integer)
             For Index As Integer = 0 To Box.Items.Count - 1
