@@ -1,10 +1,6 @@
 ''' <summary>Crosswords, Word Search and Bubble Test: tile, options panel, Go, print preview.</summary>
 Public Class WordGamesTests
 
-    Private Shared Function Chapter(Nbr As Integer) As StructRange
-        Return New StructRange With {.Type = EnumRangeType.Chapters, .Chapters = Nbr.ToString}
-    End Function
-
     ''' <summary>As a BBT user: the tile, the range, what Setup sets on the panel, Go. Returns the answers used, upper case.</summary>
     Private Shared Function Answers(Resource As Rsc.EnumResource, Range As StructRange, Optional Setup As Action(Of NamespaceMain.CntOptions) = Nothing) As List(Of String)
         Dim Main = StartTests.StartAs("BBT")
@@ -42,15 +38,15 @@ Public Class WordGamesTests
     <InlineData(CInt(Rsc.EnumResource.WordSearch))>
     <InlineData(CInt(Rsc.EnumResource.BubbleTest))>
     Public Sub PrintsWordsOfTheChosenChapter(Resource As Integer)
-        Dim Used = Answers(CType(Resource, Rsc.EnumResource), Chapter(2))
+        Dim Used = Answers(CType(Resource, Rsc.EnumResource), Ui.Chapters("2"))
         Assert.NotEmpty(Used)
-        Assert.Subset(RangeAnswers(Chapter(2)), New HashSet(Of String)(Used))
+        Assert.Subset(RangeAnswers(Ui.Chapters("2")), New HashSet(Of String)(Used))
     End Sub
 
     <Fact>
     Public Sub WordPatternFilterChangesTheWords()
         ' Lists off, "words that start with" s, unique answers.
-        Dim Used = Answers(Rsc.EnumResource.Crosswords, Chapter(1), Sub(O)
+        Dim Used = Answers(Rsc.EnumResource.Crosswords, Ui.Chapters("1"), Sub(O)
                                                                         O.LsvExFilter0.Items(0).Checked = False
                                                                         O.ChkOptionsUnique.Checked = True
                                                                         O.GrdExFilter.CurrentCell = Nothing
@@ -102,14 +98,14 @@ Public Class WordGamesTests
     Public Sub RangeRefxsFollowChaptersCustomFilterAndPattern()
         StartTests.StartAs("BBT").Close()
         Dim Ch2 = TextData.Chapters(2)
-        Assert.Equal(Enumerable.Range(Ch2.RefxLow, Ch2.VerseCount), RangeRefxs(Chapter(2)))
+        Assert.Equal(Enumerable.Range(Ch2.RefxLow, Ch2.VerseCount), RangeRefxs(Ui.Chapters("2")))
         Assert.Equal({4, 5, 6}, RangeRefxs(New StructRange With {.Type = EnumRangeType.Custom, .CustomRefxLow = 6, .CustomRefxHigh = 4}))
         Assert.Null(RangeRefxs(New StructRange With {.Type = EnumRangeType.Custom}))
         Dim Memory As New StructRange With {.Chapters = "1", .FilterSelect = EnumRangeFilterSelect.Memory}
         Assert.Equal({5, 12, 22}, RangeRefxs(Memory, True))
         Assert.Equal("James 1 (3 verses) / Memory Verses", RangeDescrip(Memory, EnumRefStyle.Full, True, True))
         ' "words that end with" TH in chapter 2.
-        Dim Concords = ConcordDbread(Chapter(2), EnumSearchBy.WordxPattern, 0, ModQues.QuesSqlWordgamePattern(ModQues.EnumQuesCategoryBBX.EndWith, "TH"), False)
+        Dim Concords = ConcordDbread(Ui.Chapters("2"), EnumSearchBy.WordxPattern, 0, ModQues.QuesSqlWordgamePattern(ModQues.EnumQuesCategoryBBX.EndWith, "TH"), False)
         Assert.NotEmpty(Concords)
         Assert.All(Concords, Sub(C) Assert.True(TextData.Wordxs(C.WordxKey).Word.EndsWith("TH") And C.Location.Refx >= Ch2.RefxLow))
     End Sub

@@ -1,16 +1,9 @@
 ''' <summary>Jump ("Pre-Jump List") and FlashcardsBorder (BQF): tile, options panel, Go, print preview; the jump rules.</summary>
 Public Class JumpFlashcardsTests
 
-    Private Shared Function Chapter(Nbr As String) As ModSt.StructRange
-        Return New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = Nbr}
-    End Function
-
-    ''' <summary>Clicks the tile, checks Config, sets the range and clicks Go; returns the entries printed.</summary>
+    ''' <summary>Ui.Go; returns the entries printed.</summary>
     Private Shared Function Go(Main As NamespaceMain.FrmMain, Resource As Rsc.EnumResource, Config As Integer, Range As ModSt.StructRange) As ModSt.StructEntry()
-        Dim Options = Ui.ClickTile(Main, Resource)
-        Ui.PickConfig(Options, Config)
-        Options.RangeControl1.gc = Range
-        Ui.RunClosingDialogs(Sub() Options.ButXGo.PerformClick())
+        Ui.Go(Main, Resource, Config, Range)
         Return CType(Ui.RscField("HoldEntrys"), ModSt.StructEntry())
     End Function
 
@@ -24,10 +17,10 @@ Public Class JumpFlashcardsTests
     Public Sub JumpListsTheChaptersVerseBeginnings()
         Dim Main = StartTests.StartAs("BQF")
         Try
-            Dim Entrys = Go(Main, Rsc.EnumResource.Jump, ModSt.EnumJumpConfig.Alphabetical, Chapter("2"))
+            Dim Entrys = Go(Main, Rsc.EnumResource.Jump, ModSt.EnumJumpConfig.Alphabetical, Ui.Chapters("2"))
             Assert.Single(Ui.PreviewPages)
-            Assert.Equal(ModSt.RangeRefxs(Chapter("2")).OrderBy(Function(R) R), Entrys.Select(Function(E) E.Key).OrderBy(Function(R) R))
-            Dim Words = Ui.RangeWords(Chapter("2"))
+            Assert.Equal(ModSt.RangeRefxs(Ui.Chapters("2")).OrderBy(Function(R) R), Entrys.Select(Function(E) E.Key).OrderBy(Function(R) R))
+            Dim Words = Ui.RangeWords(Ui.Chapters("2"))
             Assert.All(Entrys, Sub(E) Assert.Subset(Words, New HashSet(Of String)(E.Text.ToUpper.Split(" "c))))
             Assert.Equal({"And one", "And the", "And ye", "Are"}, Entrys.Take(4).Select(Function(E) E.Text))
             Assert.Equal("Jas 2:16", ModSt.TextData.Verses(Entrys(0).Key).Ref)
@@ -41,12 +34,12 @@ Public Class JumpFlashcardsTests
         Dim Main = StartTests.StartAs("BQF")
         Try
             ' Verse with Reference: a card a verse, twelve (three by four, landscape) a page.
-            Dim Entrys = Go(Main, Rsc.EnumResource.FlashcardsBorder, 9, Chapter("1"))
-            Assert.Equal(ModSt.RangeRefxs(Chapter("1")), Entrys.Select(Function(E) E.Locations(0).Refx))
+            Dim Entrys = Go(Main, Rsc.EnumResource.FlashcardsBorder, 9, Ui.Chapters("1"))
+            Assert.Equal(ModSt.RangeRefxs(Ui.Chapters("1")), Entrys.Select(Function(E) E.Locations(0).Refx))
             Assert.Equal(3, Ui.PreviewPages.Count)
             Assert.True(Ui.PreviewPages(0).Width > Ui.PreviewPages(0).Height)
             ' Questions: a card a verse with questions; a second Go draws its cards from the first again.
-            Entrys = Go(Main, Rsc.EnumResource.FlashcardsBorder, 11, Chapter("2"))
+            Entrys = Go(Main, Rsc.EnumResource.FlashcardsBorder, 11, Ui.Chapters("2"))
             Assert.Equal({"Jas 2:2"}, Entrys.Select(Function(E) ModSt.TextData.Verses(E.Locations(0).Refx).Ref))
             Assert.True(Ink(Ui.PreviewPages(0)) > 500)
         Finally
@@ -55,9 +48,9 @@ Public Class JumpFlashcardsTests
     End Sub
 
     <Fact>
-    Public Sub JumpBeginningsAndEndingsAreTheFewestWordsTellingAVerseFromAllOthers()
+    Public Sub JumpEntriesAreTheFewestWordsTellingAVerseFromAllOthersInTheConfigsOrder()
         StartTests.StartAs("BQF").Close()
-        Dim Refxs = ModSt.RangeRefxs(Chapter("1,2"))
+        Dim Refxs = ModSt.RangeRefxs(Ui.Chapters("1,2"))
         Dim Verses = ModSt.JumpToEntry(Refxs, ModSt.EnumJumpConfig.Chronological, True).Select(Function(E) E.Text.ToUpper.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)).ToList
         Dim Ends = Verses.Select(Function(W) W.Reverse.ToArray).ToList
         For Each Ending In {False, True}
@@ -70,12 +63,6 @@ Public Class JumpFlashcardsTests
                 Assert.True(N = 1 OrElse Shares(N - 1))
             Next
         Next
-    End Sub
-
-    <Fact>
-    Public Sub JumpToEntryTakesBeginningsOrEndingsInTheConfigsOrder()
-        StartTests.StartAs("BQF").Close()
-        Dim Refxs = ModSt.RangeRefxs(Chapter("1,2"))
         Dim ByText = Function(Es As ModSt.StructEntry()) Es.OrderBy(Function(E) E.Text, StringComparer.OrdinalIgnoreCase).ThenBy(Function(E) E.Key)
         For Each Config As ModSt.EnumJumpConfig In [Enum].GetValues(GetType(ModSt.EnumJumpConfig))
             Dim Entrys = ModSt.JumpToEntry(Refxs, Config)

@@ -8,9 +8,9 @@ Public Class MenuTests
     Private Shared Sub Click(Item As Object)
         Dim Link = TryCast(Item, LinkLabel)
         If Link IsNot Nothing Then
-            GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Link.Links(0))})
+            Ui.Raise(Link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(Link.Links(0)))
         Else
-            GetType(BaseItem).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Item, Nothing)
+            Ui.Raise(Item, "OnClick")
         End If
     End Sub
 

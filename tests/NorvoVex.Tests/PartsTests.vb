@@ -41,17 +41,13 @@ Public Class PartsTests
         End Function
     End Class
 
-    Private Shared Sub Raise(C As Control, Name As String, e As EventArgs)
-        GetType(Control).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C, {e})
-    End Sub
-
     <Fact>
     Public Sub StartShowsTheAnnouncementsOfThisProgramAndOrganization()
         Dim Main = StartTests.StartAs("BQF")
         Try
             Dim Ann = Application.OpenForms.Cast(Of Form).SelectMany(Function(F) F.Controls.OfType(Of Announcements)).Single
             Dim Keeper = PageKeeper.Attach(Ann.WebBroAnnouncement)
-            Raise(Ann.GbxAnnouncements, "OnClick", EventArgs.Empty)
+            Ui.Raise(Ann.GbxAnnouncements, "OnClick", EventArgs.Empty)
             Assert.Contains("<ul style=""padding-left: 16px;"">" & vbLf & "<li><p style=""background-color:SeaGreen; color:white"">Version 2 of the BQF questions is on the server.</p></li>" & vbCrLf & vbLf & "</ul>", Keeper.Page)
         Finally
             Main.Close()
@@ -96,7 +92,7 @@ Public Class PartsTests
                                         Org.Close()
                                         Stayed = Org.Visible
                                         Dim Cell = Org.LsvExOrg.Items.Cast(Of ListViewItem).Single(Function(I) I.SubItems("Orgcode").Text = "BQF").SubItems("Col2026").Bounds
-                                        Raise(Org.LsvExOrg, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, Cell.X + 5, Cell.Y + 5, 0))
+                                        Ui.Raise(Org.LsvExOrg, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, Cell.X + 5, Cell.Y + 5, 0))
                                     End Sub)
                     Return True
                 End Function)
@@ -146,7 +142,7 @@ Public Class PartsTests
     End Function
 
     <Fact>
-    Public Sub LockedDatabaseAsksForItsPasswordOncePerSession()
+    Public Sub LockedDatabaseAsksForItsPasswordOncePerSessionRefusesWrongAndCancelAndCanRemoveIt()
         StartTests.StartAs("BBT").Close()
         Dim File = LockedDb("james")
         Using Cn = Open(File, False, "wrong", "James")
@@ -157,12 +153,7 @@ Public Class PartsTests
             Assert.NotNull(Cn)
         End Using
         Assert.Empty(Ui.Dialogs)
-    End Sub
-
-    <Fact>
-    Public Sub PasswordDialogRefusesWrongAndCancelAndCanRemoveThePassword()
-        StartTests.StartAs("BBT").Close()
-        Dim File = LockedDb("james")
+        DbPasswordsOk.Clear()
         Assert.Null(Open(File, False, "jame", "jamess", ""))
         Assert.Equal(3, Ui.Dialogs.Where(Function(D) D.EndsWith("Invalid password.")).Count)
         Using Cn = Open(File, True, "JAMES")

@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>SQ Test with its verse picker, the question files and their download, the Commentary tile.</summary>
 Public Class QuestionsTests
 
@@ -20,7 +18,7 @@ Public Class QuestionsTests
 
     ''' <summary>Clicks the database label; Handle answers the download dialog.</summary>
     Private Shared Sub ClickLabel(Main As NamespaceMain.FrmMain, Handle As Func(Of Form, Boolean))
-        Ui.RunClosingDialogs(Sub() GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main.LabDatabase, {EventArgs.Empty}), Handle)
+        Ui.RunClosingDialogs(Sub() Ui.Raise(Main.LabDatabase, "OnClick", EventArgs.Empty), Handle)
     End Sub
 
     Private Shared Function Files(Ftp As FrmFtp) As String()
@@ -32,7 +30,7 @@ Public Class QuestionsTests
         Dim Main = StartTests.StartAs("BBT")
         Try
             Dim Options = Ui.ClickTile(Main, Rsc.EnumResource.SqTest)
-            Options.RangeControl1.gc = New StructRange With {.Type = EnumRangeType.Chapters, .Chapters = "1"}
+            Options.RangeControl1.gc = Ui.Chapters("1")
             ' Checked, then cleared: none picked; the panel stays.
             Ui.RunClosingDialogs(Sub() Options.ButXGo.PerformClick(), PickVerses({1, 2}, True))
             Assert.EndsWith(": No verses selected.", Ui.Dialogs.Single)
@@ -54,7 +52,7 @@ Public Class QuestionsTests
         Dim Main = StartTests.StartAs("BBT")
         Try
             Dim Options = Ui.ClickTile(Main, Rsc.EnumResource.SqTest)
-            Options.RangeControl1.gc = New StructRange With {.Type = EnumRangeType.Chapters, .Chapters = "1"}
+            Options.RangeControl1.gc = Ui.Chapters("1")
             ' James 1:7 has no study question in the sample database.
             Ui.RunClosingDialogs(Sub() Options.ButXGo.PerformClick(), PickVerses({6}))
             Assert.Contains(Ui.Dialogs, Function(D) D.EndsWith("No study questions found for the selected verses."))

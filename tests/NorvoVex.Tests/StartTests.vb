@@ -19,16 +19,12 @@ Public Class StartTests
         Return Main
     End Function
 
-    Friend Shared Function Tiles(Main As NamespaceMain.FrmMain) As DevComponents.DotNetBar.ItemPanel
-        Return CType(Main.Controls.Find("itemPanel1", True)(0), DevComponents.DotNetBar.ItemPanel)
-    End Function
-
     Private Shared Function TileTexts(Main As NamespaceMain.FrmMain) As List(Of String)
         Return Tiles(Main).Items.Cast(Of MetroTileItem).Select(Function(T) Rsc.ResourceDescrip(CType(T.Tag, Rsc.EnumResource))).ToList
     End Function
 
     <Fact>
-    Public Sub StartAsBbtShowsItsTilesUnvalidated()
+    Public Sub StartShowsTheOrganizationsTilesUnvalidated()
         Dim Main = StartAs("BBT")
         Try
             Assert.Equal(EnumOrgcodex.BBT, ModInfo.Orgcodex)
@@ -40,11 +36,7 @@ Public Class StartTests
         Finally
             Main.Close()
         End Try
-    End Sub
-
-    <Fact>
-    Public Sub StartAsBqfShowsJumpAndFlashcards()
-        Dim Main = StartAs("BQF")
+        Main = StartAs("BQF")
         Try
             Assert.Equal(EnumOrgcodex.BQF, ModInfo.Orgcodex)
             Dim Texts = TileTexts(Main)

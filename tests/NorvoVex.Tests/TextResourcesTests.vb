@@ -1,20 +1,6 @@
 ''' <summary>Fill in the Blank, Prompterizer and Keyword Test: tile, options panel, Go, print preview; the blank and keyword rules.</summary>
 Public Class TextResourcesTests
 
-    Private Shared Function Chapters(Text As String) As ModSt.StructRange
-        Return New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = Text}
-    End Function
-
-    ''' <summary>Clicks the tile, picks the configuration and chapters, sets the options as the user does, and clicks Go.</summary>
-    Private Shared Sub Go(Main As NamespaceMain.FrmMain, Resource As Rsc.EnumResource, Config As Integer, Range As String, Optional Setup As Action(Of NamespaceMain.CntOptions) = Nothing)
-        Dim Options = Ui.ClickTile(Main, Resource)
-        Ui.PickConfig(Options, Config)
-        Options.RangeControl1.gc = Chapters(Range)
-        If Setup IsNot Nothing Then Setup(Options)
-        Ui.RunClosingDialogs(Sub() Options.ButXGo.PerformClick())
-        Assert.NotEmpty(Ui.PreviewPages)
-    End Sub
-
     ''' <summary>How many pixel rows of a preview page hold ink.</summary>
     Private Shared Function InkRows(Page As Image) As Integer
         Using B As New Bitmap(Page)
@@ -26,10 +12,10 @@ Public Class TextResourcesTests
     Public Sub FitbBlanksTheChosenChapterAndLargeBlanksTakeMoreRoom()
         Dim Main = StartTests.StartAs("BBT")
         Try
-            Go(Main, Rsc.EnumResource.Fitb, 1, "2", Sub(O) O.ChkOptionsLargeBlanks.Checked = False)
-            Assert.Equal(ModSt.RangeRefxs(Chapters("2")), CType(Ui.RscField("FitbUnits"), List(Of Rsc.StructUnit)).Select(Function(U) U.RefxLow))
+            Ui.Go(Main, Rsc.EnumResource.Fitb, 1, Ui.Chapters("2"), Sub(O) O.ChkOptionsLargeBlanks.Checked = False)
+            Assert.Equal(ModSt.RangeRefxs(Ui.Chapters("2")), CType(Ui.RscField("FitbUnits"), List(Of Rsc.StructUnit)).Select(Function(U) U.RefxLow))
             Dim Pages = Ui.PreviewPages.Count
-            Go(Main, Rsc.EnumResource.Fitb, 1, "2", Sub(O) O.ChkOptionsLargeBlanks.Checked = True)
+            Ui.Go(Main, Rsc.EnumResource.Fitb, 1, Ui.Chapters("2"), Sub(O) O.ChkOptionsLargeBlanks.Checked = True)
             Assert.True(SettingsLocal(0, 2).Bool)
             Assert.True(Ui.PreviewPages.Count > Pages)
             ' The option is kept: the next panel opens with it checked.
@@ -43,11 +29,11 @@ Public Class TextResourcesTests
     Public Sub PrompterizerPromptsTheChosenVersesAndNewPageBreaksAtEachChapter()
         Dim Main = StartTests.StartAs("BBT")
         Try
-            Go(Main, Rsc.EnumResource.Prompterizer, 0, "1,2")
-            Assert.Equal(ModSt.RangeRefxs(Chapters("1,2")), CType(Ui.RscField("HoldRefxs"), Integer()))
+            Ui.Go(Main, Rsc.EnumResource.Prompterizer, 0, Ui.Chapters("1,2"))
+            Assert.Equal(ModSt.RangeRefxs(Ui.Chapters("1,2")), CType(Ui.RscField("HoldRefxs"), Integer()))
             Dim Ink = InkRows(Ui.PreviewPages(0))
             ' James 1 alone on the first page: it holds less.
-            Go(Main, Rsc.EnumResource.Prompterizer, 0, "1,2", Sub(O) O.ChkOptionsNewPage.Checked = True)
+            Ui.Go(Main, Rsc.EnumResource.Prompterizer, 0, Ui.Chapters("1,2"), Sub(O) O.ChkOptionsNewPage.Checked = True)
             Assert.True(InkRows(Ui.PreviewPages(0)) < Ink)
         Finally
             Main.Close()
@@ -58,10 +44,10 @@ Public Class TextResourcesTests
     Public Sub KeywordTestShufflesTheChosenVersesThenRepeatsThemAsTheKey()
         Dim Main = StartTests.StartAs("BBT")
         Try
-            Go(Main, Rsc.EnumResource.KeywordTest, 0, "2")
+            Ui.Go(Main, Rsc.EnumResource.KeywordTest, 0, Ui.Chapters("2"))
             Dim Refxs = CType(Ui.RscField("HoldRefxs"), Integer())
             Dim KeyStart = CInt(Ui.RscField("KeywordTestAnswerkeyStart"))
-            Assert.Equal(ModSt.RangeRefxs(Chapters("2")).OrderBy(Function(R) R), Refxs.Take(KeyStart).OrderBy(Function(R) R))
+            Assert.Equal(ModSt.RangeRefxs(Ui.Chapters("2")).OrderBy(Function(R) R), Refxs.Take(KeyStart).OrderBy(Function(R) R))
             Assert.Equal(Refxs.Take(KeyStart), Refxs.Skip(KeyStart))
             ' The test fits one page; the key starts on a page of its own.
             Assert.Equal(2, Ui.PreviewPages.Count)

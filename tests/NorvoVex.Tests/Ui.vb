@@ -41,23 +41,40 @@ Friend Module Ui
         End Using
     End Sub
 
+    ''' <summary>Calls Item's protected method Name (OnClick, OnLinkClicked, ...), as the user's action does.</summary>
+    Friend Sub Raise(Item As Object, Name As String, ParamArray Args() As Object)
+        Item.GetType.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Item, Args)
+    End Sub
+
     Friend Function Tiles(Main As NamespaceMain.FrmMain) As ItemPanel
         Return CType(Main.Controls.Find("itemPanel1", True)(0), ItemPanel)
     End Function
 
     ''' <summary>Clicks the tile of Resource and returns the options panel it opens (Nothing for none).</summary>
     Friend Function ClickTile(Main As NamespaceMain.FrmMain, Resource As Rsc.EnumResource) As NamespaceMain.CntOptions
-        Dim Tile = Tiles(Main).Items.Cast(Of MetroTileItem).First(Function(I) CType(I.Tag, Rsc.EnumResource) = Resource)
-        GetType(BaseItem).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tile, Nothing)
+        Raise(Tiles(Main).Items.Cast(Of MetroTileItem).First(Function(I) CType(I.Tag, Rsc.EnumResource) = Resource), "OnClick")
         Application.DoEvents()
         Return Main.Controls.OfType(Of NamespaceMain.CntOptions).FirstOrDefault
     End Function
 
-    ''' <summary>Checks the configuration item whose Tag is Config, as the user's click does.</summary>
-    Friend Sub PickConfig(Options As NamespaceMain.CntOptions, Config As Integer)
+    ''' <summary>The chapters Text (e.g. "1,2") as a range.</summary>
+    Friend Function Chapters(Text As String) As ModSt.StructRange
+        Return New ModSt.StructRange With {.Type = ModSt.EnumRangeType.Chapters, .Chapters = Text}
+    End Function
+
+    ''' <summary>
+    ''' Clicks the tile of Resource, checks the configuration item whose Tag is Config, sets Range and
+    ''' what Setup sets on the panel, and clicks Go; a print preview shows.
+    ''' </summary>
+    Friend Sub Go(Main As NamespaceMain.FrmMain, Resource As Rsc.EnumResource, Config As Integer, Range As ModSt.StructRange, Optional Setup As Action(Of NamespaceMain.CntOptions) = Nothing)
+        Dim Options = ClickTile(Main, Resource)
         For Each Item As ListViewItem In Options.LsvExConfig.Items
             Item.Checked = (CInt(Val(Item.Tag)) = Config)
         Next
+        Options.RangeControl1.gc = Range
+        If Setup IsNot Nothing Then Setup(Options)
+        RunClosingDialogs(Sub() Options.ButXGo.PerformClick())
+        Assert.NotEmpty(PreviewPages)
     End Sub
 
     ''' <summary>A private field of the Rsc module, as the last print left it.</summary>
