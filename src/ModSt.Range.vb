@@ -527,7 +527,7 @@ Partial Public Module ModSt
         Dim JumpEnd As Integer = If(Refx > 0 And Mode.JumpEndingFlag, TextData.Verses(Refx).JumpEnd, 0)
         ' Without a limit, once and twice used words (the legends' single and double underlines).
         Dim Limit As Integer = If(Mode.KeywordOccursHiliteLimit > 0, Mode.KeywordOccursHiliteLimit, 2)
-        Dim Result As New System.Text.StringBuilder(BaseFont & If(Mode.BaseColorx > 0, BaseColor, "") & Mode.InsertFormatting)
+        Dim Result As New System.Text.StringBuilder(BaseFont & BaseColor & Mode.InsertFormatting)
         Hlvl = 0
         For I As Integer = 1 To Parses.GetUpperBound(0)
             Dim Wpos As Integer = I + Mode.Offset
