@@ -122,22 +122,38 @@ Public Class PartsTests
         Return File
     End Function
 
-    ''' <summary>Opens File with ModSql.SQLiteConn, typing each of Tries into the password dialog and clicking OK; Remove ticks "Don't ask again".</summary>
+    ''' <summary>How many of the last Open's tries found the password dialog still open.</summary>
+    Private Shared Typed As Integer
+
+    ''' <summary>
+    ''' Opens File with ModSql.SQLiteConn as a user does: each of Tries is typed into the password
+    ''' dialog and sent with OK (with Enter when it ends in vbCr), one step at a time, each after the
+    ''' last one's "Invalid password." box is closed and only while the dialog is still open; then
+    ''' Cancel. Remove ticks "Don't ask again".
+    ''' </summary>
     Private Shared Function Open(File As String, Remove As Boolean, ParamArray Tries() As String) As SQLiteConnection
-        Dim Cn As SQLiteConnection = Nothing
-        Ui.RunClosingDialogs(Sub() Cn = ModSql.SQLiteConn(File),
-            Function(F)
-                Dim Pw = TryCast(F, FrmDbPassword)
-                If Pw Is Nothing Then Return False
-                Pw.BeginInvoke(Sub()
-                                   Pw.ChkRemove.Checked = Remove
-                                   For Each T In Tries
-                                       If Pw.DialogResult <> DialogResult.OK Then Pw.TxtPassword.Text = T : Pw.ButExOk.PerformClick()
-                                   Next
-                                   If Pw.DialogResult <> DialogResult.OK Then Pw.ButExCancel.PerformClick()
-                               End Sub)
-                Return True
-            End Function)
+        Dim Cn As SQLiteConnection = Nothing, Pw As FrmDbPassword = Nothing
+        Typed = 0
+        Using Steps As New Timer With {.Interval = 150}
+            AddHandler Steps.Tick, Sub()
+                                       Steps.Stop()
+                                       If Pw.IsDisposed OrElse Not Pw.Visible Then Return
+                                       If Typed = Tries.Length Then Pw.ButExCancel.PerformClick() : Return
+                                       Dim T = Tries(Typed)
+                                       Typed += 1
+                                       Pw.ChkRemove.Checked = Remove
+                                       Pw.TxtPassword.Text = T.TrimEnd(CChar(vbCr))
+                                       If T.EndsWith(vbCr) Then Ui.Raise(Pw.TxtPassword, "OnKeyDown", New KeyEventArgs(Keys.Enter)) Else Pw.ButExOk.PerformClick()
+                                       Steps.Start()
+                                   End Sub
+            Ui.RunClosingDialogs(Sub() Cn = ModSql.SQLiteConn(File),
+                Function(F)
+                    If TypeOf F IsNot FrmDbPassword Then Return False
+                    Pw = CType(F, FrmDbPassword)
+                    Steps.Start()
+                    Return True
+                End Function)
+        End Using
         Return Cn
     End Function
 
@@ -145,16 +161,18 @@ Public Class PartsTests
     Public Sub LockedDatabaseAsksForItsPasswordOncePerSessionRefusesWrongAndCancelAndCanRemoveIt()
         StartTests.StartAs("BBT").Close()
         Dim File = LockedDb("james")
-        Using Cn = Open(File, False, "wrong", "James")
+        Using Cn = Open(File, False, "wrong", "James" & vbCr)
             Assert.NotNull(Cn)
         End Using
+        Assert.Equal(2, Typed)
         Assert.Equal({ProgTitle() & ": Invalid password."}, Ui.Dialogs)
         Using Cn = Open(File, False)
             Assert.NotNull(Cn)
         End Using
         Assert.Empty(Ui.Dialogs)
         DbPasswordsOk.Clear()
-        Assert.Null(Open(File, False, "jame", "jamess", ""))
+        Assert.Null(Open(File, False, "jame" & vbCr, "jamess", ""))
+        Assert.Equal(3, Typed)
         Assert.Equal(3, Ui.Dialogs.Where(Function(D) D.EndsWith("Invalid password.")).Count)
         Using Cn = Open(File, True, "JAMES")
             Assert.NotNull(Cn)
