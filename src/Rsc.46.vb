@@ -64,33 +64,20 @@ Partial Module Rsc
 
     Private Sub SqTest_PrintPage(ByVal e As PrintPageEventArgs)
         Const FontSize As Single = 11
-        Dim Heading As String = If(IStart >= SqTestAnswerKeyStart, "Answer Key", InResourceParams.Subtitle)
-        PrintHeader(e, ResourceDescrip(EnumResource.SqTest), Heading, "", PageCount, e.MarginBounds.Width, 0, True, False, False)
         Dim LineIndent As Integer = 30
-        For i As Integer = IStart To SqTestSqs.Count * 2 - 1
-            UpdateProgress(True, i, IMax, "")
-            ' In the answer key, a new page starts where the questions end.
-            If i = SqTestAnswerKeyStart AndAlso i > IStart Then
-                IStart = i
-                e.HasMorePages = True
-                Exit For
-            End If
-            Dim Nbr As Integer = If(i < SqTestAnswerKeyStart, i, i - SqTestAnswerKeyStart)
-            Dim Sq As ModSt.StructSq = SqTestSqs(Nbr)
-            Dim Text As String = RtzFontx(EnumSettingsFonts.Text, FontSize, 0, 0, 0) & (Nbr + 1).ToString & ". " & "├Li" & LineIndent.ToString & "┤"
-            If i < SqTestAnswerKeyStart Then
-                Text &= "├\b1┤" & RefxFormat(Sq.Refx, 0, EnumRefStyle.Mini) & "├\b0┤ " & Sq.Question & vbLf & "├Li" & LineIndent.ToString & "┤" & StringCreate("_", 60) & "├Halfline┤"
-            Else
-                Text &= SqFormat(Sq.Answer, Nothing, EnumSqBullet.None, LineIndent, LineIndent, LineIndent, 0, EnumSettingsFonts.Text, FontSize, False, False, True, True)
-            End If
-            If Not PrintRtzIfFits(e, Text) Then
-                IStart = i
-                e.HasMorePages = True
-                Exit For
-            End If
-        Next
-        If e.HasMorePages = False Then IStart = IMax + 1
-        PrintFooter(e, ModListViewExReport.EnumReportsFooter.Permitted, "", EnumSettingsFonts.Standard, e.MarginBounds.Width, e.MarginBounds.Height, True, False)
+        ' In the answer key, a new page starts where the questions end.
+        Dim OnKey As Boolean = IStart >= SqTestAnswerKeyStart
+        PrintItemsPage(e, ResourceDescrip(EnumResource.SqTest),
+                       Function(i)
+                           UpdateProgress(True, i, IMax, "")
+                           Dim Nbr As Integer = If(i < SqTestAnswerKeyStart, i, i - SqTestAnswerKeyStart)
+                           Dim Sq As ModSt.StructSq = SqTestSqs(Nbr)
+                           Dim Text As String = RtzFontx(EnumSettingsFonts.Text, FontSize, 0, 0, 0) & (Nbr + 1).ToString & ". " & "├Li" & LineIndent.ToString & "┤"
+                           If i < SqTestAnswerKeyStart Then
+                               Return Text & "├\b1┤" & RefxFormat(Sq.Refx, 0, EnumRefStyle.Mini) & "├\b0┤ " & Sq.Question & vbLf & "├Li" & LineIndent.ToString & "┤" & StringCreate("_", 60) & "├Halfline┤"
+                           End If
+                           Return Text & SqFormat(Sq.Answer, Nothing, EnumSqBullet.None, LineIndent, LineIndent, LineIndent, 0, EnumSettingsFonts.Text, FontSize, False, False, True, True)
+                       End Function, If(OnKey, "Answer Key", InResourceParams.Subtitle), If(OnKey, IMax, SqTestAnswerKeyStart - 1))
     End Sub
 
     Private Sub Sq_Init(ByVal TempConfig As EnumSqConfig)
@@ -145,10 +132,15 @@ Partial Module Rsc
         PrintItemsPage(e, ResourceDescrip(EnumResource.SectionList), Function(i) RtzFontx(EnumSettingsFonts.Text, 11, 0, 0, 0) & TextData.Sections(i).RefRange & vbTab & TextData.Sections(i).Heading)
     End Sub
 
-    ''' <summary>A page of one Rtz text per item from IStart on under the header Title; what does not fit goes on the next page.</summary>
-    Private Sub PrintItemsPage(e As PrintPageEventArgs, Title As String, ItemText As Func(Of Integer, String))
-        PrintHeader(e, Title, InResourceParams.Subtitle, "", PageCount, e.MarginBounds.Width, 0, True, False, False)
-        For i As Integer = IStart To IMax
+    ''' <summary>
+    ''' A page of one Rtz text per item from IStart to Last (IMax when -1) under the header Title and
+    ''' Subtitle (the resource's when Nothing); what does not fit, and what comes after Last, goes on
+    ''' the next page.
+    ''' </summary>
+    Private Sub PrintItemsPage(e As PrintPageEventArgs, Title As String, ItemText As Func(Of Integer, String), Optional Subtitle As String = Nothing, Optional Last As Integer = -1)
+        If Last < 0 Then Last = IMax
+        PrintHeader(e, Title, If(Subtitle, InResourceParams.Subtitle), "", PageCount, e.MarginBounds.Width, 0, True, False, False)
+        For i As Integer = IStart To Last
             Dim Text As String = ItemText(i)
             If Not PrintRtzIfFits(e, Text) Then
                 IStart = i
@@ -156,7 +148,10 @@ Partial Module Rsc
                 Exit For
             End If
         Next
-        If e.HasMorePages = False Then IStart = IMax + 1
+        If e.HasMorePages = False Then
+            IStart = Last + 1
+            e.HasMorePages = Last < IMax
+        End If
         PrintFooter(e, ModListViewExReport.EnumReportsFooter.Permitted, "", EnumSettingsFonts.Standard, e.MarginBounds.Width, e.MarginBounds.Height, True, False)
     End Sub
 #End Region
