@@ -98,7 +98,8 @@ Public Class TextResourcesTests
 
     <Fact>
     Public Sub BlanksWrapAsWordsAndLargeBlanksTakeMoreLines()
-        Dim Text = String.Concat(Enumerable.Repeat("├RtzBlank0~*a┤ ", 12))
+        ' The text sets its own font, as the program's resources do, so no earlier print's font is measured.
+        Dim Text = RtzFontx(EnumSettingsFonts.Standard, 11) & String.Concat(Enumerable.Repeat("├RtzBlank0~*a┤ ", 12))
         Using B As New Bitmap(10, 10), G = Graphics.FromImage(B)
             Dim Small = ModRtz.RtzParse(G, False, Text, 300).Length
             Assert.True(Small > 1)
