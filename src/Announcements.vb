@@ -64,6 +64,7 @@ Public Class Announcements
 
             For Each NodeSub As XmlNode In Node.ChildNodes
                 Dim Text As String = String.Empty
+                Dim Color As String = String.Empty
                 Dim ProgIdFound As Boolean = False
                 Dim OrgcodeFound As Boolean = False
                 For Each NodeSubSub As XmlNode In NodeSub.ChildNodes
@@ -73,13 +74,16 @@ Public Class Announcements
                         Case "Orgcodes"
                             If Orgcode = "" Or NodeSubSub.InnerText.Contains("~" + Orgcode + "~") Then OrgcodeFound = True
                         Case "BackColor"
-                            ColorS.Add(NodeSubSub.InnerText)
+                            Color = NodeSubSub.InnerText
                         Case "Text"
                             Text += NodeSubSub.InnerText
                         Case Else
                     End Select
                 Next
-                If ProgIdFound And OrgcodeFound Then TextS.Add(Text) Else ColorS.RemoveAt(ColorS.Count - 1)
+                If ProgIdFound And OrgcodeFound Then
+                    TextS.Add(Text)
+                    ColorS.Add(Color)
+                End If
             Next
             If TextS.Count > 0 Then
                 For Ptr = 0 To TextS.Count - 1
