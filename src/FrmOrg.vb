@@ -32,6 +32,7 @@ Friend Class FrmOrg
 
         Dim Ico As Icon = Icon.ExtractAssociatedIcon(Assembly.GetExecutingAssembly().Location)
         PicProg.Image = Ico.ToBitmap
+        Ico.Dispose()
         LabProg.Text = ProgInfo.Id.ToString
         Height = 600
         LsvExOrg.Height = Height - LsvExOrg.Top - 7
@@ -79,6 +80,7 @@ Friend Class FrmOrg
         LsvExOrg.SmallImageList = Il
 
         Dim SeasonCntX As Integer = 6
+        If SeasonAndSubOrgs.Count = 0 Then Exit Sub
         Dim WordsX() As String = SeasonAndSubOrgs(0).Split("~")
         Dim SeasonAndSubX As String = WordsX(0)
         Dim SeasonAndSubXs As New List(Of String)
