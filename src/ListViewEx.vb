@@ -301,6 +301,7 @@ Partial Public Class ListViewEx
                                     ListViewExItemBackcolor(Item, Color.White, TestColor)
                                 Else
                                     If Item.Checked Then Item.Checked = False
+                                    InColor = Color.White
                                     If ColorX >= 0 Then
                                         If Item.SubItems.Item("Backcolor").Text <> "" Then
                                             InColor = Color.FromArgb(Item.SubItems.Item("Backcolor").Text)
@@ -325,6 +326,7 @@ Partial Public Class ListViewEx
                                     ListViewExItemBackcolor(Item, Color.White, TestColor)
                                 Else
                                     Item.Checked = False
+                                    InColor = Color.White
                                     If ColorX >= 0 Then
                                         If Item.SubItems.Item("Backcolor").Text <> "" Then
                                             InColor = Color.FromArgb(Item.SubItems.Item("Backcolor").Text)
@@ -355,6 +357,8 @@ Partial Public Class ListViewEx
                                     LsvCheckboxClear(Me, 0)
                                 Else
                                     Items.Item(0).Checked = False
+                                    InColor = Color.White
+                                    If Items(0).SubItems.IndexOfKey("Backcolor") >= 0 AndAlso Items(0).SubItems.Item("Backcolor").Text <> "" Then InColor = Color.FromArgb(Items(0).SubItems.Item("Backcolor").Text)
                                     ListViewExItemBackcolor(Items(0), TestColor, InColor)
                                 End If
                             End If
