@@ -49,6 +49,10 @@ Partial Module Rsc
     ' is absent.
     fiGraphic.Delete()
     BitmapRounded.Save(fiGraphic.FullName, System.Drawing.Imaging.ImageFormat.Tiff)
+    gr.Dispose()
+    BitmapRounded.Dispose()
+    g.Dispose()
+    BitmapBase.Dispose()
   End Sub
 
 #End Region
@@ -161,6 +165,7 @@ Partial Module Rsc
                 Dim x1 As Integer = PrintMarginLeft + LayoutOffsetX + Verbiage.Tabxs(0)
                 Dim y1 As Integer = PrintMarginTop + LayoutOffsetY + Verbiage.YstartVert
                 e.Graphics.DrawLine(PenDivider, x1, y1, x1 + DocSize.Width, y1 + 2)
+                PenDivider.Dispose()
               Else
                 Dim tmpVerbiages As New List(Of StructVerbiage)
                 tmpVerbiages.Add(Verbiage)
@@ -450,6 +455,7 @@ Partial Module Rsc
 ' Shrink loop: each pass rebuilds the font from the current size, measures one row and derives the
 ' rows per page. The font drops by 0.5 until the chart fits within PageLimit pages.
 Recalc:
+    If AuxPageChartParams.Font IsNot Nothing Then AuxPageChartParams.Font.Dispose()
     AuxPageChartParams.Font = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, CType(AuxPageChartParams.Verbiage.FontSize, Single))
     AuxPageChartParams.RowHeight = MeasureTextHeight(gMeasuring, "X", AuxPageChartParams.Font)
     AuxPageChartParams.RowHeight *= AuxPageChartParams.RowHeightFactor
@@ -489,6 +495,8 @@ Recalc:
 
 ExitRecalc:
     AuxPageChartParams.RowMax = RowMax
+    gMeasuring.Dispose()
+    PdocMeasuring.Dispose()
   End Sub
 
   Private Sub AuxPageChart_Init_Chapters()
