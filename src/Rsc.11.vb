@@ -203,6 +203,7 @@ Partial Module Rsc
 							ClusterHeading.Y = Y
 							ClusterHeading.FontBody = AuxPageChartParams.Font
 							ClusterHeading.HeightFactor = AuxPageChartParams.RowHeightFactor
+							Dim CheckMarkFont As Font = Nothing
 							Dim XCell As Single = X
 							For iCol As Integer = 0 To AuxPageChartParams.ColNames.Count - 1
 								Dim CellHeading As ModRtz.StructCell = ModRtz.CellInit
@@ -213,7 +214,8 @@ Partial Module Rsc
 								' blank, except "#CheckMark#", which draws a glyph in font
 								' slot (0, 15) one point larger.
 								If AuxPageChartParams.ColNames(iCol) = "#CheckMark#" Then
-									CellHeading.Font = New Font(ModSettings.SettingsFonts(0, 15).Font.Name, AuxPageChartParams.Font.Size + 1)
+									If CheckMarkFont Is Nothing Then CheckMarkFont = New Font(ModSettings.SettingsFonts(0, 15).Font.Name, AuxPageChartParams.Font.Size + 1)
+									CellHeading.Font = CheckMarkFont
 									CellHeading.Body.Text = "ü"
 								ElseIf AuxPageChartParams.ColNames(iCol).StartsWith("#") Then
 									CellHeading.Body.Text = " "
@@ -224,6 +226,7 @@ Partial Module Rsc
 								XCell += CellHeading.Width
 							Next
 							ModRtz.ClusterDraw(g, ClusterHeading)
+							If CheckMarkFont IsNot Nothing Then CheckMarkFont.Dispose()
 							Y += ClusterHeading.TotalHeightBody
 
 							For iRow As Integer = 0 To AuxPageChartParams.RowMax - 1
@@ -348,6 +351,7 @@ Partial Module Rsc
 								Dim StructVerbiageColl As New List(Of Rsc.StructVerbiage)
 								StructVerbiageColl.Add(VerbiageStruct)
 								Dim FontTest As New Font("BlackChanchery", 12)
+								FontTest.Dispose()
 								Dim InstructionPrint As List(Of String) = VerbiagesPrint(e.Graphics, Scale, StructVerbiageColl, LayoutOffsetX, DocSize.Width, 0)
 								PrintLines(e.Graphics, InstructionPrint.ToArray)
 							End If
