@@ -204,13 +204,15 @@ Partial Module Rsc
         Dim QuestionIndent As Integer = e.MarginBounds.Width / 2
         Dim OptionIndent As Integer = 6
         Dim OptionLineCount As Integer = 1
-        Dim BulletX As Integer = ModCommon.MeasureTextWidth(e.Graphics, "}", New Font("Wingdings 3", 12))
+        Dim BulletFont As New Font("Wingdings 3", 12)
+        Dim BulletX As Integer = ModCommon.MeasureTextWidth(e.Graphics, "}", BulletFont)
+        BulletFont.Dispose()
         Dim TempLineType() As String = Nothing
         Dim TempLineID() As Integer = Nothing
         Dim TempLineMax As Integer
         Dim TestQx As Integer
 
-        Do
+        Do While TestQx < BubbleTestTqs.Length
 
             Dim TestQ As String = String.Empty
             Dim TempTQCount As Integer = 0
@@ -261,7 +263,7 @@ Partial Module Rsc
                 TempLineMax = TempLineMax + 1
             Next I
 
-        Loop Until TestQx >= BubbleTestTqs.Length
+        Loop
 
         Dim LineDescripHeight As Integer = ModRtz.PrintFont.GetHeight(e.Graphics)
         ' This is the number of 10 pt lines left below the header after the answer block and a
@@ -509,7 +511,7 @@ Partial Module Rsc
                             ' begins inside its range.
                             For VerseNext As Integer = I + 1 To Commentary.GetUpperBound(0)
                                 If Commentary(VerseNext).Hot And Commentary(VerseNext).RefxLow < Commentary(I).RefxHigh Then
-                                    VerseRefxHigh = Commentary(I + 1).RefxHigh - 1
+                                    VerseRefxHigh = Commentary(VerseNext).RefxLow - 1
                                     Exit For
                                 End If
                             Next VerseNext
