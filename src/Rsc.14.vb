@@ -261,6 +261,9 @@ Partial Module Rsc
       Next
 
       UpdateProgress(True, 0, 0, "")
+      Gr.Dispose()
+      PrtDoc.Dispose()
+      FontRefList.Dispose()
       Dim ConcordanceList As New List(Of StructConcordance)
       ConcordanceList = Result
       Return ConcordanceList
@@ -548,6 +551,8 @@ Partial Module Rsc
 
             Next j
             IStart = IStartNext
+            FontRef.Dispose()
+            FontVerse.Dispose()
          End If
 
 
