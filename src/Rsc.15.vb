@@ -41,8 +41,10 @@ Partial Module Rsc
         'it either can be written or exhausts all intercepts and is then assigned to next word. 
 
         If Blanks Is Nothing = True Then
-            ' With no Blanks there is nothing to place, and the grid and point list keep their
-            ' last contents.
+            ' With no Blanks there is nothing to place, so the grid and point list are cleared.
+            CrosswordsPt = Nothing
+            CrosswordsPtMax = 0
+            ReDim CrosswordsGrid(GridXMax, GridYMax)
             Return
         End If
 
@@ -110,10 +112,10 @@ Partial Module Rsc
 
                 End If
 
-                ' With UniqueAnswers off, an answer may be placed more than once. IndexOf finds
-                ' any substring, so an answer occurring inside an earlier placed answer also
-                ' counts as used.
-                If InResourceParams.UniqueAnswers = False Or GridUsedWords.IndexOf(Blanks(i2).Qa(0).Answer) = -1 Then
+                ' With UniqueAnswers off, an answer may be placed more than once. The answer is
+                ' matched together with its "~" separators, so only an identical earlier placed
+                ' answer counts as used.
+                If InResourceParams.UniqueAnswers = False Or GridUsedWords.IndexOf("~" & Blanks(i2).Qa(0).Answer & "~") = -1 Then
 
                     ' Check marks letter positions already tried, so RandomGetUsed returns each
                     ' index once, giving a random order over all letters.
@@ -409,6 +411,9 @@ Partial Module Rsc
         BackColor = Color.WhiteSmoke
         f = New Font(SettingsFonts(0, CInt(EnumSettingsFonts.ScriptureReference)).Font.Name, 9, FontStyle.Bold)
         fNumber = New Font(SettingsFonts(0, CInt(EnumSettingsFonts.ScriptureReference)).Font.Name, 5)
+        Dim CellBrush As New SolidBrush(BackColor)
+        Dim CellPen As New Pen(Color.Black, 0.5)
+        Dim TextBrush As New SolidBrush(Color.Black)
 
         TextHold = "├\ul1┤├\b1┤ACROSS├\b0┤├\ul0┤"
         TextVertical = "├\ul1┤├\b1┤DOWN├\b0┤├\ul0┤"
@@ -436,14 +441,14 @@ Partial Module Rsc
 
                     End If
 
-                    e.Graphics.FillRectangle(New SolidBrush(BackColor), PX, Y, 20, 20)
-                    e.Graphics.DrawRectangle(New Pen(Color.Black, 0.5), PX, Y, 20, 20)
+                    e.Graphics.FillRectangle(CellBrush, PX, Y, 20, 20)
+                    e.Graphics.DrawRectangle(CellPen, PX, Y, 20, 20)
 
                     If CrosswordsGrid(X, iY).Start = True Then
                         ' Numbers go to start cells in row-major order. A cell starting both an
                         ' across and a down word gets one number shared by both lists.
                         n = n + 1
-                        e.Graphics.DrawString(n.ToString, fNumber, New SolidBrush(Color.Black), PX, Y)
+                        e.Graphics.DrawString(n.ToString, fNumber, TextBrush, PX, Y)
 
                         For i As Integer = 1 To 4
 
@@ -475,7 +480,7 @@ Partial Module Rsc
                     Dim YAdd As Integer = CInt((5 * 2) - (YIndent / 2)) 'Use 10 to better center letter
 
                     If Odd = True Then
-                        e.Graphics.DrawString(CrosswordsGrid(X, iY).Letter, f, New SolidBrush(Color.Black), PX + XAdd, Y + YAdd)
+                        e.Graphics.DrawString(CrosswordsGrid(X, iY).Letter, f, TextBrush, PX + XAdd, Y + YAdd)
 
                     End If
 
@@ -490,6 +495,12 @@ Partial Module Rsc
         Y += 5 '20180102 BUG FIX
 
         CluesPrint(e, 9, 25, Y, TextHold, TextVertical)
+
+        CellBrush.Dispose()
+        CellPen.Dispose()
+        TextBrush.Dispose()
+        f.Dispose()
+        fNumber.Dispose()
 
         'Increment counter (Always before reaching last end of page!)
 
@@ -723,6 +734,9 @@ Partial Module Rsc
 
         'Create an array that contains all entries that will be printed 
 
+        TempGraphics.Dispose()
+        TempDocPrint.Dispose()
+
         Dim iLayoutCol As Integer
         Dim iLayoutRow As Integer ' Tracks the last "row" entry (1 line of data) to be entered into the array
         Dim iLayoutColRow As Integer
@@ -762,6 +776,10 @@ Partial Module Rsc
             End If
 
         Next
+
+        If TempHold Is Nothing Then
+            ReDim TempHold(ResourceRowMax - 1)
+        End If
 
         ReDim HoldEntrys(TempHold.Length - 1)
 
