@@ -429,7 +429,7 @@ Partial Module Rsc
                   End If
                   ' On image paper the next call always starts at the following unit.
                   IStart = UnitIndex + 1
-                  e.HasMorePages = True
+                  e.HasMorePages = IStart <= IMax
                   Exit For
                End If
 
@@ -691,7 +691,7 @@ Partial Module Rsc
                               Dim StringRef As String = Fields(0) & ":" & Verse.ToString
                               Dim Refx As Integer = ModSt.RefRefx(StringRef)
                               If Refx = 0 Then
-                                 Stop
+                                 Continue For
                               End If
                               ' A verse listed in column N is added N times. For example, "16" in
                               ' column 2 of chapter 3 adds "3:16" twice, so it gets more cards.
