@@ -145,6 +145,7 @@ Partial Module Rsc
                                 If HoldEntrys(EntryIx).Locations(0).Refx > 0 Then
                                     Flashcards_PrintPage_Front(e.Graphics, CInt(XPrintFront), YPrint, CInt(WidthHeading), CInt(HeightEntry), 0, FlashcardsLogo.ResizeFactor, EntryIx, HoldEntrys(EntryIx).Locations(0).Refx, CardNbr, HoldEntrys(EntryIx), FrontVerbiage, FrontVerbiageFont, PdfItem)
                                 End If
+                                If FrontVerbiageFont IsNot Nothing Then FrontVerbiageFont.Dispose()
                             End If
 
                         Else
@@ -162,7 +163,10 @@ Partial Module Rsc
 
                                 'Print - Manipulation 1
                                 'Now vertical justification is attempted... - this could probably be improved on
-                                Dim Height1 As Single = MeasureTextHeight(e.Graphics, "X", New Font(SettingsFonts(0, 0).Font.Name, FontSize))
+                                Dim Height1 As Single
+                                Using Font1 As New Font(SettingsFonts(0, 0).Font.Name, FontSize)
+                                    Height1 = MeasureTextHeight(e.Graphics, "X", Font1)
+                                End Using
                                 Dim HeightFull As Single = Height1 * Verses.Length
                                 ' GapY is the space left in the card after the lines. Half of it,
                                 ' less 10, moves the first line down. For example, HeightHeading
@@ -197,6 +201,7 @@ Partial Module Rsc
                                         Dim ImgFont = New Font(SettingsFonts(0, 6).Font.Name, 25, FontStyle.Bold)
                                         Dim Height As Single = ModCommon.MeasureTextHeight(e.Graphics, "X", ImgFont)
                                         ModListViewExReport.ReportsCell(e.Graphics, HoldEntrys(EntryIx).Text, XPrint, YImg, WidthHeading, Height, ImgFont, HorizontalAlignment.Center, False, True, False, Color.White, Color.Black, 0)
+                                        ImgFont.Dispose()
 
                                     Case Else
                                         ModRtz.RtzLinesX(VersesC, XPrint)
@@ -349,7 +354,9 @@ Partial Module Rsc
             ' The verbiage font drops 0.5 point each time until all wrapped lines fit in
             ' HeightYInv, which is 75. The loop has no lower limit.
             Do
-                HeightV = ModCommon.MeasureHeight("X", New Font(VerbiageFont.Name, FontSizeV, VerbiageFont.Style))
+                Using FontV As New Font(VerbiageFont.Name, FontSizeV, VerbiageFont.Style)
+                    HeightV = ModCommon.MeasureHeight("X", FontV)
+                End Using
                 Dim VerbiageFull As String = ModRtz.RtzFontx(EnumSettingsFonts.Standard, FontSizeV, If(VerbiageFont.Bold, -1, 0), If(VerbiageFont.Italic, -1, 0), 0) & Verbiage
                 VerbiageLines = ModRtz.RtzParse(g, True, VerbiageFull, WidthText, 0, 0, False, False)
                 If (VerbiageLines.Length * HeightV) <= HeightYInv Then Exit Do
@@ -372,8 +379,9 @@ Partial Module Rsc
                 ColorIn5 = EnumSettingsColors.GrayFlashcardsHeading
                 ColorIn5 = EnumSettingsColors.Black
                 Dim Rect5 As Rectangle = New Rectangle(X, Y + 5, 0, 0)
-                Dim Img5 As Bitmap = New Bitmap("C:\Users\Belvabex\Documents\GARVIRIO Projects\Graphics\Logos\" & FlashcardsLogo.Texts(0))
-                ModSt.ImageDraw(g, Img5, EnumAlign.Left, ResizeFactor, 0, 0, False, SettingsColors(0, ColorIn5).Color, Rect5)
+                Using Img5 As Bitmap = New Bitmap(ModSt.LogoGetFile(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\GARVIRIO Projects\Graphics\Logos", ModInfo.Orgcodex, EnumDivision.None, False, False, FlashcardsLogo.Texts(0), True))
+                    ModSt.ImageDraw(g, Img5, EnumAlign.Left, ResizeFactor, 0, 0, False, SettingsColors(0, ColorIn5).Color, Rect5)
+                End Using
                 ' The logo rectangle's width pushes the heading description right, at 329, so the
                 ' text starts after the logo.
                 Height5 = Rect5.Width
