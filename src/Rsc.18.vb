@@ -24,7 +24,7 @@ Partial Module Rsc
                         Case EnumRangeFilter.Club300
                             If Club300First_Refx = 0 Then Club300First_Refx = Refx
                         Case EnumRangeFilter.ConsecStart
-                            If MemoryFirst_Refx = 0 Then Club300First_Refx = Refx
+                            If Club300First_Refx = 0 Then Club300First_Refx = Refx
                     End Select
                 Next
         End Select
@@ -416,7 +416,7 @@ Partial Module Rsc
                         If HoldReferences <> "" Then HoldReferences &= vbCrLf & "├RtzYOffset" & (ModRtz.PrintFont.GetHeight(g) / 2).ToString & "┤"
                         If Not TwoVerseConnector Then
                             If TextData.Verses(Refx)._Memory > 0 _
-                                    Then HoldReferences &= RangeFilterImageRtzFromRefx(ModInfo.Orgcodex, Refx, False, InResourceParams.Fontsize, False) & ModRtz.RtzFontx(EnumSettingsFonts.Standard, HoldFont)
+                                    Then HoldReferences &= RangeFilterImageRtzFromRefx(ModInfo.Orgcodex, Refx, False, HoldFont, False) & ModRtz.RtzFontx(EnumSettingsFonts.Standard, HoldFont)
                             HoldReferences &= "├\b1┤" & TextData.Verses(Refx).Ref & "├\b0┤ – "
                         End If
 
