@@ -136,6 +136,8 @@ Partial Module Rsc
 				PrintLines(e.Graphics, {Halfline})
 			Next
 		Next
+		RefFont.Dispose()
+		RefFont2.Dispose()
 		FlashcardsPrinted += 12
 		' IMax is compared with PageCount here, so for flashcards it must hold the last page
 		' number rather than the last entry index.
@@ -206,7 +208,9 @@ Partial Module Rsc
 			Case EnumOrgcodex.FBVS, EnumOrgcodex.FM, EnumOrgcodex.AACS
 				VersesBox = True
 		End Select
-		LineHeight = CInt(MeasureTextHeight(e.Graphics, "X", New Font(SettingsFonts(0, 0).Font.Name, FontsizeText)))
+		Using LineHeightFont As New Font(SettingsFonts(0, 0).Font.Name, FontsizeText)
+			LineHeight = CInt(MeasureTextHeight(e.Graphics, "X", LineHeightFont))
+		End Using
 		HeaderHeight = PrintHeaderAlternatingHeight()
 		RecordsStart = IStart
 		' Each layout column starts again at RecordsStart, so all columns on the sheet carry
@@ -223,8 +227,8 @@ Partial Module Rsc
 				Dim ColBreak As Integer = CInt(LayoutOffsetX + (PrintDimensions.Width / 2))
 				Dim OrgcodexRec As Integer = 0
 				Dim ColX As Integer = LayoutOffsetX
-				Dim IEnd As Integer = IMax
-				For I As Integer = IStart To IEnd
+				Dim IEnd As Integer = IMax + 1
+				For I As Integer = IStart To IMax
 					UpdateProgress(True, I, IMax)
 					Dim HighLight As Boolean = False
 					Dim DataHilite As New ModSt.StructHiliteMode
@@ -283,25 +287,25 @@ Partial Module Rsc
 					Dim ColumnEntry As String = String.Empty
 					Select Case ModInfo.Orgcodex
 						Case EnumOrgcodex.FM
-							ColumnEntry = "├X" & (LayoutOffsetX + ColX + Tabx).ToString & "┤" _
+							ColumnEntry = "├X" & (ColX + Tabx).ToString & "┤" _
 										& RtzColorx(EnumSettingsColors.TextVerse, HighLight) _
 										& RtzFontx(EnumSettingsFonts.Text, Fontsize, 0, 0, 0) _
 										& RefxFormat(HoldEntrys(I).Locations(0).Refx, HoldEntrys(I).Locations(0).RefxTo, EnumRefStyle.Mini)
 						Case Else
 							If MemoryVersesFound = True Then
-								DotsLine = "├X" & (LayoutOffsetX + ColX + Tabx).ToString & "┤" _
+								DotsLine = "├X" & (ColX + Tabx).ToString & "┤" _
 											& RangeFilterImageRtzFromRefx(ModInfo.Orgcodex, HoldEntrys(I).Locations(0).Refx, False, CInt(Fontsize), False)
 							End If
-							ColumnEntry = "├X" & (LayoutOffsetX + ColX + Tabx2).ToString & "┤" _
+							ColumnEntry = "├X" & (ColX + Tabx2).ToString & "┤" _
 										& RtzColorx(EnumSettingsColors.TextVerse, HighLight) _
 										& RtzFontx(EnumSettingsFonts.Text, Fontsize, -1, 0, 0) _
 										& TextData.Verses(HoldEntrys(I).Locations(0).Refx).Ref
 					End Select
-					RtzLinesX(BodyRtzLines, LayoutOffsetX + ColX + Tabx3)
+					RtzLinesX(BodyRtzLines, ColX + Tabx3)
 					BodyRtzLines(0) = TitleLine _
 								& DotsLine _
 								& ColumnEntry _
-								& "├RtzDots" & (LayoutOffsetX + ColX + Tabx3 - 2).ToString & "┤" _
+								& "├RtzDots" & (ColX + Tabx3 - 2).ToString & "┤" _
 								& BodyRtzLines(0)
 					PrintLines(e.Graphics, BodyRtzLines)
 					' DotsCharLen adds a fixed gap below each entry.
@@ -389,6 +393,7 @@ Partial Module Rsc
 			Dim PrefixCharsPixels As Integer = CInt(MeasureWidth(PrefixCharsString, TitleFirstEntryfont))
 			Dim SuffixCharsPixels As Integer = CInt(MeasureWidth(SuffixCharsString, TitleFirstEntryfont))
 			Dim DashPixels As Integer = CInt(MeasureWidth(DashString, TitleFirstEntryfont))
+			TitleFirstEntryfont.Dispose()
 			If FillerPageFlag = False Then
 				Dim IChap As Integer = LayoutOffsetX
 				Dim IVnum As Integer = IChap + PrefixCharsPixels
@@ -496,7 +501,7 @@ Partial Module Rsc
 						Dim RtzLinesVerses() As String = RtzParse(e.Graphics, True, BodyDesign, LayoutOffsetX + LayoutMarginBounds.Width)
 						Dim LINEHEIGHT As Integer = CInt(PrintFont.GetHeight(e.Graphics))
 						Dim PageAdd As Integer = (RtzLinesHead.Length + RtzLinesVerses.Length) * LINEHEIGHT
-						If PageAdd + PrintY > (PrintDimensions.Height - PrintFooterHeight) Then
+						If PageAdd + PrintY > (PrintDimensions.Height - PrintFooterHeight) AndAlso OrgcodexRec > 0 Then
 							' A group that does not fit restarts the next page from ILastOrg,
 							' the entry after the last printed group. In chronological order
 							' this keeps all keywords that share a verse together.
