@@ -666,7 +666,7 @@ Partial Friend Module Rsc
                 Dim foundBW As Boolean
                 Dim foundColor As Boolean
                 For Each TempPackageConfig In PackageConfigs
-                    Select Case CurrentConfig
+                    Select Case TempPackageConfig
                         Case EnumStudyTextConfig.VxVEcleshamMC,
                             EnumStudyTextConfig.ParBW, EnumStudyTextConfig.ParBuie,
                             EnumStudyTextConfig.ParEcleshamMC, EnumStudyTextConfig.ParWms,
