@@ -107,7 +107,7 @@ Partial Module Rsc
                 PrintHeader(e, ResourceDescrip(EnumResource.KeywordTest), TextData.Chapters(TextData.Verses(HoldRefxs(IStart)).ChapterKey).Full, InstructionLine, PageCount, e.MarginBounds.Width, 0, True, TestFlag, False)
 
             Else
-                PrintHeader(e, ResourceDescrip(EnumResource.KeywordTest), RangeFilterSelectDescrip(ModInfo.Orgcodex, InResourceParams.Range.FilterSelect), "", PageCount, e.MarginBounds.Width, 0, True, False, IStart > IMax)
+                PrintHeader(e, ResourceDescrip(EnumResource.KeywordTest), RangeFilterSelectDescrip(ModInfo.Orgcodex, InResourceParams.Range.FilterSelect), "", PageCount, e.MarginBounds.Width, 0, True, TestFlag, IStart > IMax)
             End If
         End If
 
@@ -245,7 +245,7 @@ Partial Module Rsc
         Dim PageSize As New Size(LayoutMarginBounds.Width, CInt(LayoutMarginBounds.Height + TopOfPageY))
         Dim Blockx As Integer
         Dim Breakdownx As Integer
-        Dim BreakdownDescrip As String
+        Dim BreakdownDescrip As String = ""
         Dim Heading As String
         Dim Facet As Object
         Dim HeaderHeight As Integer
@@ -259,10 +259,12 @@ Partial Module Rsc
         ' Past the last verse, the Georg program prints a header-only filler page.
         If IStart > IMax And ProgInfo.Id = EnumProgId.Georg Then FillerPageFlag = True
 
-        Blockx = BlockxFromRefx(HoldMemorys(IStart).RefxLow)
-        Breakdownx = BreakdownxFromBlockx(Blockx)
+        If IStart <= IMax Then
+            Blockx = BlockxFromRefx(HoldMemorys(IStart).RefxLow)
+            Breakdownx = BreakdownxFromBlockx(Blockx)
 
-        BreakdownDescrip = BracketsDelete("()", TextData.Breakdowns(Breakdownx).Description, "", 0, -1, False).Trim
+            BreakdownDescrip = BracketsDelete("()", TextData.Breakdowns(Breakdownx).Description, "", 0, -1, False).Trim
+        End If
         Heading = ResourceDescrip(EnumResource.MemoryVerseSheets)
         Facet = BreakdownDescrip
 
@@ -361,8 +363,10 @@ Partial Module Rsc
                         Dim ColumnLines(1) As List(Of String)
                         Dim ColumnMemorys(1) As List(Of Integer)
 
-                        HeightPromptLine = MeasureTextHeight(e.Graphics, "X", New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FontSizePrompt))
-                        HeightVerseLine = MeasureTextHeight(e.Graphics, "X", New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FontSizeVerse))
+                        Using PromptMeasureFont As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FontSizePrompt), VerseMeasureFont As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FontSizeVerse)
+                            HeightPromptLine = MeasureTextHeight(e.Graphics, "X", PromptMeasureFont)
+                            HeightVerseLine = MeasureTextHeight(e.Graphics, "X", VerseMeasureFont)
+                        End Using
                         HeightAvailable = PageSize.Height - HeaderHeight
                         ColumnNbr = 0
                         ColumnY = 0
@@ -373,7 +377,7 @@ Partial Module Rsc
                             ColumnLines(k) = New List(Of String)
                         Next
 
-                        For MemoryNbr As Integer = IStart To IMaxBlock
+                        For MemoryNbr As Integer = IStart To Math.Min(IMaxBlock, IMax)
                             UpdateProgress(True, MemoryNbr, IMax, "")
                             Dim PromptText As String = RtzFontx(EnumSettingsFonts.Standard, FontSizePrompt, -1, 0, 0) & MemoryVersePromptFormat(HoldMemorys(MemoryNbr))
                             PromptText = PromptText.Trim
@@ -396,7 +400,7 @@ Partial Module Rsc
                                 Next
                             End If
 
-                            PrintFont = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FontSizeVerse, FontStyle.Regular)
+                            RtzFontx(EnumSettingsFonts.Standard, FontSizeVerse)
                             VerseLines = RtzParse(e.Graphics, True, VerseText, WidthVerse, 0, 0, False, False)
                             VerseHeight = VerseLines.Length * HeightVerseLine
                             ItemHeight = PromptHeight + VerseHeight
