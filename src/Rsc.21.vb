@@ -94,11 +94,12 @@ Partial Module Rsc
                                     Officiallists_Init_Add({ModSt.EnumListid.Keywords}, 0, ModCommon.EnumSortOrder.Alpha, True, False, True, 0, HoldEntrys)
 
                                 Case EnumOrgcodex.MACSA
-                                    ' With fewer than two text breakdowns, Stop halts execution
-                                    ' here before the Verse1 and Verse2 lists are added.
-                                    If ModSt.TextData.Breakdowns.Length < 2 Then Stop
-                                    Officiallists_Init_Add({ModSt.EnumListid.Verse1}, 0, ModCommon.EnumSortOrder.Alpha, True, False, True, 0, HoldEntrys)
-                                    Officiallists_Init_Add({ModSt.EnumListid.Verse2}, 0, ModCommon.EnumSortOrder.Alpha, True, True, True, 0, HoldEntrys)
+                                    ' With fewer than two text breakdowns, the Verse1 and Verse2
+                                    ' lists are not added.
+                                    If ModSt.TextData.Breakdowns.Length >= 2 Then
+                                        Officiallists_Init_Add({ModSt.EnumListid.Verse1}, 0, ModCommon.EnumSortOrder.Alpha, True, False, True, 0, HoldEntrys)
+                                        Officiallists_Init_Add({ModSt.EnumListid.Verse2}, 0, ModCommon.EnumSortOrder.Alpha, True, True, True, 0, HoldEntrys)
+                                    End If
                                     Officiallists_Init_Add({ModSt.EnumListid.Verse}, 0, ModCommon.EnumSortOrder.Alpha, True, True, True, 0, HoldEntrys)
                                     Officiallists_Init_Add({ModSt.EnumListid.Keywords}, 0, ModCommon.EnumSortOrder.Alpha, True, True, True, 0, HoldEntrys)
 
@@ -240,10 +241,12 @@ Partial Module Rsc
 
         End Select
 
-        ' Every org case in each paper-size branch above makes at least one Officiallists_Init_Add
-        ' call, so HoldEntrys has been filled for those sizes before its Length is read.
-        OfficialListsMax = HoldEntrys.Length
-        IMax = HoldEntrys.Length
+        ' When the calls above add nothing, HoldEntrys stays Nothing and IMax and OfficialListsMax
+        ' stay 0.
+        If HoldEntrys IsNot Nothing Then
+            OfficialListsMax = HoldEntrys.Length
+            IMax = HoldEntrys.Length
+        End If
 
     End Sub
 
