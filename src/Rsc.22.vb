@@ -39,8 +39,10 @@ Partial Module Rsc
     If Not Entrys Is Nothing Then EntryList.AddRange(Entrys)
 
     ModCommon.UpdateMessage(True, 13)
+    Dim CallerSortOrder As ModCommon.EnumSortOrder = SortOrder
     For Each StepListid In Listids
       i += 1
+      SortOrder = CallerSortOrder
       ModCommon.UpdateProgress(ShowFlag, i, Listids.Length, SubTitle & " " & ModSt.ListidDescrip(StepListid))
 
       ' Margins must be adjusted and calculated before the page size below reads PrintMarginLeft
@@ -325,7 +327,7 @@ Partial Module Rsc
         Case EnumListid.NumbersAll, EnumListid.Numbers, EnumListid.Ordinals, EnumListid.Cardinals, EnumListid.Comparatives, EnumListid.Superlatives
 
           ' SortOrder is the ByVal parameter itself, so this override also carries into the
-          ' headings below and into every later list id in Listids, not just this one.
+          ' headings below for this list id; it is reset to the caller's order for the next one.
           If StepListid = EnumListid.Superlatives Then
             SortOrder = EnumSortOrder.Value
           Else
@@ -525,6 +527,8 @@ Partial Module Rsc
 
       End If
 
+      g.Dispose()
+      MeasureDoc.Dispose()
     Next
 
     ' When nothing was collected, Entrys is left as it came in.
