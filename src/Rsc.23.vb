@@ -5,7 +5,7 @@ Partial Module Rsc
       Dim newpage As Boolean
       Dim InEntrys As New List(Of ModSt.StructEntry)
 
-      For Each memory As ModSt.StructTextData.StructMemory In ModSt.TextData.Memorys
+      For Each memory As ModSt.StructTextData.StructMemory In Memorys
          Dim jumpbeg As Int32
          Select Case ModCommon.ModInfo.Orgcodex
             Case ModCommon.EnumOrgcodex.CMA
