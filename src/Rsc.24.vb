@@ -425,12 +425,18 @@ Partial Module Rsc
       ' NbrWidth -1 is only a marker and never survives this line: the block above turns -1 into
       ' the "99" sample, so every list flagged with -1 gets a measured number width at
       ' FontsizeRef.
-      If FontsizeString <> "" Then NbrWidth = ModCommon.MeasureTextWidth(g, FontsizeString, New Font(SettingsFonts(0, 0).Font.Name, FontsizeRef))
+      If FontsizeString <> "" Then
+         Using MeasureFont As New Font(SettingsFonts(0, 0).Font.Name, FontsizeRef)
+            NbrWidth = ModCommon.MeasureTextWidth(g, FontsizeString, MeasureFont)
+         End Using
+      End If
       If ExtraRefMax > 0 And NbrText <> "" Then
          ' RefWidth -1 is replaced here whenever ExtraRefMax > 0 and NbrText is set, as in Lists
          ' Keywords and Verse. It survives to the 60/40 split below only when ExtraRefMax is 0 or
          ' NbrText was cleared, as in the Numbers lists.
-         RefWidth = ModCommon.MeasureTextWidth(g, NbrText, New Font(SettingsFonts(0, 0).Font.Name, FontsizeRef))
+         Using MeasureFont As New Font(SettingsFonts(0, 0).Font.Name, FontsizeRef)
+            RefWidth = ModCommon.MeasureTextWidth(g, NbrText, MeasureFont)
+         End Using
          ' One sample width is reserved for each extra reference. Example: ExtraRefMax 3 reserves
          ' three times the NbrText width.
          RefWidth *= ExtraRefMax      'the original RefWidth per each ExtraRef
