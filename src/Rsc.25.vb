@@ -57,7 +57,9 @@ Partial Module Rsc
             Do
                 ' Each pass drops the size by 0.5 point, and the loop only ends once the text plus
                 ' one trailing space fits EntryWidth.
-                TextWidth = ModCommon.MeasureTextWidth(g, TextToMeasure & " ", New Font(ModSettings.SettingsFonts(EnumSettingsFonts.Standard, 0).Font.Name, FontsizeX))
+                Using MeasureFont As New Font(ModSettings.SettingsFonts(EnumSettingsFonts.Standard, 0).Font.Name, FontsizeX)
+                    TextWidth = ModCommon.MeasureTextWidth(g, TextToMeasure & " ", MeasureFont)
+                End Using
                 If TextWidth <= EntryWidth Then Exit Do
                 FontsizeX = FontsizeX - 0.5
             Loop
@@ -684,7 +686,7 @@ Partial Module Rsc
                 Next
 
                 'Page range
-                Dim PageHead As String = ModSt.ChapterxFormat(TextData.Verses(RefxHigh).ChapterKey, TextData.Verses(RefxHigh2).ChapterKey, EnumRefStyle.Mini)
+                Dim PageHead As String = ModSt.ChapterxFormat(TextData.Verses(RapidFireParts(PageRefxLow).RefxLow).ChapterKey, TextData.Verses(RefxHigh2).ChapterKey, EnumRefStyle.Mini)
 
                 Dim BookTitleCond As String = String.Empty
                 Select Case ModCommon.ModInfo.Orgcodex
@@ -703,6 +705,7 @@ Partial Module Rsc
 
 
         'Add final page if needbe
+        If Not e.HasMorePages Then IStart = IMax + 1
         If (ModCommon.ProgInfo.Id = EnumProgId.Pririlor) And (IStart > IMax) And (InResourceParams.MakePageCountEvenFlag) And IsOdd(PageCount) And ((Not PackageFlag) Or (PackageCount = PackageResources.Count - 1)) Then e.HasMorePages = True
 
         SampleCheck(e, PageCount, 1)
