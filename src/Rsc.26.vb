@@ -63,19 +63,29 @@ Partial Module Rsc
 
         ColReferenceX = Xstart
         ' The reference column is as wide as "XX" at 1.75 times the reference font size.
-        ColReferenceWidth = ModCommon.MeasureWidth("XX", New System.Drawing.Font(SettingsFonts(0, Fontx).Font.Name, Fontsize2 * 1.75))
+        Using F As New System.Drawing.Font(SettingsFonts(0, Fontx).Font.Name, Fontsize2 * 1.75)
+            ColReferenceWidth = ModCommon.MeasureWidth("XX", F)
+        End Using
         ColOriginWidth = DocSize.Width - ColReferenceWidth - 3
         ColQuestionX = Xstart + ColReferenceWidth + 5 * Scale
         ' The question column ends at 65% of the document width. The number and answer columns
         ' fill the rest.
         ColQuestionWidth = DocSize.Width * QuestionWidthFactor - ColQuestionX
         ColNumberX = Xstart + ColQuestionX + ColQuestionWidth + 15 * Scale
-        ColNumberWidth = ModCommon.MeasureWidth("X", New System.Drawing.Font(SettingsFonts(0, Fontx).Font.Name, Fontsize3))
+        Using F As New System.Drawing.Font(SettingsFonts(0, Fontx).Font.Name, Fontsize3)
+            ColNumberWidth = ModCommon.MeasureWidth("X", F)
+        End Using
         ColAnswerX = ColNumberX + ColNumberWidth
         ColAnswerWidth = DocSize.Width - ColAnswerX
 
-        Dim Fhq As Single = MeasureTextHeight(g, "X", New System.Drawing.Font(SettingsFonts(0, Fontx).Font.Name, Fontsize1))
-        Dim FhA As Single = MeasureTextHeight(g, "X", New System.Drawing.Font(SettingsFonts(0, Fontx).Font.Name, Fontsize3))
+        Dim Fhq As Single
+        Using F As New System.Drawing.Font(SettingsFonts(0, Fontx).Font.Name, Fontsize1)
+            Fhq = MeasureTextHeight(g, "X", F)
+        End Using
+        Dim FhA As Single
+        Using F As New System.Drawing.Font(SettingsFonts(0, Fontx).Font.Name, Fontsize3)
+            FhA = MeasureTextHeight(g, "X", F)
+        End Using
 
         Dim Hx As StructHiliteMode = Nothing
         Hx.Mode = EnumHiliteMode.None
@@ -298,6 +308,7 @@ Partial Module Rsc
                 Do While Rdr.Read()
 
                     UpdateProgress(True, RecordNbr, RecordCount1, "")
+                    RecordNbr += 1
 
                     Dim E As StructRuleBookElement = Nothing
 
@@ -388,6 +399,7 @@ Partial Module Rsc
                                                 10 * Factor)
         FontDescriptors(EnumRuleBookElement.Bullet) = New System.Drawing.Font(SettingsFonts(0, EnumSettingsFonts.Arial).Font.Name,
                                                 10 * Factor)
+        FontDescriptors(EnumRuleBookElement.Comment) = FontDescriptors(EnumRuleBookElement.Rule)
 
         Dim WidthSpace As Single = MeasureWidth(" ", FontDescriptors(EnumRuleBookElement.SubHeading))
 
@@ -458,7 +470,7 @@ Partial Module Rsc
                 Dim IStart1 As Integer = IStart
                 Dim I As Integer = IStart
 
-                Do Until I = IMax
+                Do Until I > IMax
 
                     UpdateProgress(True, I, IMax, "")
 
@@ -602,9 +614,9 @@ Continue1:
                                     ' rather than printed alone at the bottom.
                                     BlankZpre = BlanksBefore(RuleBookElements(I).Type) +
                                          HeightBlank(RuleBookElements(I).Type) + BlanksAfter(RuleBookElements(I).Type)
-                                    Dim I1 As Integer = I
-                                    Do While I1 < IMax
-                                        BlankZpre = BlankZpre + BlanksBefore(RuleBookElements(I).Type) + HeightBlank(RuleBookElements(I1).Type)
+                                    Dim I1 As Integer = I + 1
+                                    Do While I1 <= IMax
+                                        BlankZpre = BlankZpre + BlanksBefore(RuleBookElements(I1).Type) + HeightBlank(RuleBookElements(I1).Type)
                                         If RuleBookElements(I1).Type = EnumRuleBookElement.Rule Then Exit Do
                                         BlankZpre = BlankZpre + BlanksAfter(RuleBookElements(I1).Type)
                                         I1 = I1 + 1
@@ -624,6 +636,7 @@ Continue1:
                         If LineCount + BlankZpre > MarginBoundx.Height -
                             PrintFooterHeight - PrintFooterGap Then
                             Lines(I2) = Hq & Lines(I2)
+                            RuleBookElements(I).CarryoverLines(IColumn).Clear()
                             For I3 As Integer = I2 To Lines.Length - 1
 
                                 RuleBookElements(I).CarryoverLines(IColumn).Add(Lines(I3))
@@ -653,12 +666,14 @@ Continue1:
                                                                         ModInfo.Orgcodex, EnumDivision.None, True, False,
                                                                        "Title.jpg", True))
                                 PrintImage(e.Graphics, LogoX, LogoY, LogoWidth, LogoHeight, Bm, True)
+                                Bm.Dispose()
                                 Dim Ax As Single = PrintMarginLeft + OffsetX1 + PrintGutterLeft + LogoWidth / 2
                                 Dim Ty As Single = PrintMarginTop + LogoY + LogoHeight + 5
                                 Dim Lx As Single = 600
                                 Dim P As New Pen(Color.Black, 2)
                                 P.DashStyle = Drawing2D.DashStyle.Solid
                                 e.Graphics.DrawLine(P, Ax, Ty, Ax, Ty + Lx)
+                                P.Dispose()
 
                                 NewPageSectionTitle = True
                                 PrintY = 75
@@ -705,7 +720,7 @@ NextLoop:
 
         Else
 
-            If IStart < IMax Then e.HasMorePages = True
+            If IStart <= IMax Then e.HasMorePages = True
 
         End If
 
