@@ -88,6 +88,7 @@ Partial Module Rsc
                 Dim HoldAnswer As New List(Of String)
                 Dim HoldHeight As New List(Of Single)
                 Dim HoldColX As New List(Of Integer)
+                Dim AnswerFont As Font = Nothing
 
                 ' These arrays have two slots indexed by LayoutCol, so LayoutColMax must be at
                 ' most 2.
@@ -166,7 +167,9 @@ Partial Module Rsc
                     'Answer.
                     Dim Answer As String = ModCommon.BracketsDelete("[]", StudyQuestionsSqs(i).Answer, "", 0, -1, False)
                     Answer = Answer.Trim
-                    PrintFont = New Font(SettingsFonts(EnumSettingsFonts.Text, 0).Font.Name, FontSizeAnswer, FontStyle.Bold)
+                    If AnswerFont IsNot Nothing Then AnswerFont.Dispose()
+                    AnswerFont = New Font(SettingsFonts(EnumSettingsFonts.Text, 0).Font.Name, FontSizeAnswer, FontStyle.Bold)
+                    PrintFont = AnswerFont
 
                     Dim AnswerRtz() As String = RtzParse(e.Graphics, True, Answer, QuestMaxWidthAnswer, 0, 0, False, False)
                     Dim AnswerHeight As Single = AnswerRtz.Length * AnswerLineHeight
@@ -322,7 +325,7 @@ Partial Module Rsc
 
                         ' The question that triggered the commit is not held yet, so IStart = i
                         ' makes it the first question of the next page.
-                        If Force Or ColMax > LayoutMarginSize.Height * 0.75 Then
+                        If Force Or i = IMax Or ColMax > LayoutMarginSize.Height * 0.75 Then
                             e.HasMorePages = ICommitted < IMax
                             IStart = i
                             Exit For
