@@ -202,7 +202,10 @@ Partial Module Rsc
 
         ' The width is measured on "99" in the bold chapter font so that two-digit chapter numbers
         ' fit in the first indent. ForceBreakdownMode overrides this with a fixed 50.
-        Dim chapterNbrWidth As Single = ModCommon.MeasureWidth("99", New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeChapter, FontStyle.Bold))
+        Dim chapterNbrWidth As Single
+        Using measureFont As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeChapter, FontStyle.Bold)
+            chapterNbrWidth = ModCommon.MeasureWidth("99", measureFont)
+        End Using
         If ModSt.ForceBreakdownMode Then chapterNbrWidth = 50
 
         ' StudyTextIndent must already be dimensioned with index 12 or higher. Index 0 is never
