@@ -457,7 +457,7 @@ Partial Module Rsc
 
                     ' Any of these conditions opens a new line. The last one wraps when the
                     ' running width plus this word would pass the text width.
-                    If TypeVXV Or Bookx > 0 Or Chapterx > 0 Or SectionsRefxStart > 0 Or ParagraphIndented Or ParagraphNotIndented Or PoetryLine Or Centered Or BlankLine Or MeasureTo + MeasureTextWidth > StudyTextTextWidth Then
+                    If TypeVXV Or Bookx > 0 Or Chapterx > 0 Or SectionsRefxStart > 0 Or LinesSectionHeading.Count > 0 Or ParagraphIndented Or ParagraphNotIndented Or PoetryLine Or Centered Or BlankLine Or MeasureTo + MeasureTextWidth > StudyTextTextWidth Then
                         MeasureTo = 0
                         Dim VerseNbrStartsLine As Boolean = Wpos = 1 And Not Blockquote
                         Dim Indentx As EnumStudyTextIndentx = EnumStudyTextIndentx.None
@@ -483,7 +483,7 @@ Partial Module Rsc
                             ' per opened line, so this covers the chapter's first two lines.
                             Case ChapterLine = 1, ChapterLine = 2
                                 If StructVerse.Key > ModSt.TextData.Chapters(StructVerse.ChapterKey).RefxLow + 1 Then
-                                    System.Diagnostics.Debugger.Break()
+                                    If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
                                     If Wpos = 1 Then
                                         IndentxVerseNbrStart = EnumStudyTextIndentx.Chapter
                                     Else
@@ -587,6 +587,8 @@ Partial Module Rsc
                             .IndentxVerseNbrStart = IndentxVerseNbrStart
                             .IndentxTextStart = IndentxTextStart
                             .Words = New List(Of StructStudyTextWord)
+                            .MessageBeforeLines = New List(Of String)
+                            .MessageAfterLines = New List(Of String)
                         End With
                         ChapterLine += 1
                         WposIncrement += 1
@@ -608,8 +610,6 @@ Partial Module Rsc
                     ' so Chapterx is set, provided the first chapter key is non-zero. LineLast is
                     ' then at least 0 here.
                     With StudyTextLines(LineLast)
-                        .MessageBeforeLines = New List(Of String)
-                        .MessageAfterLines = New List(Of String)
                         .RefxHigh = StructVerse.Key
 
                         ModCommon.StringAddDelim(.Text, " ")
@@ -657,8 +657,8 @@ Partial Module Rsc
                         ' overriding the indent chosen when the line was opened.
                         If Box Then .IndentxTextStart = EnumStudyTextIndentx.Box
 
-                        ' Case 1 is tested first. In a one-word verse, where the upper bound is
-                        ' also 1, only the before-message attaches.
+                        ' The first word takes the before-message and the last word the
+                        ' after-message. In a one-word verse, both attach to that word.
                         Select Case Wpos
                             Case 1
                                 If MessagesBefore IsNot Nothing Then
@@ -671,6 +671,8 @@ Partial Module Rsc
                                         .MessageBeforeLines.AddRange(MessageBeforeLines)
                                     End If
                                 End If
+                        End Select
+                        Select Case Wpos
                             Case Breaks.GetUpperBound(0)
                                 If MessagesAfter IsNot Nothing Then
                                     Dim MessageIndex As Integer = Array.FindIndex(MessagesAfter, Function(MessageAfter As StructStudyTextMessage) MessageAfter.Refx = StructVerse.Key)
@@ -719,6 +721,13 @@ Partial Module Rsc
         Next
         UpdateProgress(True, 0, 0, "")
         IMax = StudyTextLines.GetUpperBound(0)
+        FontText.Dispose()
+        FontBold.Dispose()
+        FontItalic.Dispose()
+        FontBoldItalic.Dispose()
+        FontFootnote.Dispose()
+        RTGraphic.Dispose()
+        PrintPage.Dispose()
 #End Region
     End Sub
 
