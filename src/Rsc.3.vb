@@ -58,9 +58,10 @@ Partial Module Rsc
         End Select
 
         Dim PaperSizeVirtual As Printing.PaperSize = PdocPaperSize(LayoutVirtualPapersize)
+        If PackagePrintingResourceThis = EnumResource.Flashcards OrElse PackagePrintingResourceThis = EnumResource.FlashcardsBorder Then Landscape = True
         VirtualPdoc = New Printing.PrintDocument()
-        ' Landscape is read here, before the Select below. The flashcard cases set it afterwards,
-        ' so their value reaches VirtualPdoc only when the next resource is initialised.
+        ' Landscape is set above for the resource being initialised, before VirtualPdoc reads it.
+        ' The flashcard cases below set the same value again.
         VirtualPdoc.DefaultPageSettings.Landscape = Landscape
         VirtualPdoc.DefaultPageSettings.PaperSize = PaperSizeVirtual
 
@@ -201,8 +202,8 @@ Partial Module Rsc
                 Flashcards_Init()
 
             Case EnumResource.FlashcardsBorder
-                ' Here the Init runs before Landscape and Fontsize are set, so it sees the values
-                ' left from earlier. The Flashcards case sets Fontsize before its own Init.
+                ' Here the Init runs before Fontsize is set, so it sees the value left from
+                ' earlier. The Flashcards case sets Fontsize before its own Init.
                 FlashcardsBorder_Init(CurrentConfig)
                 Landscape = True
                 InResourceParams.Fontsize = 11
