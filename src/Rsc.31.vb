@@ -115,8 +115,10 @@ Partial Module Rsc
 
         ' ChapterLines and VrsePrtr hold the pixel height of one section line and one text line,
         ' not counts.
-        ChapterLines = MeasureTextHeight(e.Graphics, "X", New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontSection.Size))  ' This gives us how many px a section line takes
-        VrsePrtr = MeasureTextHeight(e.Graphics, "X", New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeText))  ' This gives us how many px a regular line of text takes
+        Using FontSectionMeasure As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontSection.Size), FontTextMeasure As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeText)
+            ChapterLines = MeasureTextHeight(e.Graphics, "X", FontSectionMeasure)  ' This gives us how many px a section line takes
+            VrsePrtr = MeasureTextHeight(e.Graphics, "X", FontTextMeasure)  ' This gives us how many px a regular line of text takes
+        End Using
         ' Define a local font for filled lines 
         FontFillLine = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeText)
         AverageCharWidth = MeasureTextWidth(e.Graphics, " ", FontFillLine)
@@ -206,7 +208,13 @@ Partial Module Rsc
 
         ' A book must not start on an even page. The sheet is ended here with nothing drawn, and
         ' IStart is unchanged, so the same first line is tried again on the next page.
-        If InResourceParams.LayoutBookDividers And IsEven(ResourcePageCount) Then
+        ' A layout-in page with no recorded lines and no insert was left blank by the earlier
+        ' pass, so it is ended here with nothing drawn as well.
+        If StudyTextLayoutModeIn AndAlso IStart = -1 AndAlso StudyTextInserting = False Then
+            e.HasMorePages = True
+            Exit Sub
+        End If
+        If InResourceParams.LayoutBookDividers And IsEven(ResourcePageCount) AndAlso IStart >= 0 Then
             Dim ChptX As Integer = ModSt.TextData.Verses(StudyTextLines(IStart).RefxLow).ChapterKey
             Dim BookX As Integer = ModSt.TextData.Chapters(ChptX).BookKey
             If StudyTextLines(IStart).RefxLow = ModSt.TextData.Books(BookX).RefxLow Then
@@ -546,6 +554,7 @@ Partial Module Rsc
                                     Dim Prefix2 As String = BracketsDelete(Substitute, Suffix, Prefix, CutStart, CutLenX, False)
                                     Dim NewText As String = Struct2.Prefix & Struct2.Text & Prefix2.Trim
                                     Dim WordWidth = ModCommon.MeasureTextWidth(e.Graphics, NewText, FontI)
+                                    If FontI IsNot FontFillLine Then FontI.Dispose()
                                     PrintLine.Add(NewText & ": " & WordWidth.ToString)
                                     ' Note letters taken out of the suffix print in the footnote
                                     ' size, so they are measured with FontStandard.
@@ -589,6 +598,7 @@ Partial Module Rsc
                                         'Print in box
                                         Dim FontB = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeText, FontStyle.Bold)
                                         Dim BoxWidth = MeasureWidth(StudyTextLines(IX).Text, FontB)
+                                        FontB.Dispose()
                                         TextStartIndentx = (StudyTextTextWidth) / 2 - (BoxWidth) / 2  ' We need to center it
                                     Else
                                         ' A verse that starts the line uses the verse-number
@@ -867,6 +877,7 @@ Partial Module Rsc
                                             VerseLoop = SuffixWordnoteKeying.IndexOf("╗", ParseCharAt + 1)
                                             If VerseLoop = -1 Then
                                                 MessageBox.Show("Endnote error: " & ModSt.TextData.Verses(ParameterLimit.Refx).Ref)
+                                                Exit While
                                             End If
                                             WordnoteLetter = SuffixWordnoteKeying.Substring(ParseCharAt, VerseLoop - ParseCharAt + 1)
                                             NoteKey += 1
@@ -929,7 +940,7 @@ Partial Module Rsc
                                     Dim Wordx As Integer = WordWordx(ParameterLimit.Text.ToUpper)
                                     If Wordx > 0 Then
                                         ' This tells us if this word was a keyword or not.  We do not FITB the non-keyword commonwords
-                                        Dim IsKeyword As Boolean = ModSt.TextData.Wordxs(Wordx).Keyword > 0 And ModSt.TextData.Wordxs(Wordx).Keyword < KeywordOccursLimitForStudyTextHiliting
+                                        Dim IsKeyword As Boolean = ModSt.TextData.Wordxs(Wordx).Keyword > 0 And ModSt.TextData.Wordxs(Wordx).Keyword <= KeywordOccursLimitForStudyTextHiliting
                                         ' Single characters and common words that are not keywords
                                         ' keep their normal look.
                                         If ParameterLimit.Text.Length > 1 And (IsCommonWord(ParameterLimit.Text.ToUpper) = False Or IsKeyword) Then
