@@ -248,7 +248,7 @@ Partial Module Rsc
          ' WordsPrinted counts every source note, kept or merged. Wposs from merged notes are
          ' appended, so the kept note hilites all of their positions.
          Notes(K).WordsPrinted += 1
-         Notes(K).Wposs.AddRange(Notes(I).Wposs)
+         If Notes(K).Wposs IsNot Notes(I).Wposs Then Notes(K).Wposs.AddRange(Notes(I).Wposs)
       Next I
       NotesMax = K
       ReDim Preserve Notes(NotesMax)
