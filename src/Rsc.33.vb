@@ -228,13 +228,26 @@ Partial Module Rsc
         Dim HRng = 9.5F
 
         ' ---Headers---
-        Dim HeaderFontHt As Single = ModCommon.MeasureHeight("X", New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, H1))
-        Dim RtzHtRng As Single = ModCommon.MeasureHeight("X", New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, HRng))
+        Dim HeaderFontHt As Single
+        Using MeasureFont As New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, H1)
+            HeaderFontHt = ModCommon.MeasureHeight("X", MeasureFont)
+        End Using
+        Dim RtzHtRng As Single
+        Using MeasureFont As New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, HRng)
+            RtzHtRng = ModCommon.MeasureHeight("X", MeasureFont)
+        End Using
 
-        Dim RtzHtHilite As Single = ModCommon.MeasureHeight("X", New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, HRef))
+        Dim RtzHtHilite As Single
+        Using MeasureFont As New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, HRef)
+            RtzHtHilite = ModCommon.MeasureHeight("X", MeasureFont)
+        End Using
 
-        Dim RtzHt As Single = ModCommon.MeasureHeight("X", New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, PtSz))
-        Dim SpacerWidth As Single = -1 * ModCommon.MeasureTextWidth(e.Graphics, " ", New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, PtSz))
+        Dim RtzHt As Single
+        Dim SpacerWidth As Single
+        Using MeasureFont As New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, PtSz)
+            RtzHt = ModCommon.MeasureHeight("X", MeasureFont)
+            SpacerWidth = -1 * ModCommon.MeasureTextWidth(e.Graphics, " ", MeasureFont)
+        End Using
 
 
         'Footer height
