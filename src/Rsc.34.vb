@@ -261,6 +261,7 @@ Partial Module Rsc
 
         Ystartx(0) = ModRtz.PrintMarginTop
         VerticalPages(0) = ""
+        VerticalPages(1) = ""
         Select Case FenvavoColorCodedPagesConfig
             Case EnumFenvavoColorCodedPagesConfig.CrossVerses
                 Ystartx(1) = ModRtz.PrintMarginTop + 140
@@ -334,6 +335,7 @@ Partial Module Rsc
         Dim BackShim As Integer = 2
         Dim SideShim As Integer = 2
         Xstartx = ModRtz.PrintMarginLeft - 35
+        Dim BackBrush As New SolidBrush(ModSettings.SettingsColors(EnumSettingsTypes.Divisions, DivisionBackcolorx).Color)
         For lVertical As Integer = 0 To VerticalPages.Length - 1
             For lc As Integer = 0 To VerticalPages(lVertical).Length - 1
                 Dim Letterx As String = VerticalPages(lVertical).Substring(lc, 1)
@@ -342,8 +344,8 @@ Partial Module Rsc
                 If Letterx <> "_" Then
                     ' The patch starts BackShim left of the letter and extends SideShim above and
                     ' below it. This gives the letter a margin inside the coloured block.
-                    e.Graphics.FillRectangle(New SolidBrush(ModSettings.SettingsColors(EnumSettingsTypes.Divisions, DivisionBackcolorx).Color), CType(Xstartx - BackShim, Single), CType(Ystartx(lVertical) - SideShim, Single), CType(WidthX, Single), CType(HeightX + SideShim * 2, Single))
-                    e.Graphics.DrawString(Letterx, FontVertical, New SolidBrush(Color.Black), CType(Xstartx, Single), CType(Ystartx(lVertical), Single), StringFormat.GenericTypographic)
+                    e.Graphics.FillRectangle(BackBrush, CType(Xstartx - BackShim, Single), CType(Ystartx(lVertical) - SideShim, Single), CType(WidthX, Single), CType(HeightX + SideShim * 2, Single))
+                    e.Graphics.DrawString(Letterx, FontVertical, Brushes.Black, CType(Xstartx, Single), CType(Ystartx(lVertical), Single), StringFormat.GenericTypographic)
                 End If
                 Ystartx(lVertical) += HeightX
             Next
@@ -352,11 +354,14 @@ Partial Module Rsc
         ' The page number sits 25 above the bottom margin. For example, with a top margin of 50
         ' and a bottom margin of 50, Y = 1100 - 50 - 50 - 25 = 975.
         Dim Ystart As Single = 1100 - ModRtz.PrintMarginTop - PrintMarginBottom - 25
+        FontVertical.Dispose()
         FontVertical = New Font("Arial", 15, FontStyle.Bold)
         ' The page-number patch reuses WidthX and HeightX measured from the 18pt font, so it lines
         ' up with the letters above it.
-        e.Graphics.FillRectangle(New SolidBrush(ModSettings.SettingsColors(EnumSettingsTypes.Divisions, DivisionBackcolorx).Color), CType(Xstartx - BackShim, Single), CType(Ystart - SideShim, Single), CType(WidthX, Single), CType(HeightX + SideShim * 2, Single))
-        e.Graphics.DrawString(PageCount.ToString, FontVertical, New SolidBrush(Color.Black), CType(Xstartx, Single), CType(Ystart, Single), StringFormat.GenericTypographic)
+        e.Graphics.FillRectangle(BackBrush, CType(Xstartx - BackShim, Single), CType(Ystart - SideShim, Single), CType(WidthX, Single), CType(HeightX + SideShim * 2, Single))
+        e.Graphics.DrawString(PageCount.ToString, FontVertical, Brushes.Black, CType(Xstartx, Single), CType(Ystart, Single), StringFormat.GenericTypographic)
+        FontVertical.Dispose()
+        BackBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -401,7 +406,7 @@ Partial Module Rsc
                 Select Case FenvavoColorCodedPagesConfig
                     Case EnumFenvavoColorCodedPagesConfig.FullSizeRegular
                         ProductDescrip_1 = "Color Coded Page"
-                    Case EnumFenvavoColorCodedPagesConfig.FullSizeJumbo
+                    Case EnumFenvavoColorCodedPagesConfig.FullSizeJumbo, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo_B
                         ProductDescrip_1 = "Color Coded Page"
                         ProductDescrip_2 = "LARGE PRINT"
                     Case EnumFenvavoColorCodedPagesConfig.CrossVerses
@@ -465,6 +470,9 @@ Partial Module Rsc
                 ' The whole source image is scaled into rectImage, whatever its pixel size, and
                 ' the grey matrix is applied while drawing.
                 e.Graphics.DrawImage(img1, rectImage, 0, 0, img1.Width, img1.Height, GraphicsUnit.Pixel, imageAttributes)
+                resizedimg1Gfx.Dispose()
+                resizedimg1.Dispose()
+                img1.Dispose()
 
                 ' The price box starts BarcodeSpacer right of the barcode, which is exactly at the
                 ' text centre (130 + 250 + 20 = 400 in the example above). It is dropped 30 ×
