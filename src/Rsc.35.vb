@@ -383,6 +383,7 @@ Partial Module Rsc
     Concordances = ConcordanceItems
     ' An empty concordance gives IMax -1.
     IMax = Concordances.Count - 1
+    PrintFont.Dispose()
 
   End Sub
 
@@ -625,7 +626,9 @@ Partial Module Rsc
                   Dim OffsetMarginLeft As Integer = CInt(PrintMarginLeft + PrintGutterLeft + OffsetX + OffsetRef - OffsetLeft)
                   Dim OffsetMarginTop As Integer = CInt(PrintMarginTop + ModRtz.PrintY + 3)
                   Dim WidthWhiteOut As Integer = BodyLinesSize.Width - OffsetMarginLeft + ModRtz.PrintMarginLeft + ModRtz.PrintGutterLeft + (OffsetLeft * 2)
-                  e.Graphics.FillRectangle(New SolidBrush(SettingsColors(ModSettings.EnumSettingsFonts.Standard, EnumSettingsColors.ListAlternatePrimary).Color), OffsetMarginLeft, OffsetMarginTop, WidthWhiteOut, PrintHeightStandard)
+                  Using WhiteOutBrush As New SolidBrush(SettingsColors(ModSettings.EnumSettingsFonts.Standard, EnumSettingsColors.ListAlternatePrimary).Color)
+                    e.Graphics.FillRectangle(WhiteOutBrush, OffsetMarginLeft, OffsetMarginTop, WidthWhiteOut, PrintHeightStandard)
+                  End Using
               End Select
             End If
             PrintLines = RtzParse(e.Graphics, True, CurrentLine, LayoutMarginBounds.Width, 0, 0, False, False)
@@ -634,6 +637,8 @@ Partial Module Rsc
 
         Next
         IStart = IStartFooter
+        PrintFontRef.Dispose()
+        PrintFontVerse.Dispose()
 
       End If
 
