@@ -101,7 +101,9 @@ Partial Module Rsc
 
                     '===> Open Excel
                     Dim xlapp As New Microsoft.Office.Interop.Excel.Application
-                    Dim xlworkbook As Microsoft.Office.Interop.Excel.Workbook = xlapp.Workbooks.Open(FIn.FullName, True, True)
+                    Dim xlworkbook As Microsoft.Office.Interop.Excel.Workbook = Nothing
+                    Try
+                    xlworkbook = xlapp.Workbooks.Open(FIn.FullName, True, True)
                     ' Only the first worksheet is read; the Exit For below leaves after it.
                     For Each xlworksheet As Microsoft.Office.Interop.Excel.Worksheet In xlworkbook.Worksheets
 
@@ -114,7 +116,7 @@ Partial Module Rsc
                         Do While True
                             Dim RefA = ModExcel.ExcelImportCell(xlworksheet, row, 1)
                             If RefA <> "" Then
-                                Dim RefB = ModExcel.ExcelImportCell(xlworksheet, row, 2)
+                                Dim RefB = If(ModExcel.ExcelImportCell(xlworksheet, row, 2), "")
                                 ' Empty cells become "" so the later Trim checks never see
                                 ' Nothing.
                                 Dim VerseBottomUnique = If(ModExcel.ExcelImportCell(xlworksheet, row, 3), "")
@@ -151,13 +153,14 @@ Partial Module Rsc
                                     End If
                                 End If
                                 If I = 0 Then
-                                    Stop
-                                End If
+                                    MessageBox.Show("Error bottom reference not found  " + RefB)
+                                Else
 
                                 FenvavoFlashcards_BottomRepeated(I) = VerseBottomRepeated
                                 FenvavoFlashcards_BottomSimilar(I) = VerseBottomSimilar
                                 FenvavoFlashcards_BottomUnique(I) = VerseBottomUnique
                                 FenvavoFlashcards_Bottom3Times(I) = VerseBottom3Times
+                                End If
                             End If
 
                             row += 1
@@ -167,11 +170,13 @@ Partial Module Rsc
                         Exit For
                     Next
 
+                    Finally
                     '===> Close Excel
-                    xlworkbook.Close(False)
+                    If xlworkbook IsNot Nothing Then xlworkbook.Close(False)
                     xlapp.Quit()
                     ModExcel.ExcelReleaseObject(xlapp)
-                    ModExcel.ExcelReleaseObject(xlworkbook)
+                    If xlworkbook IsNot Nothing Then ModExcel.ExcelReleaseObject(xlworkbook)
+                    End Try
                 End If
         End Select
     End Sub
@@ -350,6 +355,7 @@ next_paragraph_size:
             '===> Measure RtzBodyFontCode and RtzBodyFontSmall below the Title
 
             '===> Check RtzBodyFontCode
+            MyFont.Dispose()
             MyFont = New Font(SettingsFonts(0, BodyFontNameCode).Font.Name, TitleFontSize)
             Dim Irng3Lns = MyFont.GetHeight(e.Graphics)
             '===> Raw Text
@@ -360,6 +366,7 @@ next_paragraph_size:
 
             Dim MyFontSmall As New Font(SettingsFonts(0, BodyFontNameCode).Font.Name, TitleFontSizeSmall)
             Dim Irng3LnsSmall = MyFontSmall.GetHeight(e.Graphics)
+            MyFontSmall.Dispose()
             Dim RtzLines2 = RtzParse(e.Graphics, True, RtzBodyFontSmall, 375, 0, 0, False, False)
             Dim Irng4LnsSmall As Single = Irng3LnsSmall * RtzLines2.Length * 1.15F
 
@@ -453,7 +460,7 @@ next_paragraph_size:
                     Loop
 
                     '===> LEVELS / BEGINNER / JUNIOR / SENIOR
-                    Dim VerseRef = ModSt.TextData.Verses(Seq + 1).Ref
+                    Dim VerseRef = ModSt.TextData.Verses(VerseKey).Ref
                     Dim VerseSections As String = ""
                     If ModSt.ForceBreakdownMode Then
                         VerseRef = ModSt.TextData.Verses(VerseKey).Ref
@@ -516,6 +523,7 @@ next_paragraph_size:
         Next
 
         ' Two pages per item, e.g. IMax 30 stops after page 60.
+        MyFont.Dispose()
         e.HasMorePages = PageCount < IMax * 2
 
         SampleCheck(e, PageCount, 2)
