@@ -119,10 +119,13 @@ Partial Module Rsc
             ' Each layout column starts again from the same entry, so every layout column on the
             ' sheet carries the same run of verses.
             IStart = HoldIStart
+            HoldPageNbr = 0
             '****************************************************************************************************
             'Set the left margin start point for the current layout column
             '****************************************************************************************************
             LayoutOffsetX = TempColNbr * PdocLocal.DefaultPageSettings.Bounds.Width / LayoutColMax
+            ColumnStart = LayoutOffsetX + ColumnWidth + ColumnGutter
+            LayoutX(1) = ColumnWidth + 2 * ColumnGutter
             '****************************************************************************************************
             'Print the heading for each new column of scripture text
             '****************************************************************************************************
@@ -216,7 +219,7 @@ Partial Module Rsc
                                 ' A new batch starts whenever a verse number is not the previous
                                 ' one plus 1. LastNbr starts at -1 so that verse 0 or 1 opens the
                                 ' first batch.
-                                If ModSt.TextData.Verses(TempRefV).Nbr <> LastNbr + 1 Then RefvBatches.Add(New List(Of Integer))
+                                If RefvBatches.Count = 0 OrElse ModSt.TextData.Verses(TempRefV).Nbr <> LastNbr + 1 Then RefvBatches.Add(New List(Of Integer))
                                 LastNbr = ModSt.TextData.Verses(TempRefV).Nbr
                                 RefvBatches(RefvBatches.Count - 1).Add(TempRefV)
                             Next
@@ -236,7 +239,7 @@ Partial Module Rsc
                             Else
                                 RefList = ModSt.TextData.Books(TempBookKey).Full
                             End If
-                            SectionHeadings.Add(RtzBoxONx(EnumBoxStyle.Round, EnumSettingsColors.NotSet, EnumSettingsColors.Black, EnumSettingsColors.White, False) & " " & RefList & " ├BoxOFF┤")
+                            SectionHeadings.Add(" " & RefList & " ")
                         End If
                     Else
                         ' Outside breakdown mode a heading is added at the first verse of each
@@ -246,7 +249,7 @@ Partial Module Rsc
                             Dim RefvBatches As New List(Of List(Of Integer))
                             Dim LastNbr As Integer = -1
                             For TempRefV = ModSt.TextData.Chapters(RefC).RefxLow To ModSt.TextData.Chapters(RefC).RefxHigh
-                                If ModSt.TextData.Verses(TempRefV).Nbr <> LastNbr + 1 Then RefvBatches.Add(New List(Of Integer))
+                                If RefvBatches.Count = 0 OrElse ModSt.TextData.Verses(TempRefV).Nbr <> LastNbr + 1 Then RefvBatches.Add(New List(Of Integer))
                                 LastNbr = ModSt.TextData.Verses(TempRefV).Nbr
                                 RefvBatches(RefvBatches.Count - 1).Add(TempRefV)
                             Next
@@ -307,7 +310,7 @@ Partial Module Rsc
                     ' are printed.
                     If Lines(TempLineNbr) <> "" Then Lines(TempLineNbr) = Lines(TempLineNbr).Replace(ProxyForDownArrow, TxtEndMarker)
                 Next
-                RtzLinesX(Lines, LayoutX(HoldPageNbr))
+                RtzLinesX(Lines, LayoutOffsetX + LayoutX(HoldPageNbr))
                 ' This pins the first line of the entry at the current PrintY. The remaining lines
                 ' follow from there.
                 Lines(0) = "├Y" & ModRtz.PrintY.ToString & "┤" & Lines(0)
@@ -582,7 +585,7 @@ Partial Module Rsc
                                 TextHiVerse = Temp & TextHiVerse
                                 ' The underline starts at the jump-ending word, so the underlined
                                 ' run goes from that word to the end of the verse.
-                                If TempI = TextData.Verses(HoldEntrys(I).Locations(0).Refx).JumpEnd Then TextHiVerse = "\├\ul1┤" & TextHiVerse
+                                If TempI = TextData.Verses(HoldEntrys(I).Locations(0).Refx).JumpEnd Then TextHiVerse = "├\ul1┤" & TextHiVerse
                             Else
                                 Exit For
                             End If
@@ -595,6 +598,7 @@ Partial Module Rsc
                         ' reference, then the reference at its own X position.
                         Lines(0) = "├X" & LayoutOffsetX & "┤" & TextVerse & RtzJustify(e.Graphics, HorizontalAlignment.Right, TextHiVerse, LayoutOffsetX, RefBegX - 10, "") & "├X" & (LayoutOffsetX + RefBegX).ToString & "┤" & TextRef
                 End Select
+                NormalFont.Dispose()
                 Dim TempPrintY As Integer = 0
                 ' TempPrintY is 0, so the height is just lines times LineHeight. Unlike the study
                 ' sheets there is no second text column, and the first overflow ends the page.
