@@ -70,7 +70,7 @@ Partial Module Rsc
                         ' question's high verse is tested against the quiz's high verse.
                         PrivateMessagesForThisSetOnly.Add("Quiz: " & Setx.ToString & " Nbr: " & Qd.Nbr.ToString & " " & TextData.Verses(Qd.RefxHigh).Ref & " is outside the verse range for this quiz which is " & RefxFormat(QuesCoverage.RefxLow, QuesCoverage.RefxHigh, EnumRefStyle.Mini))
 
-                    ElseIf TextData.Verses(Qd.RefxHigh)._Locator > TextData.Verses(QuesCoverage.RefxHigh)._Locator Then
+                    ElseIf TextData.Verses(Qd.RefxHigh)._Locator < TextData.Verses(QuesCoverage.RefxLow)._Locator Then
 
                         PrivateMessagesForThisSetOnly.Add("Quiz: " & Setx.ToString & " Nbr: " & Qd.Nbr.ToString & " no refs in this question are within the verse range for this quiz which is " & RefxFormat(QuesCoverage.RefxLow, QuesCoverage.RefxHigh, EnumRefStyle.Mini))
 
@@ -94,7 +94,9 @@ Partial Module Rsc
 ' a set's messages twice.
 RestartForJrContinuation:
 
-            Dim Position As Integer = CInt(MeasureHeight("X", New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FenvavoWorkbook_StudyQuizzes_FormatSettings.FontSize)))
+            Dim PositionFont As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FenvavoWorkbook_StudyQuizzes_FormatSettings.FontSize)
+            Dim Position As Integer = CInt(MeasureHeight("X", PositionFont))
+            PositionFont.Dispose()
 
             Dim HeighCount As Integer = 0, HalflineLineCount As Integer = 0
             Dim PrintLinesPreview As New List(Of String)
@@ -113,7 +115,7 @@ RestartForJrContinuation:
                 PointsPrior = PointsCurrent
 
                 If QuesHeading <> String.Empty Then
-                    If Nbr <> IStart Then
+                    If Nbr <> 0 Then
                         QuesHeading = vbLf & QuesHeading
                     End If
                     QuesHeading = QuesHeading & vbLf & "├Halfline┤"
@@ -214,10 +216,10 @@ RestartForJrContinuation:
                 Dim QuestionLines As String() = RtzParse(e.Graphics, True, Right, TextSize.Width, 0.0!, 0.0!, False, False)
                 PrintLinesPreview.AddRange(QuestionLines)
 
-                HeighCount = QuestionLines.Length
+                HeighCount += QuestionLines.Length
                 ' Here half lines are counted from the markers in the question text. The Junior
                 ' branch instead counts one per question.
-                HalflineLineCount = IndexOfCount(Right, "├Halfline┤")
+                HalflineLineCount += IndexOfCount(Right, "├Halfline┤")
 
                 Dim PrintHeightEstimated As Single = HeighCount * Position + (HalflineLineCount * (Position / 2))
 
@@ -363,6 +365,9 @@ RestartForJrContinuation:
         ' Holds, per column, the chapter key or section index last printed, so a heading prints
         ' only when it changes.
         ReDim LayoutOffsetXChapters(LayoutColMax)
+        For Cx As Integer = 0 To LayoutColMax
+            LayoutOffsetXChapters(Cx) = -1
+        Next Cx
 
         For Col As Integer = 0 To LayoutColMax - 1
 
@@ -515,7 +520,7 @@ RestartForJrContinuation:
                                     VerseReconstructedMeasure = VerseReconstructedMeasure + VerseReconstructedWord
                                     VerseReconstruct = ParseWord & VerseReconstruct
                                     If N = TextData.Verses(HoldEntrys(Ndx).Locations(0).Refx).JumpEnd Then
-                                        VerseReconstruct = "\├\ul1┤" & VerseReconstruct
+                                        VerseReconstruct = "├\ul1┤" & VerseReconstruct
                                     End If
                                 Else
                                     Exit For
@@ -533,7 +538,7 @@ RestartForJrContinuation:
                     End Select
 
                     PrintLines(e.Graphics, New String() {(FenvavoWorkbookContinuation)}, 0.0!)
-                    If Ndx < IMax - 1 Then
+                    If Ndx < IMax Then
                         If FenvavoWorkbook_DivisionEndsMessagePrint(e.Graphics, LayoutMarginBounds.Width, HoldEntrys(Ndx).Locations(0).Refx, HoldEntrys(Ndx + 1).Locations(0).Refx) Then
                             ' A division-end message takes another 1.5 lines.
                             PrintY2 = CInt(PrintY2 + (PositionTextHeight * 1.5))
@@ -568,6 +573,8 @@ RestartForJrContinuation:
         If IsOdd(PageCount) Then
             e.HasMorePages = True
         End If
+
+        FontFenvavo.Dispose()
 
     End Sub
 
