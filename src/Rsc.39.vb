@@ -62,8 +62,12 @@ Partial Module Rsc
         ' 20.4 becomes 18.
         Dim HeightLine As Integer = ModCommon.MeasureTextHeight(e.Graphics, "X", Font) * 0.9
         ' VB arrays are sized by upper bound, so there is one entry per column plus one. Each
-        ' column tracks the last section drawn in it, starting at 0.
+        ' column tracks the last section drawn in it, starting at -1 so the first group gets its
+        ' heading.
         Dim Chapterx(LayoutColMax) As Integer
+        For Cx As Integer = 0 To LayoutColMax
+            Chapterx(Cx) = -1
+        Next Cx
         Dim Ht As Single = FenvavoWorkbook_HeaderHeight
         Dim KeepIStart As Integer = IStart
 
@@ -256,12 +260,14 @@ Partial Module Rsc
                             Dim Penb As New Pen(Color.Black, 1)
                             Penb.DashStyle = DashStyle.Solid
                             e.Graphics.DrawLine(Penb, Xvert, Yvert1, Xvert, Yvert2)
+                            Penb.Dispose()
                     End Select
+                    Pena.Dispose()
 
                     PrintLines(e.Graphics, {Text1}, 0.0!)
                     '-----------------------------------------
 
-                    If IBody < IMax - 1 AndAlso _
+                    If IBody < IMax AndAlso _
                     FenvavoWorkbook_DivisionEndsMessagePrint(e.Graphics, LayoutMarginBounds.Width, Vx, Vx + 1) = True Then
                         Y += (HeightLine * 1.5)
                     End If
@@ -289,6 +295,8 @@ Partial Module Rsc
             End If
 
         Next ColX
+
+        Font.Dispose()
 
         ' When PageCount is odd another page is always requested, even with no elements left. That
         ' page then fails the IStart > IMax test and prints as a filler.
@@ -376,6 +384,9 @@ Partial Module Rsc
         ' The row height is 90% of the measured height of "X", stored as a whole number.
         Dim HeightLine As Integer = ModCommon.MeasureTextHeight(e.Graphics, "X", Line) * 0.9
         Dim Chapterx(LayoutColMax) As Integer
+        For Cx As Integer = 0 To LayoutColMax
+            Chapterx(Cx) = -1
+        Next Cx
         Dim Ht As Single = FenvavoWorkbook_HeaderHeight
         Dim KeepIStart As Integer = IStart
 
@@ -459,9 +470,12 @@ Partial Module Rsc
                         Dim WordCountRest As Integer = 0
 
                         ' Scans the whole HoldEntrys list each time a new group starts. It counts
-                        ' the entries whose first location's verse has a ChapterKey equal to Sx.
+                        ' the entries whose first location's verse has a ChapterKey (a section
+                        ' index in breakdown mode) equal to Sx.
                         For Each xEntry As ST.StructEntry In HoldEntrys
-                            If ST.TextData.Verses(xEntry.Locations(0).Refx).ChapterKey = Sx Then
+                            Dim KeyX As Integer = ST.TextData.Verses(xEntry.Locations(0).Refx).ChapterKey
+                            If ST.ForceBreakdownMode = True Then KeyX = ST.TextData.Verses(xEntry.Locations(0).Refx)._Sectionx - 1
+                            If KeyX = Sx Then
                                 WordCountRest += 1
                             End If
                         Next xEntry
@@ -579,7 +593,7 @@ Partial Module Rsc
 
                     '------------------------------------------------
 
-                    If IBody < IMax - 1 AndAlso _
+                    If IBody < IMax AndAlso _
                         FenvavoWorkbook_DivisionEndsMessagePrint(e.Graphics, LayoutMarginBounds.Width, HoldEntrys(IBody).Locations(0).Refx, HoldEntrys(IBody + 1).Locations(0).Refx) = True Then
                         Y += (HeightLine * 1.5)
                     End If
