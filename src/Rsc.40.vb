@@ -84,6 +84,9 @@ Partial Module Rsc
 
         'SO SETTINGS:
         Dim CurrentChapt(LayoutColMax) As Integer
+        For Cx As Integer = 0 To LayoutColMax
+            CurrentChapt(Cx) = -1
+        Next Cx
         Dim YPOS As Single = FenvavoWorkbook_HeaderHeight
 
         ' Every layout column restarts at the same IStart, so the columns of one sheet repeat the
@@ -180,10 +183,10 @@ Partial Module Rsc
                         YPOS_Reset += FontVerseTextHeight
                     End If
                     Dim FooTextx1 = "├Y" & YPOS_Reset.ToString & "┤" & RtzFontx(Fontx, FontVerseSizeMajor)
-                    Dim FooTextx2 As String = FooTextx1 & "├X" & ColStart.ToString & "┤" & HoldEntrys(I).Text
+                    Dim FooTextx2 As String = FooTextx1 & "├X" & (LayoutOffsetX + ColStart).ToString & "┤" & HoldEntrys(I).Text
                     '** INTERNAL OK FOR "OT" & "NT":
                     If HoldEntrys(I).Occurs = 9 Then
-                        FooTextx2 &= "├X" & ColWidth & "┤INT"
+                        FooTextx2 &= "├X" & (LayoutOffsetX + ColWidth).ToString & "┤INT"
                     End If
                     For ColIndex2 As Integer = 0 To 1
                         Dim RefSpotx As Integer
@@ -236,16 +239,14 @@ Partial Module Rsc
                         ' An empty locator string adds no X tag, so nothing is placed at the
                         ' column end.
                         If FooTextLoc1 <> "" Then
-                            FooTextLoc1 = "├X" & (XXX(ColIndex2).ToString & "┤") & FooTextLoc1
+                            FooTextLoc1 = "├X" & ((LayoutOffsetX + XXX(ColIndex2)).ToString & "┤") & FooTextLoc1
                         End If
                         FooTextx2 &= FooTextx_Chapt & FooTextLoc1
                     Next
 
                     ModRtz.PrintLines(e.Graphics, {FooTextx2})
-                    ' Keeps HoldEntrys(I + 1) inside the array. Since IMax equals
-                    ' HoldEntrys.Length, I + 1 stays below IMax. The last pair of entries is never
-                    ' checked for a division end.
-                    If I < IMax - 1 Then
+                    ' Keeps HoldEntrys(I + 1) inside the array: IMax is its last index.
+                    If I < IMax Then
                         If FenvavoWorkbook_DivisionEndsMessagePrint(e.Graphics, LayoutMarginBounds.Width, HoldEntrys(I).Locations(HoldEntrys(I).Locations.Length - 1).Refx, HoldEntrys(I + 1).Locations(HoldEntrys(I + 1).Locations.Length - 1).Refx) Then
                             ' After a division notice, 1.5 extra rows are added on top of the
                             ' normal row step.
@@ -290,6 +291,8 @@ Partial Module Rsc
 
             ModRtz.PrintLines(e.Graphics, FooLines.ToArray)
         End If
+        FontVerseText.Dispose()
+        FontVerseExp.Dispose()
     End Sub
 
     ''' <summary>
@@ -479,7 +482,10 @@ Partial Module Rsc
         ModRtz.PrintLines(e.Graphics, PageHeader.ToArray)
 
         '30SEP2022:
-        Dim HT As Integer = MeasureHeight("X", New Font(ModSettings.SettingsFonts(0, EnumSettingsFonts.Arial).Font.Name, FontSizeTitle))
+        Dim HT As Integer
+        Using TitleFont As New Font(ModSettings.SettingsFonts(0, EnumSettingsFonts.Arial).Font.Name, FontSizeTitle)
+            HT = MeasureHeight("X", TitleFont)
+        End Using
         ' PrintY is set from the line count times the height of an X in the Arial title font. For
         ' example, three header lines at 14 give 42. TopOfPageY is not added.
         ModRtz.PrintY = (HT * PageHeader.Count)
