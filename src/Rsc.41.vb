@@ -38,6 +38,7 @@ Partial Module Rsc
 
     Dim FontMain As New Font(ModSettings.SettingsFonts(ModSettings.EnumSettingsFonts.Standard, 0).Font.Name, FontSize)
     Dim Height As Integer = CInt(ModCommon.MeasureTextHeight(e.Graphics, "X", FontMain))
+    FontMain.Dispose()
     Dim HeaderYBuffer As Single = PrintHeaderAlternatingHeight()
 
     Dim IStartBefore As Integer = IStart
@@ -109,7 +110,7 @@ Partial Module Rsc
 
     ' A filler page prints a header and footer with no entries. It is asked for only when every
     ' condition holds, including the even-page-count option and the Georg program id.
-    If (IStart > IMax) And IsOdd(PageCount) And InResourceParams.MakePageCountEvenFlag And ProgInfo.Id = ModCommon.EnumProgId.Georg Then
+    If (Not e.HasMorePages) And IsOdd(PageCount) And InResourceParams.MakePageCountEvenFlag And ProgInfo.Id = ModCommon.EnumProgId.Georg Then
       FillerPageFlag = True
       e.HasMorePages = True
     End If
@@ -358,7 +359,7 @@ Partial Module Rsc
 
     Next
 
-    If (IStart > IMax) And IsOdd(PageCount) And InResourceParams.MakePageCountEvenFlag And ProgInfo.Id = ModCommon.EnumProgId.Georg Then
+    If (Not e.HasMorePages) And IsOdd(PageCount) And InResourceParams.MakePageCountEvenFlag And ProgInfo.Id = ModCommon.EnumProgId.Georg Then
       FillerPageFlag = True
       e.HasMorePages = True
     End If
@@ -455,7 +456,7 @@ Partial Module Rsc
 
         Dim Center As Integer = CInt(LayoutOffsetX + (BlockSize.Width / 2))
         Dim ColumnCnt As Integer = 0
-        Dim LeftPosMargin As Integer = LayoutOffsetX
+        Dim LeftPosMargin As Integer = 0
 
         ' Inclusive end, matching the upper-bound IMax set in VersesPartial_Init.
         Dim IEnd As Integer = IMax
@@ -476,7 +477,7 @@ Partial Module Rsc
               Exit For
             End If
             ColumnCnt += 1
-            LeftPosMargin = CInt(Center + MarginLeft)
+            LeftPosMargin = CInt(Center - LayoutOffsetX + MarginLeft)
             ' The divider runs from the top of the entries (YHold) down to the block height less
             ' the footer.
             ColumnLine = "├ZColumnline" & 0 & "~" & Center.ToString & "~" & YHold.ToString & "~" & CInt(BlockSize.Height - YHold - PrintFooterHeight).ToString & "┤"
@@ -521,7 +522,7 @@ Partial Module Rsc
 
     Next
 
-    If (IStart > IMax) And IsOdd(PageCount) And InResourceParams.MakePageCountEvenFlag And ProgInfo.Id = ModCommon.EnumProgId.Georg Then
+    If (Not e.HasMorePages) And IsOdd(PageCount) And InResourceParams.MakePageCountEvenFlag And ProgInfo.Id = ModCommon.EnumProgId.Georg Then
       FillerPageFlag = True
       e.HasMorePages = True
     End If
@@ -555,9 +556,9 @@ Partial Module Rsc
         Dim Added As Boolean = False
         For I As Integer = 0 To Blanks.GetUpperBound(0) ' Cycle thru answers to find a new one to add
           If Blanks(I).Used = False Then
-            ' Used answers are kept in GridUsedWords, separated by "~". IndexOf matches
-            ' substrings, so an answer found inside an already placed answer also counts as used.
-            If Not InResourceParams.UniqueAnswers Or (GridUsedWords.IndexOf(Blanks(I).Qa(0).Answer) = -1) Then
+            ' Used answers are kept in GridUsedWords, separated by "~". The answer is matched
+            ' together with its separators, so only an identical placed answer counts as used.
+            If Not InResourceParams.UniqueAnswers Or (GridUsedWords.IndexOf("~" & Blanks(I).Qa(0).Answer & "~") = -1) Then
               ' Get a random compass direction
               Dim Compass As EnumCompass = ModCommon.RandomGet(1, 8)
               ' Cycle thru random positions for word
