@@ -37,6 +37,7 @@ Partial Module Rsc
       PrintHeader(e, ResourceDescrip(EnumResource.WordSearch), StringX, "", -1, e.MarginBounds.Width, 0, True, Face, False)
       Dim PrintFontHead As New Font(SettingsFonts(0, EnumSettingsFonts.Forms).Font.Name, 9.0F, FontStyle.Bold)
       Dim PrintFontCellx As New Font(SettingsFonts(0, EnumSettingsFonts.Forms).Font.Name, 5.0F)
+      Dim GridPen As New Pen(Color.Black, 0.5)
       Dim PrintY As Integer = CInt(ModRtz.PrintY)
       Dim Yposition As Integer = ModRtz.PrintMarginTop + PrintY
       For GridY = 0 To GridYMax
@@ -45,14 +46,14 @@ Partial Module Rsc
          Yposition += 20
          For GridX = 0 To GridXMax
             Dim Xposition As Integer = ModRtz.PrintMarginLeft + (GridX * 20)
-            e.Graphics.DrawRectangle(New Pen(Color.Black, 0.5), Xposition, Yposition, 20, 20)
+            e.Graphics.DrawRectangle(GridPen, Xposition, Yposition, 20, 20)
             If WordSearchGrid(GridX, GridY).Compass <> EnumCompass.None Then
                Cellx += 1
                ' Numbers are stored in row-major order while drawing, and the clue text below
                ' quotes them, so the grid loop must run before the clues are built.
                WordSearchGrid(GridX, GridY).Cellx = Cellx
                If Face Then
-                  e.Graphics.DrawString(Cellx.ToString, PrintFontCellx, New SolidBrush(Color.Black), Xposition, Yposition)
+                  e.Graphics.DrawString(Cellx.ToString, PrintFontCellx, Brushes.Black, Xposition, Yposition)
                End If
             End If
             Dim LetterPrint As Char = " "
@@ -69,10 +70,13 @@ Partial Module Rsc
                Dim LetterXOffset As Integer = CInt(10 - LetterWidth / 2)
                Dim LetterHeight As Integer = CInt(MeasureTextHeight(e.Graphics, LetterPrint, PrintFontHead))
                Dim LetterYOffset As Integer = CInt(10 - LetterHeight / 2)
-               e.Graphics.DrawString(LetterPrint, PrintFontHead, New SolidBrush(Color.Black), Xposition + LetterXOffset, Yposition + LetterYOffset)
+               e.Graphics.DrawString(LetterPrint, PrintFontHead, Brushes.Black, Xposition + LetterXOffset, Yposition + LetterYOffset)
             End If
          Next
       Next
+      PrintFontHead.Dispose()
+      PrintFontCellx.Dispose()
+      GridPen.Dispose()
       Yposition += 5
       If WordSearchPt IsNot Nothing Then
          Dim Items As Integer = 0
@@ -163,7 +167,8 @@ Partial Module Rsc
 ' Shrinks by 0.5 until both columns fit between YStart and the footer. Fitting is the only way
 ' out, with no lower bound, and a size reaching zero makes the Font constructor throw.
 SizeSet:
-      PrintFont = New Font(SettingsFonts(0, EnumSettingsFonts.Forms).Font.Name, FontSizeCluesx)
+      Dim CluesFont As New Font(SettingsFonts(0, EnumSettingsFonts.Forms).Font.Name, FontSizeCluesx)
+      PrintFont = CluesFont
       Dim LineHeight As Integer = CInt(PrintFont.GetHeight(e.Graphics))
       Dim PageLines As Integer = CInt((e.MarginBounds.Height - YStart - PrintFooterHeight) / LineHeight)
       Dim ColumnText0() As String = RtzParse(e.Graphics, True, CluesColumn0, 350, 0, 0, False, False)
@@ -193,6 +198,7 @@ SizeSet:
          TextCluesNew(0) = "├Y" & YStart.ToString & "┤" & TextCluesNew(0)
          PrintLines(e.Graphics, TextCluesNew, 0.0F)
       Else
+         CluesFont.Dispose()
          FontSizeCluesx -= 0.5
          GoTo SizeSet
       End If
@@ -291,6 +297,7 @@ SizeSet:
 SizeSet:
       Dim FontMeasure As New Font(SettingsFonts(0, Fontx).Font.Name, Fontsizex, Style)
       Dim ArgWidth As Single = MeasureTextWidth(e.Graphics, Arg, FontMeasure)
+      FontMeasure.Dispose()
       If ArgWidth > Width Then
          Fontsizex -= 0.5
          GoTo SizeSet
