@@ -125,7 +125,7 @@ Partial Friend Module Rsc
                         ' field 285 wide.
                         If Verbiages(Indexx).Tabxs(1) > 0 Then
                             'Two tabs on one line (ex.: Fall starting week x-w)
-                            Debugger.Break()
+                            If Debugger.IsAttached Then Debugger.Break()
                             Dim WidthTemp As Integer = CInt(Verbiages(Indexx).Tabxs(1) - Verbiages(Indexx).Tabxs(0) - (15 * Scale))
                             Dim SingleLine As String = RtzFontx(Verbiages(Indexx).Fontx, Fontx.Size, CInt(Fontx.Bold), CInt(Fontx.Italic), CInt(Fontx.Underline))
                             SingleLine &= RtzJustify(g, HorizontalAlignment.Left, Verbiages(Indexx).Texts(0), LayoutOffsetX + Verbiages(Indexx).Tabxs(0), WidthTemp, "")
@@ -244,6 +244,7 @@ Partial Friend Module Rsc
                         Debugger.Break()
 
                 End Select
+                Fontx.Dispose()
             End If
 
         Next
@@ -294,7 +295,7 @@ Partial Friend Module Rsc
             Path = Verbiage.Texts(0)
         Else
             'Logo Bitmap folder
-            Path = "C:\Users\Belvabex\Documents\GARVIRIO Projects\Graphics\Logos\" & Verbiage.Texts(0)
+            Path = ModSt.LogoGetFile(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\GARVIRIO Projects\Graphics\Logos", ModInfo.Orgcodex, EnumDivision.None, False, False, Verbiage.Texts(0), True)
         End If
         Dim Bmp As New Bitmap(Path)
 
@@ -329,6 +330,7 @@ Partial Friend Module Rsc
 
         Dim ActualSize As Size = ModSt.ImageDraw(g, Bmp, Verbiage.Align, ScalePrimary, 0, DocSize.Width, False, Nothing,
                                                 New Rectangle(PrintX, PrintYy, TabX, TabY))
+        Bmp.Dispose()
 
         'RESET Y-axis
         ModRtz.PrintY = PrintY + ActualSize.Height
@@ -365,7 +367,7 @@ Partial Friend Module Rsc
     End Function
 
     Private Function StudyTextTypeVXV(Config As EnumStudyTextConfig) As Boolean
-        Select Case InResourceParams.Config
+        Select Case Config
             Case EnumStudyTextConfig.VXV, EnumStudyTextConfig.PAR, EnumStudyTextConfig.PAR_COLOR,
                 EnumStudyTextConfig.FITB_VXV, EnumStudyTextConfig.FITB_PAR
                 Return True
@@ -524,7 +526,9 @@ Partial Friend Module Rsc
 
         Dim FontsizeReduced As Single = Fontsize
         While True
-            Dim Width As Single = MeasureTextWidth(g, Text, New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FontsizeReduced))
+            Dim MeasureFont As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FontsizeReduced)
+            Dim Width As Single = MeasureTextWidth(g, Text, MeasureFont)
+            MeasureFont.Dispose()
             If Width > WidthMax Then
                 ' Each step is 0.5, always measured in the first standard font rather than the
                 ' caller's font; for example, 12 becomes 11.5, then 11, until the text fits. If it
