@@ -483,7 +483,7 @@ NewSection:
                     'If the via caching approach to printing intermediate pages is used all the caching pages would render but none would print except those with pagenumbers greater than the requested beginning page.
 
                     'This rendering during printing is wasted time, but has the benefit of reserving the caching method for future use
-                    Stop
+                    If System.Diagnostics.Debugger.IsAttached Then Stop
                     ' This draws the next page onto the same Graphics, so only the page that
                     ' reaches FromPage is actually output.
                     GoTo PrintNextPage
@@ -689,6 +689,11 @@ EndPrint:
             Next
             PrintY += CellHeight
         Next
+        PenX.Dispose()
+        Fontx.Dispose()
+        BoldFont.Dispose()
+        ImgAttributes.Dispose()
+        bmp.Dispose()
 
 
     End Sub
