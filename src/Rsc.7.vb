@@ -193,8 +193,8 @@ PrintPageNbr:
                     IStart += 1
                 End If
             Case EnumConfig.Relays
-                ' A relay page holds four games. LeaderGuideRelays must have at least IStart + 4
-                ' entries, because DrawRelayQuoteGames indexes every one without a bounds check.
+                ' A relay page holds four games. DrawRelayQuoteGames stops at the end of
+                ' LeaderGuideRelays on the last page.
                 IStart += 4
             Case Else
                 IStart += 1
@@ -252,6 +252,7 @@ PrintPageNbr:
                         ' measured length of this row's heading.
                         Dim ySubHeading As Single = y + MeasureWidth(Heading, FontHeading) + 10
                         DrawTextVertical(g, Color.Gray, Color.White, FontSubHeading, EnumAlign.Left, .SubHeading, New Size(0, 0), xSubHeading, ySubHeading)
+                        FontSubHeading.Dispose()
                     End If
 
 
@@ -264,6 +265,7 @@ PrintPageNbr:
                         'Add Graphic
                         Dim img As New Bitmap(.GraphicFile)
                         ImageDraw(g, img, EnumAlign.Center, 1, 0, DocSize.Width, False, Color.Black, New Rectangle(xBase, PrintMarginTop + ystart, .GraphicWidth, .GraphicHeight))
+                        img.Dispose()
                     Else
                         'Add Verbiages
                         LeaderGuide_PrintPage_DrawBlock(g, "", "", .Verbiages, False, 10, False, xBase + .Indent, GraphicX, ystart,, , , MaxHeight)
@@ -373,12 +375,14 @@ PrintPageNbr:
         Dim DayX As Single = DayWidth
         Dim FirstDayBottomY As Single
         Dim SessionIx As Integer
+        Dim FontRow As New Font(SettingsFonts(0, EnumSettingsFonts.Arial).Font.Name, RowFontSize2)
         ' Four sessions are drawn, each as a 30-wide Segment column and a 120-wide supplies column
         ' with five rows. Each next session starts 20 past the vertical session heading.
         For DayIx As Integer = 0 To 3
             Dim StartingRowHeight As Single = RowHeightStart
             Dim DayY As Integer = DayX - FontDayHeading.Height - 5
             Dim DayHeaderY As Integer = StartingRowHeight
+            SessionIx += 1
 
             'Day Heading
             Dim DayHeadlingXX As Single = FontDayHeading.Height
@@ -417,7 +421,7 @@ PrintPageNbr:
             For i As Integer = 0 To 4
                 Dim RowCluster As StructCluster = ClusterInit()
                 RowCluster.Y = StartingRowHeight
-                RowCluster.FontBody = New Font(SettingsFonts(0, EnumSettingsFonts.Arial).Font.Name, RowFontSize2)
+                RowCluster.FontBody = FontRow
                 RowCluster.HeightFactor = 1.2
                 For Colx As Integer = 0 To ColCount - 1
                     Dim Cell As StructCell = CellInit()
@@ -446,11 +450,12 @@ PrintPageNbr:
                 Else
                     'Wrap to next row
                     DayX = DayWidth
-                    RowHeightStart += FirstDayBottomY
+                    RowHeightStart = FirstDayBottomY
                 End If
             End If
 
         Next
+        FontRow.Dispose()
 
 
     End Sub
@@ -460,6 +465,9 @@ PrintPageNbr:
         For i As Integer = 0 To 3
             ' The heading numbers games from 1, while Gamex indexes LeaderGuideRelays from 0.
             Dim Gamex As Integer = Istart + i
+            If Gamex > LeaderGuideRelays.Count - 1 Then
+                Exit For
+            End If
             Dim NextStartY As Single
 
             'Main Heading
