@@ -98,6 +98,8 @@ Partial Module Rsc
             Dim SolidBrush As New SolidBrush(System.Drawing.Color.White)
             g.FillRectangle(SolidBrush, GridBounds(0), Y1 + 1, MaxWidth, MaxHeight)
             ModListViewExReport.ReportsCell(g, S, GridBounds(0), Y1 + 1, MaxWidth, MaxHeight, Font, HorizontalAlignment.Center, False, True, False, System.Drawing.Color.White, System.Drawing.Color.Black, 0)
+            SolidBrush.Dispose()
+            Font.Dispose()
             Dim SessionCluster As ModRtz.StructCluster = ModRtz.ClusterInit()
             SessionCluster.FontBody = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, Gridy)
             SessionCluster.HeightFactor = 1.85
@@ -415,9 +417,10 @@ Partial Module Rsc
             X = New Single() {0, Y0, Y0, Y0 * 2}
         End If
         g.DrawBezier(Bezier, Xstart + X(0), Ystart + Y(0), Xstart + X(1), Ystart + Y(1), Xstart + X(2), Ystart + Y(2), Xstart + X(3), Ystart + Y(3))
+        Bezier.Dispose()
     End Sub
     Private Sub LeaderGuide_PrintPage_DrawDivider(ByVal g As System.Drawing.Graphics, ByVal Xstart As Single, ByVal Ystart As Single, ByVal Width As Single, ByVal Height As Single)
-        Dim CurveWidth As Integer = Height * 4
+        Dim CurveWidth As Integer = Height
         Dim B As SolidBrush = New SolidBrush(Color.Black)
         Dim OldAntialias As Drawing2D.SmoothingMode = g.SmoothingMode
         g.SmoothingMode = Drawing.Drawing2D.SmoothingMode.HighSpeed
@@ -556,11 +559,11 @@ Partial Module Rsc
             Select Case ColX
                 Case 0
                     ' The heading row holds the score bands and the body row holds the bucks for
-                    ' each band: 0-15 earns 5, 15-24 earns 10, 25+ earns 15.
-                    CellAll.Heading.Text = "0-15" & vbTab & "15-24" & vbTab & "25+"
+                    ' each band: 0-14 earns 5, 15-24 earns 10, 25+ earns 15.
+                    CellAll.Heading.Text = "0-14" & vbTab & "15-24" & vbTab & "25+"
                     CellAll.Body.Text = "5" & vbTab & "10" & vbTab & "15"
                 Case 1
-                    CellAll.Heading.Text = "0-15" & vbTab & "15-24" & vbTab & "25+"
+                    CellAll.Heading.Text = "0-14" & vbTab & "15-24" & vbTab & "25+"
                     CellAll.Body.Text = "5" & vbTab & "10" & vbTab & "15"
                 Case 2
                     CellAll.Heading.Text = "Complete"
