@@ -61,7 +61,7 @@ Partial Module Rsc
         ' MaximumHeight of 0 takes the first pass. If the text never fits, the size reaches zero
         ' and the Font constructor throws an ArgumentException.
         Do While True
-            Dim Font As Font = New Font(ModSettings.SettingsFonts(0, Sefx).Font.Name, Fontsizex)
+            Using Font As Font = New Font(ModSettings.SettingsFonts(0, Sefx).Font.Name, Fontsizex)
             LineHeight = ModCommon.MeasureTextHeight(g, "X", Font)
 
             Dim BulletIndent As Single = 0                                                                                  'Bullets are indented below text-line
@@ -106,6 +106,7 @@ Partial Module Rsc
 
                 Fontsizex = Fontsizex - 0.5
             End If
+            End Using
 
         Loop
 
@@ -305,6 +306,7 @@ Partial Module Rsc
         Else
             Dim br As Brush = New SolidBrush(Color)
             g.DrawString(Title, Font, br, X, Y, Sf)
+            br.Dispose()
         End If
 
     End Sub
@@ -328,6 +330,8 @@ Partial Module Rsc
             'Inside
             .DrawString(Text, Font, InsideBrush, Pt, Sf)
         End With
+        brush.Dispose()
+        InsideBrush.Dispose()
     End Sub
 
 
