@@ -11,6 +11,7 @@ Partial Module Rsc
         Dim Params As StructOfficiallistsParams = Officiallists_AssignParams(g, DocSize, Entrys(IStart).Listid, ShrinkageCount)
         Dim Font As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, Params.Fontsize)
         Dim LineHeight As Single = Font.GetHeight(g)
+        Font.Dispose()
         Dim MainLines As Integer = 0
         Dim Lines As Integer = 0
         Dim IEnd As Integer
@@ -121,9 +122,15 @@ Partial Module Rsc
                     Dim series As Integer = Entrys(L1).FenvavoSeries
                     If Entrys(L1).Listid = Entrys(L1 + 1).Listid And Entrys(L1 + 1).FenvavoSeries = series Then
                         ' Each step drops the last row until the row at the cut belongs to a
-                        ' different series. The series then starts on the next page.
+                        ' different series. The series then starts on the next page. If the
+                        ' series fills every row of a new page, the cut stays where it was.
+                        Dim RowMaxCut As Integer = RowMax
                         Do
                             RowMax -= 1
+                            If RowMax < 1 Then
+                                If TopOfPage Then RowMax = RowMaxCut
+                                Exit Do
+                            End If
                             L1 = IStart + RowMax - 1
                             If Not Entrys(L1).FenvavoSeries = series Then Exit Do
                         Loop
