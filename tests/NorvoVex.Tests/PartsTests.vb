@@ -69,6 +69,12 @@ Public Class PartsTests
         Ann.UpdateAnnouncements(Xml, "", "BQF")
         Assert.Contains("SeaGreen; color:white"">Version 2", Keeper.Page)
         Assert.Contains("Firebrick; color:white"">Georg users", Keeper.Page)
+        ' An entry of another program without a colour leaves the others their own colours.
+        Dim Own = Path.Combine(Path.GetTempPath, Path.GetRandomFileName & ".xml"), Entry = "<A><ProgIds>~{0}~</ProgIds><Orgcodes>~BBT~</Orgcodes>{1}<Text>{2}</Text></A>"
+        File.WriteAllText(Own, "<Root><Announcements>" & String.Format(Entry, "NorvoVex", "<BackColor>SteelBlue</BackColor>", "First") & String.Format(Entry, "Georg", "", "Other") & String.Format(Entry, "NorvoVex", "<BackColor>SeaGreen</BackColor>", "Second") & "</Announcements></Root>")
+        Ann.UpdateAnnouncements(Own, "NorvoVex", "BBT")
+        Assert.Contains("SteelBlue; color:white"">First", Keeper.Page)
+        Assert.Contains("SeaGreen; color:white"">Second", Keeper.Page)
         Keeper.Page = Nothing
         Ann.UpdateAnnouncements(Xml, "NorvoVex", "PH")
         Assert.Null(Keeper.Page)
