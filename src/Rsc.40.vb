@@ -10,11 +10,11 @@ Partial Module Rsc
         'SO SETTINGS:
         'SO FONTS:
         'SO COLS:
-        Dim X(1) As Single
-        Dim Y(1) As Single
-        Dim XX(1) As Single
-        Dim YY(1) As Single
-        Dim XXX(1) As Single
+        Dim ColWord(1) As Single
+        Dim ColPart(1) As Single
+        Dim ColSpace(1) As Single
+        Dim ColPlacer(1) As Single
+        Dim ColEnd(1) As Single
         Dim ColWidthGap As Single = 140
         Dim ColWidthYear As Single = 30
 
@@ -60,15 +60,15 @@ Partial Module Rsc
                         Case 0
                             XOffset = ColWidth + ColWidthYear
                         Case 1
-                            ' Column 1 depends on XXX(0) from the previous pass, so the loop order
+                            ' Column 1 depends on ColEnd(0) from the previous pass, so the loop order
                             ' must stay 0 then 1.
-                            XOffset = XXX(0)
+                            XOffset = ColEnd(0)
                     End Select
-                    X(ColIndex) = XOffset + ColWidthYear                'SO WORD
-                    Y(ColIndex) = X(ColIndex) + ColWidthTextPart     'SO PART
-                    XX(ColIndex) = Y(ColIndex) + ColWidthTextSpace     'SO SPACE
-                    YY(ColIndex) = XX(ColIndex) + 3                 'SO PLACER:
-                    XXX(ColIndex) = YY(ColIndex) + ColWidthChapt + 25  'SO COL END
+                    ColWord(ColIndex) = XOffset + ColWidthYear                'SO WORD
+                    ColPart(ColIndex) = ColWord(ColIndex) + ColWidthTextPart     'SO PART
+                    ColSpace(ColIndex) = ColPart(ColIndex) + ColWidthTextSpace     'SO SPACE
+                    ColPlacer(ColIndex) = ColSpace(ColIndex) + 3                 'SO PLACER:
+                    ColEnd(ColIndex) = ColPlacer(ColIndex) + ColWidthChapt + 25  'SO COL END
                 Next
             Case ModPrint.EnumPaperSize._8x11inch, ModPrint.EnumPaperSize._11x8inch
                 FontVerseSizeMajor = 8       'SO RUNNING TEXT (TEXT, EXPONENTS)
@@ -147,16 +147,16 @@ Partial Module Rsc
                     ' one entry.
                     If I <> IStart And BreakdownIndex <> CurrentChapt(ColIndex) Then
                         'SO ++ FOR NEW
-                        Dim FooPlus As Integer = 0
+                        Dim GroupEntryCount As Integer = 0
                         For Each Entryz As ModSt.StructEntry In HoldEntrys
                             ' VB And binds tighter than Or, so this reads as (section mode and
                             ' same section) or (chapter mode and same chapter). Neither operator
                             ' short-circuits, so both verse lookups run for every entry.
                             If ModSt.ForceBreakdownMode And ModSt.TextData.Verses(Entryz.Locations(Entryz.Locations.Length - 1).Refx)._Sectionx - 1 = BreakdownIndex Or Not ModSt.ForceBreakdownMode And ModSt.TextData.Verses(Entryz.Locations(Entryz.Locations.Length - 1).Refx).ChapterKey = BreakdownIndex Then
-                                FooPlus += 1
+                                GroupEntryCount += 1
                             End If
                         Next
-                        LinesCount = 1 + FooPlus
+                        LinesCount = 1 + GroupEntryCount
                     End If
                     Dim EntryHeightRequired As Single = LinesCount * FontVerseTextHeight
                     ' Space is measured from the current ModRtz.PrintY, which the header sets,
@@ -176,17 +176,17 @@ Partial Module Rsc
                     If BreakdownIndex <> CurrentChapt(ColIndex) Then
                         ' Heading and entry lines are placed by an explicit Y of YPOS_Reset, so
                         ' each line advances YPOS_Reset by hand.
-                        Dim Foo = "├Y" & YPOS_Reset.ToString & "┤" & RtzBoxONx(EnumBoxStyle.Round, EnumSettingsColors._NA, EnumSettingsColors.Black, EnumSettingsColors.White, False) & BreakdownSectionId & "├BoxOFF┤"
-                        Foo &= FenvavoWorkbook_ChapterHeadingAdd(ChapterKey, Fontx, FontVerseSizeSub * 0.75)
+                        Dim HeadingText = "├Y" & YPOS_Reset.ToString & "┤" & RtzBoxONx(EnumBoxStyle.Round, EnumSettingsColors._NA, EnumSettingsColors.Black, EnumSettingsColors.White, False) & BreakdownSectionId & "├BoxOFF┤"
+                        HeadingText &= FenvavoWorkbook_ChapterHeadingAdd(ChapterKey, Fontx, FontVerseSizeSub * 0.75)
 
-                        ModRtz.PrintLines(e.Graphics, {Foo})
+                        ModRtz.PrintLines(e.Graphics, {HeadingText})
                         YPOS_Reset += FontVerseTextHeight
                     End If
-                    Dim FooTextx1 = "├Y" & YPOS_Reset.ToString & "┤" & RtzFontx(Fontx, FontVerseSizeMajor)
-                    Dim FooTextx2 As String = FooTextx1 & "├X" & (LayoutOffsetX + ColStart).ToString & "┤" & HoldEntrys(I).Text
+                    Dim LineStart = "├Y" & YPOS_Reset.ToString & "┤" & RtzFontx(Fontx, FontVerseSizeMajor)
+                    Dim EntryLine As String = LineStart & "├X" & (LayoutOffsetX + ColStart).ToString & "┤" & HoldEntrys(I).Text
                     '** INTERNAL OK FOR "OT" & "NT":
                     If HoldEntrys(I).Occurs = 9 Then
-                        FooTextx2 &= "├X" & (LayoutOffsetX + ColWidth).ToString & "┤INT"
+                        EntryLine &= "├X" & (LayoutOffsetX + ColWidth).ToString & "┤INT"
                     End If
                     For ColIndex2 As Integer = 0 To 1
                         Dim RefSpotx As Integer
@@ -218,33 +218,33 @@ Partial Module Rsc
                                     BoxExtension = "~1~0~1"
                             End Select
                             'SO SQUARE BOX:
-                            Dim ColOffset As Single = LayoutOffsetX + X(ColIndex2) + PrintGutterLeft
+                            Dim ColOffset As Single = LayoutOffsetX + ColWord(ColIndex2) + PrintGutterLeft
                             Dim ColInset As Single = FontVerseTextHeight * 0.6
-                            Dim FooTextx3 As String = "├Y" & (YPOS_Reset + 4).ToString & "┤├X" & ColOffset.ToString & "┤├ZDrawRectangle§" & Pos(ColIndex2).ToString & "~" & ColInset.ToString & "~" & 27 & "~" & 17 & BoxExtension & "┤"
-                            ModRtz.PrintLines(e.Graphics, {FooTextx3})
+                            Dim BoxLine As String = "├Y" & (YPOS_Reset + 4).ToString & "┤├X" & ColOffset.ToString & "┤├ZDrawRectangle§" & Pos(ColIndex2).ToString & "~" & ColInset.ToString & "~" & 27 & "~" & 17 & BoxExtension & "┤"
+                            ModRtz.PrintLines(e.Graphics, {BoxLine})
                         End If
-                        Dim FooTextx_Chapt = "├X" & (LayoutOffsetX + X(ColIndex2)).ToString & "┤" & Book1
+                        Dim ChapterText = "├X" & (LayoutOffsetX + ColWord(ColIndex2)).ToString & "┤" & Book1
                         Select Case ColIndex2
                             Case 0
                                 ' The first reference leaves blanks for both chapter and verse.
                                 ' The second prints its chapter, right-aligned between Y and XX,
                                 ' and leaves only the verse blank.
-                                FooTextx_Chapt &= "_____ "
+                                ChapterText &= "_____ "
                             Case 1
-                                FooTextx_Chapt &= RtzJustify(e.Graphics, HorizontalAlignment.Right, Chap1, LayoutOffsetX + Y(ColIndex2), XX(ColIndex2) - Y(ColIndex2), "")
+                                ChapterText &= RtzJustify(e.Graphics, HorizontalAlignment.Right, Chap1, LayoutOffsetX + ColPart(ColIndex2), ColSpace(ColIndex2) - ColPart(ColIndex2), "")
                         End Select
-                        FooTextx_Chapt &= ": _____"
+                        ChapterText &= ": _____"
                         '29SEP2022:
-                        Dim FooTextLoc1 = ModSt.WposBeginOrEndRefx(HoldEntrys(I).Locations(RefSpotx).Refx, HoldEntrys(I).Locations)
+                        Dim LocatorText = ModSt.WposBeginOrEndRefx(HoldEntrys(I).Locations(RefSpotx).Refx, HoldEntrys(I).Locations)
                         ' An empty locator string adds no X tag, so nothing is placed at the
                         ' column end.
-                        If FooTextLoc1 <> "" Then
-                            FooTextLoc1 = "├X" & ((LayoutOffsetX + XXX(ColIndex2)).ToString & "┤") & FooTextLoc1
+                        If LocatorText <> "" Then
+                            LocatorText = "├X" & ((LayoutOffsetX + ColEnd(ColIndex2)).ToString & "┤") & LocatorText
                         End If
-                        FooTextx2 &= FooTextx_Chapt & FooTextLoc1
+                        EntryLine &= ChapterText & LocatorText
                     Next
 
-                    ModRtz.PrintLines(e.Graphics, {FooTextx2})
+                    ModRtz.PrintLines(e.Graphics, {EntryLine})
                     ' Keeps HoldEntrys(I + 1) inside the array: IMax is its last index.
                     If I < IMax Then
                         If FenvavoWorkbook_DivisionEndsMessagePrint(e.Graphics, LayoutMarginBounds.Width, HoldEntrys(I).Locations(HoldEntrys(I).Locations.Length - 1).Refx, HoldEntrys(I + 1).Locations(HoldEntrys(I + 1).Locations.Length - 1).Refx) Then
@@ -285,11 +285,11 @@ Partial Module Rsc
         End Select
         ' The FINAL PAGE banner prints only on the page that ends the job.
         If Not e.HasMorePages Then
-            Dim FooLines As New List(Of String)
-            FooLines.Add(vbCrLf)
-            FooLines.Add(RtzFontx(Fontx, 20, -1) & RtzJustify(e.Graphics, HorizontalAlignment.Center, "FINAL PAGE", LayoutOffsetX, LayoutMarginBounds.Width))
+            Dim FinalPageLines As New List(Of String)
+            FinalPageLines.Add(vbCrLf)
+            FinalPageLines.Add(RtzFontx(Fontx, 20, -1) & RtzJustify(e.Graphics, HorizontalAlignment.Center, "FINAL PAGE", LayoutOffsetX, LayoutMarginBounds.Width))
 
-            ModRtz.PrintLines(e.Graphics, FooLines.ToArray)
+            ModRtz.PrintLines(e.Graphics, FinalPageLines.ToArray)
         End If
         FontVerseText.Dispose()
         FontVerseExp.Dispose()
@@ -300,16 +300,16 @@ Partial Module Rsc
     ''' 14". Otherwise it returns an empty string.
     ''' </summary>
     Private Function FenvavoWorkbook_ChapterHeadingAdd(ByVal ChapterKey As Integer, ByVal Fontx As ModSettings.EnumSettingsFonts, ByVal Fontsize As Single) As String
-        Dim Foosie As String = String.Empty
+        Dim Notice As String = String.Empty
         Select Case ModCommon.ModInfo.Season
             Case 2022
                 '*OK: TERMINOLOGY NEEDED IF WE HAVE TO INJECT IN THE MIDDLE OF A CHAPTER (UPCSR ONLY):
                 'SO MAR 14, LAYER 1: THERE IS ONE WORD IN A LAYER 2 REFERENCE TO BE INCLUDED:
                 If ModCommon.ModInfo.Orgcodex = EnumOrgcodex.UPCSR And ModSt.TextData.Chapters(ChapterKey).Maxi = "Mar 14" Then
-                    Foosie = RtzFontx(Fontx, Fontsize * 0.75, False, True) & "├RtzYOffset5┤ Intermediate Material ends at Mark 14:36. Highlighted references (" & RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors._NA, EnumSettingsColors.LightGray, EnumSettingsColors.Black, False) & "Mar 14:├BoxOFF┤) are Experienced ONLY verses" & RtzFontx(Fontx, Fontsize)
+                    Notice = RtzFontx(Fontx, Fontsize * 0.75, False, True) & "├RtzYOffset5┤ Intermediate Material ends at Mark 14:36. Highlighted references (" & RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors._NA, EnumSettingsColors.LightGray, EnumSettingsColors.Black, False) & "Mar 14:├BoxOFF┤) are Experienced ONLY verses" & RtzFontx(Fontx, Fontsize)
                 End If
         End Select
-        Return Foosie
+        Return Notice
     End Function
 
     ''' <summary>
@@ -325,16 +325,16 @@ Partial Module Rsc
 
         Select Case True
             Case ThisLayer <> NextLayer And ThisLayer = LayerDivisionEnds
-                Dim Foosie As String = String.Empty
+                Dim DivisionName As String = String.Empty
                 Select Case ModCommon.ModInfo.Orgcodex
                     Case EnumOrgcodex.UPCSR
-                        Foosie = "Intermediate"
+                        DivisionName = "Intermediate"
                     Case EnumOrgcodex.UPCJR
-                        Foosie = "Beginner"
+                        DivisionName = "Beginner"
                 End Select
                 'SO PRINTING REQ @ LAYER CHG
                 Dim Text As String = ""
-                Text = RtzFontx(EnumSettingsFonts.Standard, 10, True) & RtzJustify(g, HorizontalAlignment.Center, Foosie & " Ends at " & SubsetDivisionRefs(SubsetDivisionRefs.Count - 1), LayoutOffsetX, Width)
+                Text = RtzFontx(EnumSettingsFonts.Standard, 10, True) & RtzJustify(g, HorizontalAlignment.Center, DivisionName & " Ends at " & SubsetDivisionRefs(SubsetDivisionRefs.Count - 1), LayoutOffsetX, Width)
                 ModRtz.PrintLines(g, {Text})
                 ModRtz.PrintLines(g, {"├Halfline┤"})
                 Return True
@@ -363,16 +363,16 @@ Partial Module Rsc
 
     Private Function FenvavoWorkbook_DivisionEndsMessageVerbiage(ByVal g As Graphics, ByVal Width As Integer, ByVal ThisRefx As Integer, ByVal NextRefx As Integer) As List(Of String)
         Dim Text As New List(Of String)
-        Dim Foosie As String = String.Empty
+        Dim DivisionName As String = String.Empty
         Select Case ModCommon.ModInfo.Orgcodex
             Case ModCommon.EnumOrgcodex.UPCSR
-                Foosie = "Intermediate"
+                DivisionName = "Intermediate"
             Case ModCommon.EnumOrgcodex.UPCJR
-                Foosie = "Beginner"
+                DivisionName = "Beginner"
         End Select
         'SO PRINTING REQ @ LAYER CHG
-        Dim Foosie2 As String = RtzFontx(EnumSettingsFonts.Standard, 10, True) & RtzJustify(g, HorizontalAlignment.Center, Foosie & " Ends at " & SubsetDivisionRefs(SubsetDivisionRefs.Count - 1), LayoutOffsetX, Width)
-        Text.Add(Foosie2)
+        Dim DivisionEndsText As String = RtzFontx(EnumSettingsFonts.Standard, 10, True) & RtzJustify(g, HorizontalAlignment.Center, DivisionName & " Ends at " & SubsetDivisionRefs(SubsetDivisionRefs.Count - 1), LayoutOffsetX, Width)
+        Text.Add(DivisionEndsText)
         Return Text
     End Function
 
@@ -392,15 +392,15 @@ Partial Module Rsc
     ''' text when Ref is the last verse of the last breakdown. Otherwise it returns an empty string.
     ''' </summary>
     Private Function FenvavoEndOfMaterialMessage(ByVal Ref As String) As String
-        Dim Foo As String = String.Empty
+        Dim Message As String = String.Empty
         Dim LastSubsetRef As String = SubsetDivisionRefs(SubsetDivisionRefs.Count - 1)
         Select Case CBool(Ref = LastSubsetRef)
             Case True
                 Select Case ModCommon.ModInfo.Orgcodex
                     Case EnumOrgcodex.UPCJR
-                        Foo = "Beginner Verses End Here"
+                        Message = "Beginner Verses End Here"
                     Case EnumOrgcodex.UPCSR
-                        Foo = "Intermediate Verses End Here"
+                        Message = "Intermediate Verses End Here"
                 End Select
             Case Else
                 Dim BreakdownLast = ModSt.TextData.Breakdowns(ModSt.TextData.Breakdowns.Length - 1)
@@ -409,13 +409,13 @@ Partial Module Rsc
                     Case True
                         Select Case ModCommon.ModInfo.Orgcodex
                             Case EnumOrgcodex.UPCJR
-                                Foo = "End of Junior Study"
+                                Message = "End of Junior Study"
                             Case EnumOrgcodex.UPCSR
-                                Foo = "End of Experienced Study"
+                                Message = "End of Experienced Study"
                         End Select
                 End Select
         End Select
-        Return Foo
+        Return Message
     End Function
 
     ''' <summary>
@@ -448,17 +448,17 @@ Partial Module Rsc
             PageHeader.Add(RtzJustify(e.Graphics, HorizontalAlignment.Center, ThirdLine, LayoutOffsetX, WidthMax))
         End If
         'SO COPYRIGHT:
-        Dim Foosie = PackageResource = EnumResource.PackageFenvavoWorkBook Or Resource.ToString.ToUpper.Contains("WORKBOOK")
+        Dim WorkbookFlag = PackageResource = EnumResource.PackageFenvavoWorkBook Or Resource.ToString.ToUpper.Contains("WORKBOOK")
         Select Case Resource
             Case EnumResource.FenvavoStudyScriptures
                 '**CODE 639 FOR STUDY SCRIPTURES PERMISSION INSERT
                 'SO OVERRIDE FOR STUDY SCRIPTURES DENOTED IN A GENERIC FENVAVO PACKAGE
                 If PackageResource = EnumResource.PackageFenvavoWorkBook Then
-                    Foosie = True
+                    WorkbookFlag = True
                 End If
         End Select
         Dim Copyright2 As String = String.Empty
-        Select Case Foosie
+        Select Case WorkbookFlag
             Case True
                 Select Case Resource
                     Case EnumResource.FenvavoStudyScriptures
@@ -507,14 +507,14 @@ Partial Module Rsc
             Dim ParseValue = ModCommon.ParseGeneric(Line)
             For ColIndex As Integer = 1 To ParseValue.Length - 1
                 Dim Entry = ParseValue(ColIndex)
-                Dim Foo = Entry.Bef & Entry.Word & Entry.Aft
-                Dim Wid As Single = ModCommon.MeasureWidth(Foo, Fontx)                  'SO WIDTH OF LINE
+                Dim WordText = Entry.Bef & Entry.Word & Entry.Aft
+                Dim Wid As Single = ModCommon.MeasureWidth(WordText, Fontx)                  'SO WIDTH OF LINE
                 Select Case True
                     Case PosRun + Wid > WidthMax
                         Text.Add("")
                         PosRun = 0
                 End Select
-                Text(Text.Count - 1) &= Foo
+                Text(Text.Count - 1) &= WordText
                 PosRun += Wid
             Next
         Next
@@ -525,7 +525,7 @@ Partial Module Rsc
         CustomConfig = CType(TempConfig, EnumCustomConfig)
         '**CODE FOR "CUSTOM" SIGIL PRINTING TEMPLATES
         '**SO HOOK FOR INDIVIDUAL ADJUSTMENTS RATHER THAN EXPANDING PHYLOSOPHY
-        Dim Foo As New List(Of ModSt.StructEntry)
+        Dim Entrys As New List(Of ModSt.StructEntry)
         Select Case CustomConfig
             Case EnumCustomConfig.Sits
                 Dim xlApp As New Microsoft.Office.Interop.Excel.Application
@@ -545,10 +545,10 @@ Partial Module Rsc
                         If Col1 = "" Or Col2 = "" Then
                             Exit For
                         End If
-                        Dim FooEntry As New ModSt.StructEntry
-                        FooEntry.Text = Col1                    'SO CODE ModPrint.sit62 FOR USE
-                        FooEntry.DisplayAlt = Col2              'SO "" TO DOC SITS REFERENCE
-                        Foo.Add(FooEntry)
+                        Dim Entry As New ModSt.StructEntry
+                        Entry.Text = Col1                    'SO CODE ModPrint.sit62 FOR USE
+                        Entry.DisplayAlt = Col2              'SO "" TO DOC SITS REFERENCE
+                        Entrys.Add(Entry)
                     Loop
                 Next
                 ' Closed without saving and Excel quit before the COM references are released, so
@@ -560,7 +560,7 @@ Partial Module Rsc
                 ModExcel.ExcelReleaseObject(xlWorkBook)
         End Select
         ' Any configuration other than Sits leaves HoldEntrys empty and IMax at zero.
-        HoldEntrys = Foo.ToArray
+        HoldEntrys = Entrys.ToArray
         IMax = HoldEntrys.Length
     End Sub
 End Module
