@@ -73,7 +73,7 @@ Partial Module Rsc
   Private Sub AuxPageAd_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim DocSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
     Dim Xmax As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25 ' 25 is space for page number
-    PrintGutterLeft = CalcGutter(CType(PageCount, EnumPaperSize))
+    PrintGutterLeft = CalcGutter(PageCount)
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 
     PrintY = PrintY
@@ -129,7 +129,7 @@ Partial Module Rsc
   Private Sub AuxPageForward_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim DocSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
     Dim Xmax As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25 ' 25 is space for page number
-    PrintGutterLeft = CalcGutter(CType(PageCount, EnumPaperSize))
+    PrintGutterLeft = CalcGutter(PageCount)
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 
     Dim SkipLines As Single = 12
@@ -197,7 +197,7 @@ Partial Module Rsc
   Private Sub AuxPageBreakdown_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim DocSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
     Dim Xmax As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25 ' 25 is space for page number
-    PrintGutterLeft = CalcGutter(CType(PageCount, EnumPaperSize))
+    PrintGutterLeft = CalcGutter(PageCount)
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 
     PrintY = PrintY
@@ -558,7 +558,7 @@ ExitRecalc:
   Private Sub AuxPageChart_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim DocSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
     Dim Xmax As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25 ' 25 is space for page number
-    PrintGutterLeft = CalcGutter(CType(PageCount, EnumPaperSize))
+    PrintGutterLeft = CalcGutter(PageCount)
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 
     Dim YstartChart As Single = PrintY

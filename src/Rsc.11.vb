@@ -325,7 +325,7 @@ Partial Module Rsc
 		Dim DocSize As Size = New Size(LayoutMarginBounds.Width, CInt(LayoutMarginBounds.Height - ModCommon.TopOfPageY))
 		Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 
-		PrintGutterLeft = CalcGutter(CType(PageCount, ModPrint.EnumPaperSize))
+		PrintGutterLeft = CalcGutter(PageCount)
 
 		' With a single resource page, an even page index draws nothing, lowers the counter
 		' and asks for another page.

@@ -295,7 +295,7 @@ Partial Module Rsc
    ''' are done.
    ''' </summary>
    Private Sub Concordance_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
-      PrintGutterLeft = CalcGutter(CType(PageCount, ModPrint.EnumPaperSize))
+      PrintGutterLeft = CalcGutter(PageCount)
       Dim PrintMarginBounds As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height + PrintHeightAdjust)
       Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 

@@ -799,7 +799,7 @@ Partial Module Rsc
 
         Dim TempSize As New Size(LayoutMarginBounds.Width, CInt(LayoutMarginBounds.Height - TopOfPageY))
 
-        PrintGutterLeft = CalcGutter(CType(PageCount, EnumPaperSize))
+        PrintGutterLeft = CalcGutter(PageCount)
 
         If FillerPageFlag = False Then
 

@@ -254,7 +254,7 @@ Partial Module Rsc
         Dim IStartStart As Integer
         Dim PrintYStart As Single
 
-        ModRtz.PrintGutterLeft = CalcGutter(CType(PageCount, ModPrint.EnumPaperSize))
+        ModRtz.PrintGutterLeft = CalcGutter(PageCount)
 
         ' Past the last verse, the Georg program prints a header-only filler page.
         If IStart > IMax And ProgInfo.Id = EnumProgId.Georg Then FillerPageFlag = True
@@ -533,7 +533,7 @@ Partial Module Rsc
         Dim IndentTextPrint As Integer
         Dim AnswerText As String
 
-        ModRtz.PrintGutterLeft = CalcGutter(CType(PageCount, ModPrint.EnumPaperSize))
+        ModRtz.PrintGutterLeft = CalcGutter(PageCount)
 
         ' The chart uses a wider page area than the margins allow: 25 further left, 75 wider, 35
         ' higher and 70 taller.

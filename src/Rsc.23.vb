@@ -389,7 +389,6 @@ Partial Module Rsc
    ''' </summary>
    Private Sub Officiallists_PrintPage(e As Printing.PrintPageEventArgs, ShrinkageCount As Int32)
 
-      Dim zzzPageBreak As Single
       Dim Printed As Boolean
 
       Dim scaledefault As Single = CalcScale(InResourceParams.PaperSize)
@@ -420,11 +419,11 @@ Partial Module Rsc
             ' Cells past the last entry receive only a header, and Printed is then set for the
             ' footer.
             If OfficialListsStart >= OfficialListsMax Then
-               Select Case CType(InResourceParams.PaperSize, ModPrint.EnumPaperSize)
+               Select Case InResourceParams.PaperSize
                   Case ModPrint.EnumPaperSize._34x112
                      PrintHeader(e, "", "", "", PrintedPageCount, size.Width, 0, True, False, True)
                   Case ModPrint.EnumPaperSize._115x56, ModPrint.EnumPaperSize._23x112
-                     PrintHeaderAlternating(e.Graphics, "", "", PrintedPageCount, size.Width, zzzPageBreak, True, ModCommon.TopOfPageY, Printed, True, False)
+                     PrintHeaderAlternating(e.Graphics, "", "", PrintedPageCount, size.Width, 0, True, ModCommon.TopOfPageY, Printed, True, False)
                End Select
                Printed = True
             Else
@@ -434,7 +433,7 @@ Partial Module Rsc
                      ' A zero OfficialListsMax ends at once, and a True result from the formatter
                      ' means the page is full.
                      Do Until (OfficialListsMax = 0) OrElse OfficialListsStart >= OfficialListsMax
-                        If Officiallists_PrintPage_Format(e.Graphics, size, HoldEntrys, OfficialListsStart, OfficialListsMax, firstpage, True, False, True, True, ShrinkageCount, zzzPageBreak) Then
+                        If Officiallists_PrintPage_Format(e.Graphics, size, HoldEntrys, OfficialListsStart, OfficialListsMax, firstpage, True, False, True, True, ShrinkageCount, 0) Then
                            e.HasMorePages = True
                            Exit Do
                         Else
@@ -478,7 +477,7 @@ Partial Module Rsc
                         End If
                         ForceTopOfPage = False
                         Dim AddSubHeader As Boolean = HoldEntrys(OfficialListsStart).DisplaySubTitle <> ""
-                        If Officiallists_PrintPage_Format(e.Graphics, size, HoldEntrys, OfficialListsStart, OfficialListsMax, firstentry, firstpage, newlist, AddSubHeader, newsub, 0, zzzPageBreak) Then
+                        If Officiallists_PrintPage_Format(e.Graphics, size, HoldEntrys, OfficialListsStart, OfficialListsMax, firstentry, firstpage, newlist, AddSubHeader, newsub, 0, 0) Then
                            e.HasMorePages = True
                            PrintY = TopOfPageY
                            Exit Do

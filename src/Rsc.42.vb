@@ -207,39 +207,39 @@ SizeSet:
    ''' Only the parity of InPage is used, and the paper size comes from InResourceParams. Even pages
    ''' take the negative shift and odd pages the positive one. Sizes not listed return 0.
    ''' </summary>
-   Private Function CalcGutter(InPage As EnumPaperSize) As Integer
+   Private Function CalcGutter(InPage As Integer) As Integer
       Dim Gutter As Integer
       Select Case InResourceParams.PaperSize
          Case EnumPaperSize.Letter, EnumPaperSize.Legal
             Select Case ModInfo.Orgcodex
                Case EnumOrgcodex.AG, EnumOrgcodex.AG_Michigan
-                  If IsEven(CInt(InPage)) Then
+                  If IsEven(InPage) Then
                      Gutter = -10
                   Else
                      Gutter = +10
                   End If
                Case Else
-                  If IsEven(CInt(InPage)) Then
+                  If IsEven(InPage) Then
                      Gutter = -7
                   Else
                      Gutter = 7
                   End If
             End Select
          Case EnumPaperSize.DELUXE_VIRTUAL, EnumPaperSize.DELUXE
-            If IsEven(CInt(InPage)) Then
+            If IsEven(InPage) Then
                Gutter = -5
             Else
                Gutter = +5
             End If
          ' These sizes are asymmetric: even pages move 15 and odd pages move 5.
          Case EnumPaperSize.BASIC_VIRTUAL, EnumPaperSize.BASIC, EnumPaperSize.Stapled
-            If IsEven(CInt(InPage)) Then
+            If IsEven(InPage) Then
                Gutter = -15
             Else
                Gutter = +5
             End If
          Case EnumPaperSize.HORZ_VIRTUAL, EnumPaperSize.HORZ
-            If IsEven(CInt(InPage)) Then
+            If IsEven(InPage) Then
                Gutter = -10
             Else
                Gutter = +10
