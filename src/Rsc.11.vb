@@ -350,8 +350,6 @@ Partial Module Rsc
 							Else
 								Dim StructVerbiageColl As New List(Of Rsc.StructVerbiage)
 								StructVerbiageColl.Add(VerbiageStruct)
-								Dim FontTest As New Font("BlackChanchery", 12)
-								FontTest.Dispose()
 								Dim InstructionPrint As List(Of String) = VerbiagesPrint(e.Graphics, Scale, StructVerbiageColl, LayoutOffsetX, DocSize.Width, 0)
 								PrintLines(e.Graphics, InstructionPrint.ToArray)
 							End If
