@@ -98,8 +98,7 @@ Partial Public Class ListViewEx
     Public Const LVIF_TEXT = &H1
     Public Const LVIF_IMAGE = &H2
 
-    Public Const LVW_FIRST = &H1000
-    Public Const LVM_GETEXTENDEDLISTVIEWSTYLE = LVW_FIRST + 54
+    Public Const LVM_SETEXTENDEDLISTVIEWSTYLE = LVM_FIRST + 54
     Public Const LVS_EX_GRIDLINES = &H1
     Public Const LVS_EX_SUBITEMIMAGES = &H2
     Public Const LVS_EX_CHECKBOXES = &H4
@@ -115,8 +114,6 @@ Partial Public Class ListViewEx
 
     Private HoldSortIndex As Integer
     Private HoldCheckboxStyle As EnumCheckboxStyle
-    Private HoldPrintItemx As Integer
-    Private HoldEmptyText As String
     Private HoldImageLists As ImageList()
 
     ''' <summary>
@@ -216,7 +213,7 @@ Partial Public Class ListViewEx
     Private Sub NewHandleCreated(ByVal o As Object, ByVal e As System.EventArgs) Handles Me.HandleCreated
         Dim m As New Message()
         m.HWnd = Handle
-        m.Msg = LVM_GETEXTENDEDLISTVIEWSTYLE
+        m.Msg = LVM_SETEXTENDEDLISTVIEWSTYLE
         m.LParam = New IntPtr(47)
         m.WParam = IntPtr.Zero
         WndProc(m)
