@@ -8,11 +8,9 @@ Public Module ModDbPassword
         Dim ResultOk As Boolean
 
         If File <> "" Then
-            Dim False1True0 As Boolean = True
-
-            If False1True0 = (DbPasswordsOk.IndexOf(File.ToLower) >= 0) Then
+            If DbPasswordsOk.IndexOf(File.ToLower) >= 0 Then
                 ResultOk = True
-            ElseIf False1True0 = (Password = String.Empty) Then
+            ElseIf Password = String.Empty Then
                 ResultOk = True
             Else
                 With FrmDbPassword
