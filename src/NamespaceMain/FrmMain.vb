@@ -115,8 +115,8 @@ Partial Public Class FrmMain
             }
         'Add resource tiles and images
         For intIndex As Integer = 0 To ThereConfigs.Length - 1
-            Dim SummerTile As New MetroTileItem
-            With SummerTile
+            Dim ResourceTile As New MetroTileItem
+            With ResourceTile
                 ' Tiles are named Tile0, Tile1 and so on in list order.
                 .Name = "Tile" & intIndex.ToString
                 ' Sq and Discussion have images but no list above uses them. A resource with no
@@ -155,8 +155,8 @@ Partial Public Class FrmMain
                 ' the enum value.
                 .Tag = ThereConfigs(intIndex)
             End With
-            AddHandler SummerTile.Click, AddressOf Tile_Click
-            itemPanel1.Items.Add(SummerTile)
+            AddHandler ResourceTile.Click, AddressOf Tile_Click
+            itemPanel1.Items.Add(ResourceTile)
         Next
         FtpVersionCheck(SettingsLocal(0, 0).Bool)
 
@@ -266,29 +266,29 @@ Partial Public Class FrmMain
             Case EnumOrgcodex.JBQ
                 Select Case CurrentResource
                     Case Rsc.EnumResource.Crosswords, Rsc.EnumResource.WordSearch, Rsc.EnumResource.BubbleTest
-                        Dim str0 As String = SqlLsv(_CntOptions.LsvExFilter0)
-                        Dim Str1 As String = SqlLsv(_CntOptions.LsvExFilter1)
+                        Dim SqlPoints As String = SqlLsv(_CntOptions.LsvExFilter0)
+                        Dim SqlCategory As String = SqlLsv(_CntOptions.LsvExFilter1)
                         ' Each list's SQL is wrapped in parentheses so conditions inside one list
                         ' do not bind across the AND.
-                        SqlFilter = "(" & str0 & ") AND (" & Str1 & ")"
+                        SqlFilter = "(" & SqlPoints & ") AND (" & SqlCategory & ")"
 
                 End Select
                 'For tagging right section of output
-                Dim st0 As String = "Kind: "
-                Dim st1 As String = " | Category: "
-                Dim stEnd As String = " | Block: "
+                Dim PartKind As String = "Kind: "
+                Dim PartCategory As String = " | Category: "
+                Dim PartBlock As String = " | Block: "
                 ' Inside the JBQ branch this always matches, so the Block part is always dropped.
                 Select Case ModInfo.Orgcodex
                     Case EnumOrgcodex.JBQ
                         Dim JbqQuesPointsAG As EnumQuesPointsAG()
                         JbqQuesPointsAG = QuesLsvToPoints(_CntOptions.LsvExFilter0)
-                        st0 &= QuesListToDescripPoints(JbqQuesPointsAG)
-                        Dim Str1Category As Integer() = QuesLsvToCategory(_CntOptions.LsvExFilter1)
-                        st1 &= QuesListToDescripCategory(Str1Category, ModInfo.Orgcodex, -1, False)
-                        stEnd = ""
+                        PartKind &= QuesListToDescripPoints(JbqQuesPointsAG)
+                        Dim Categories As Integer() = QuesLsvToCategory(_CntOptions.LsvExFilter1)
+                        PartCategory &= QuesListToDescripCategory(Categories, ModInfo.Orgcodex, -1, False)
+                        PartBlock = ""
 
                 End Select
-                UserSelectedFilters = (st0 & st1 & stEnd).TrimStart("|", " ")
+                UserSelectedFilters = (PartKind & PartCategory & PartBlock).TrimStart("|", " ")
 
             Case Else
                 Select Case CurrentResource
@@ -441,8 +441,8 @@ Partial Public Class FrmMain
 
     Private Sub OptionsInit()
         ' Demo mode turns off breakdown, custom, string and range filters. Chapters stay enabled.
-        Dim ChaptersEnabled As Boolean = DemoMode = False
-        Dim VersesEnabled As Boolean = True
+        Dim BreakdownEnabled As Boolean = DemoMode = False
+        Dim ChaptersEnabled As Boolean = True
         Dim CustomEnabled As Boolean = DemoMode = False
         Dim StringFilterEnabled As Boolean = DemoMode = False
         Dim RangeFilterEnabled As Boolean = DemoMode = False
@@ -453,8 +453,8 @@ Partial Public Class FrmMain
         End Select
 
         With _CntOptions.RangeControl1
-            .EnableBreakdown = ChaptersEnabled
-            .EnableChapters = VersesEnabled
+            .EnableBreakdown = BreakdownEnabled
+            .EnableChapters = ChaptersEnabled
             .EnableCustom = CustomEnabled
             Select Case ModInfo.Orgcodex
                 Case EnumOrgcodex.JBQ
