@@ -62,7 +62,7 @@ Partial Public Class CntOptions
             'Save and initialize
             .Save = True
             ' The range must be assigned before Initialize, which builds the control from it.
-            .gc = RangeFromSettings(EnumSettingsRangeFileType.Main)
+            .SelectedRange = RangeFromSettings(EnumSettingsRangeFileType.Main)
             .Initialize()
         End With
 
@@ -77,9 +77,9 @@ Partial Public Class CntOptions
 
                 LsvExFilter0.CheckBoxes = True
                 LsvExFilter0.CheckboxStyle = ListViewEx.EnumCheckboxStyle.None
-                Dim ale As List(Of EnumListid) =
+                Dim Listids As List(Of EnumListid) =
                     ListidsForOrgcodex(ModInfo.Orgcodex, False, True, True, True, True, False, False, False)
-                ListidSellist(LsvExFilter0, ale, -1, True)
+                ListidSellist(LsvExFilter0, Listids, -1, True)
 
                 ' Row 0 of the list is reused as the master toggle, so the list must hold at least
                 ' one item here.
@@ -89,39 +89,39 @@ Partial Public Class CntOptions
 
                 ' add the columns
                 ' set properties of columns
-                Dim dgvcxwpcb0 As New DataGridViewExWordPatternCheckBoxColumn
-                With dgvcxwpcb0
+                Dim ColCheckbox As New DataGridViewExWordPatternCheckBoxColumn
+                With ColCheckbox
                     .Name = "Checkbox"
                     .Width = 20
                 End With
-                GrdExFilter.Columns.Add(dgvcxwpcb0)
+                GrdExFilter.Columns.Add(ColCheckbox)
 
-                Dim dgvcxwptb0 As New DataGridViewExWordPatternTextBoxColumn
-                With dgvcxwptb0
+                Dim ColText As New DataGridViewExWordPatternTextBoxColumn
+                With ColText
                     .Name = "Title"
                     .ReadOnly = True
                     .Width = 128
                 End With
-                GrdExFilter.Columns.Add(dgvcxwptb0)
+                GrdExFilter.Columns.Add(ColText)
 
-                dgvcxwptb0 = New DataGridViewExWordPatternTextBoxColumn
-                With dgvcxwptb0
+                ColText = New DataGridViewExWordPatternTextBoxColumn
+                With ColText
                     .Name = "Data"
                     .Width = 50
                     ' Data cells accept at most three characters.
                     .MaxInputLength = 3
                     .CellTemplate = New DataGridViewExWordPatternCellBorder
                 End With
-                GrdExFilter.Columns.Add(dgvcxwptb0)
+                GrdExFilter.Columns.Add(ColText)
 
                 ' set properties of rows
                 GrdExFilter.Rows.Add(3)
                 For i As Integer = 0 To 2
                     With GrdExFilter.Rows(i)
-                        ' Row i is tagged with list id 51 + i, so rows 0 to 2 map to 51, 52 and
-                        ' 53.
-                        .Tag = CType(51 + i, EnumListid)
-                        .Cells(1).Value = ListidDescrip(CType(51 + i, EnumListid), False)
+                        ' Row i is tagged with list id WordsStartWith + i, so rows 0 to 2 map to
+                        ' WordsStartWith, WordsEndWith and WordsContain.
+                        .Tag = CType(EnumListid.WordsStartWith + i, EnumListid)
+                        .Cells(1).Value = ListidDescrip(CType(EnumListid.WordsStartWith + i, EnumListid), False)
                     End With
                 Next
         End Select

@@ -256,8 +256,8 @@ Partial Public Class FrmMain
         Dim FilterListids As New List(Of EnumListid)
         Dim FilterEntrys As New List(Of StructEntry)
         Dim SubtitleText As String = String.Empty 'Use of subtitle is meant to be for 'special' things in setting up printing
-        CurrentRange = _CntOptions.RangeControl1.gc
-        Dim CurrentRangeDescrip As String = RangeDescrip(_CntOptions.RangeControl1.gc, EnumRefStyle.Full, ModInfo.Orgcodex = EnumOrgcodex.JBQ, True)
+        CurrentRange = _CntOptions.RangeControl1.SelectedRange
+        Dim CurrentRangeDescrip As String = RangeDescrip(_CntOptions.RangeControl1.SelectedRange, EnumRefStyle.Full, ModInfo.Orgcodex = EnumOrgcodex.JBQ, True)
         Dim AllOkay As Boolean = True
 
         Dim SqlFilter As String = String.Empty

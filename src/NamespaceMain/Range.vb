@@ -2,8 +2,8 @@ Namespace NamespaceMain
     ''' <summary>
     ''' The range the user picks: chapters (one, or from-to with ShowChaptersMulti), a breakdown
     ''' (blocks or units, from-to with ShowBreakdownFromTo), custom verses (from-to references) and
-    ''' the range filter. Set gc and the Show* properties, then Initialize; gc then gives the
-    ''' choice, saved for RangeFromSettings(Main) when Save is set.
+    ''' the range filter. Set SelectedRange and the Show* properties, then Initialize; SelectedRange
+    ''' then gives the choice, saved for RangeFromSettings(Main) when Save is set.
     ''' </summary>
     Public Class Range
         Inherits UserControl
@@ -118,7 +118,7 @@ Namespace NamespaceMain
         End Property
 
         ''' <summary>The range: set it before Initialize; read it for the user's choice (saved when Save is set).</summary>
-        Public Property gc As StructRange
+        Public Property SelectedRange As StructRange
             Get
                 If Initialized Then Range = Current()
                 If Save Then RangeToSettings(EnumSettingsRangeFileType.Main, Range)
@@ -131,7 +131,7 @@ Namespace NamespaceMain
             End Set
         End Property
 
-        ''' <summary>Builds the rows the Show* properties ask for and shows gc in them.</summary>
+        ''' <summary>Builds the rows the Show* properties ask for and shows SelectedRange in them.</summary>
         Public Sub Initialize()
             Initialized = False
             Rads(1).Text = If(ShowBreakdownUnits, "Unit", "Block")

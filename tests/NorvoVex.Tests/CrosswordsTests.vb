@@ -7,7 +7,7 @@ Public Class WordGamesTests
         Try
             Dim Options = Ui.ClickTile(Main, Resource)
             Assert.Equal("Options for: " & Rsc.ResourceDescrip(Resource), Options.LabXDirections.Text)
-            Options.RangeControl1.gc = Range
+            Options.RangeControl1.SelectedRange = Range
             If Setup IsNot Nothing Then Setup(Options)
             Ui.RunClosingDialogs(Sub() Options.ButXGo.PerformClick())
             Assert.NotEmpty(Ui.PreviewPages)
@@ -67,7 +67,7 @@ Public Class WordGamesTests
             Dim Options = Ui.ClickTile(Main, Rsc.EnumResource.WordSearch)
             ' A custom range whose reference was not found, as a validated user can pick it.
             Options.RangeControl1.EnableCustom = True
-            Options.RangeControl1.gc = New StructRange With {.Type = EnumRangeType.Custom}
+            Options.RangeControl1.SelectedRange = New StructRange With {.Type = EnumRangeType.Custom}
             Ui.RunClosingDialogs(Sub() Options.ButXGo.PerformClick())
             Assert.Empty(Ui.PreviewPages)
             Assert.EndsWith(": No valid verses found. Check your range and/or verse filter and try again.", Ui.Dialogs.Single)
@@ -83,8 +83,8 @@ Public Class WordGamesTests
             Dim Options = Ui.ClickTile(Main, Rsc.EnumResource.BubbleTest), Range = Options.RangeControl1
             Assert.Equal(1, Options.LsvExFilter0.Columns.Count)
             Assert.False(Range.EnableCustom Or Range.EnableBreakdown Or Range.EnableRangeFilter)
-            Range.gc = New StructRange With {.Type = EnumRangeType.Custom, .CustomRefxLow = 30, .CustomRefxHigh = 31, .FilterSelect = EnumRangeFilterSelect.Memory}
-            Dim Got = Range.gc
+            Range.SelectedRange = New StructRange With {.Type = EnumRangeType.Custom, .CustomRefxLow = 30, .CustomRefxHigh = 31, .FilterSelect = EnumRangeFilterSelect.Memory}
+            Dim Got = Range.SelectedRange
             Assert.Equal(EnumRangeType.Chapters, Got.Type)
             Assert.Equal(EnumRangeFilterSelect.AllVerses, Got.FilterSelect)
             Assert.Equal("2", Got.Chapters)

@@ -30,7 +30,7 @@ Public Class QuestionsTests
         Dim Main = StartTests.StartAs("BBT")
         Try
             Dim Options = Ui.ClickTile(Main, Rsc.EnumResource.SqTest)
-            Options.RangeControl1.gc = Ui.Chapters("1")
+            Options.RangeControl1.SelectedRange = Ui.Chapters("1")
             ' Checked, then cleared: none picked; the panel stays.
             Ui.RunClosingDialogs(Sub() Options.ButXGo.PerformClick(), PickVerses({1, 2}, True))
             Assert.EndsWith(": No verses selected.", Ui.Dialogs.Single)
@@ -52,7 +52,7 @@ Public Class QuestionsTests
         Dim Main = StartTests.StartAs("BBT")
         Try
             Dim Options = Ui.ClickTile(Main, Rsc.EnumResource.SqTest)
-            Options.RangeControl1.gc = Ui.Chapters("1")
+            Options.RangeControl1.SelectedRange = Ui.Chapters("1")
             ' James 1:7 has no study question in the sample database.
             Ui.RunClosingDialogs(Sub() Options.ButXGo.PerformClick(), PickVerses({6}))
             Assert.Contains(Ui.Dialogs, Function(D) D.EndsWith("No study questions found for the selected verses."))

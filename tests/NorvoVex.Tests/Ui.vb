@@ -71,7 +71,7 @@ Friend Module Ui
         For Each Item As ListViewItem In Options.LsvExConfig.Items
             Item.Checked = (CInt(Val(Item.Tag)) = Config)
         Next
-        Options.RangeControl1.gc = Range
+        Options.RangeControl1.SelectedRange = Range
         If Setup IsNot Nothing Then Setup(Options)
         RunClosingDialogs(Sub() Options.ButXGo.PerformClick())
         Assert.NotEmpty(PreviewPages)
