@@ -187,8 +187,8 @@ Public Module ModCommon
     Public Const CharSmartQuoteRight As String = ChrW(&H201D)
     Public Const NBSP As String = ChrW(160)
     ''' <summary>Colour table entries as used by "├cf…┤".</summary>
-    Public Const html0 As String = "0"
-    Public Const html13 As String = "13"
+    Public Const CfUsed0 As String = "0"
+    Public Const CfLightGray As String = "13"
     Private Const WebSite As String = "https://www.BrideRex.com"
 
     Private ReadOnly Rand As New Random

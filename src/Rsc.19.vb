@@ -66,7 +66,7 @@ Partial Module Rsc
 				Dim QNbrTabX As Integer = 42
 				Dim TitleLine As String = "├Y" & (BoxTop + 3).ToString & "┤" _
 									& RtzFontx(EnumSettingsFonts.Standard, 11, -1, 0, 0) _
-									& "├cf" & html13 & "┤" _
+									& "├cf" & CfLightGray & "┤" _
 									& "├X" & X.ToString & "┤"
 				Select Case FlashcardsConfig
 					Case EnumFlashcardsConfig.QuotesWithRef
@@ -442,7 +442,7 @@ Partial Module Rsc
 
 						Dim BodyDesign As String = RtzFontx(EnumSettingsFonts.Standard, InResourceParams.Fontsize, -1, 0, 0) _
 								 & "├X" & IChap.ToString & "┤" _
-								 & "├cf" & html0 & "┤" 'Book Abbreviation
+								 & "├cf" & CfUsed0 & "┤" 'Book Abbreviation
 						Dim HiliteModeInitial As New ModSt.StructHiliteMode
 						HiliteModeInitial.Mode = EnumHiliteMode.Keywords
 						HiliteModeInitial.Style = EnumHiliteStyle.KeywordsBar
@@ -484,7 +484,7 @@ Partial Module Rsc
 								BodyDesign &= "├X" & IChap.ToString & "┤"
 
 								If ModSt.TextData.Verses(HiliteModeInitial.Refxs(0))._Memory > 0 Then
-									BodyDesign &= "├cf" & html0 & "┤" & RangeFilterImageRtzFromRefx(ModInfo.Orgcodex, HiliteModeInitial.Refxs(0), False, CInt(InResourceParams.Fontsize), False) 'Memory Check
+									BodyDesign &= "├cf" & CfUsed0 & "┤" & RangeFilterImageRtzFromRefx(ModInfo.Orgcodex, HiliteModeInitial.Refxs(0), False, CInt(InResourceParams.Fontsize), False) 'Memory Check
 								End If
 								BodyDesign &= "├X" & IVnum.ToString & "┤" _
 												 & RtzFontx(EnumSettingsFonts.Standard, InResourceParams.Fontsize, 0, 0, 0) _
