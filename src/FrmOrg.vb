@@ -59,13 +59,6 @@ Friend Class FrmOrg
                 Dim Words() As String = DirSub.Name.Split(" ")
                 Dim SeasonAndSub As String = Words(0)
                 Dim Orgcode As String = Words(1)
-                Dim Comment As String = String.Empty
-                If Words.Length > 2 Then
-                    For Ptr = 2 To Words.GetUpperBound(0)
-                        Comment += Words(Ptr) + " "
-                    Next
-                End If
-                Comment = Comment.Trim
                 If ProgInfo.Orgcodes.Contains("/" + Orgcode + "/") Then
                     SeasonAndSubOrgs.Add(SeasonAndSub + "~" + Orgcode)
                 End If
