@@ -32,9 +32,7 @@ Partial Module Rsc
 
       Dim LineHeight As Single
 
-      Dim ChapterMarginLeft As Integer
-
-      Dim PassageX As Integer
+      Dim PreviousChapterKey As Integer
 
       Dim NbrColumnW As Integer
       Dim EndColumnX As Integer
@@ -48,7 +46,7 @@ Partial Module Rsc
       '--inits
       Dim LayoutMarginSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - ModCommon.TopOfPageY)
       Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
-      Dim IsImagePaper As Boolean = CBool(InResourceParams.PaperSize.ToString.ToUpper.Contains("_IMAGE"))
+      Dim IsImagePaper As Boolean = InResourceParams.PaperSize.ToString.ToUpper.Contains("_IMAGE")
       '--end inits
 
       '->AG may skip pages, no verses within a filter section, ... GO
@@ -154,7 +152,6 @@ Partial Module Rsc
          ' EndColumnX is half the width plus the margin. With width 650 at Scale 1 it is 325 + 5 =
          ' 330, the left edge used for the right-hand copy.
          ColumnGap = CInt(5 * Scale)
-         PassageX = CInt(20 * Scale)   'indent the passage
 
          ' NbrColStartX to EndColumns picks the copies of each line. Pass 0 keeps the first-letter
          ' prompt in blanks and pass 1 hides it. Columns prints both side by side, NoPrompting
@@ -192,7 +189,7 @@ Partial Module Rsc
             If ModSt.ForceBreakdownMode = False Then
                If InResourceParams.Range.FilterSelect = ModSt.EnumRangeFilterSelect.AllVerses Then
                   ' A true result from ControlBreak ends this page at a chapter change.
-                  If ControlBreak(ModSt.TextData.Verses(FitbUnits(UnitIndex).RefxLow).ChapterKey, UnitIndex, IStart, ChapterMarginLeft, e) Then Exit For
+                  If ControlBreak(ModSt.TextData.Verses(FitbUnits(UnitIndex).RefxLow).ChapterKey, UnitIndex, IStart, PreviousChapterKey, e) Then Exit For
                End If
             End If
             '==============================================================================
@@ -256,7 +253,6 @@ Partial Module Rsc
 
                YPos = 1
 
-               Dim CLine As Integer = 0 '--line counter of this complete reference
                ' Each text line is parsed on its own. The parsed pieces are then joined with no
                ' separator.
                Dim UnaLines() As String = TempRtz2.Split(vbLf)
@@ -296,7 +292,6 @@ Partial Module Rsc
 
                   Next I3
                   RTZ &= TempRtz
-                  CLine = CLine + 1
                Next UnaLine
 
             Next AY
@@ -688,7 +683,7 @@ Partial Module Rsc
                         If VerseList <> "" Then
                            Dim Verses As String() = VerseList.Split(",")
                            For Each Verse In Verses
-                              Dim StringRef As String = Fields(0) & ":" & Verse.ToString
+                              Dim StringRef As String = Fields(0) & ":" & Verse
                               Dim Refx As Integer = ModSt.RefRefx(StringRef)
                               If Refx = 0 Then
                                  Continue For

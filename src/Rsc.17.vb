@@ -24,9 +24,9 @@ Partial Module Rsc
         Dim XTabs() As Integer
         ReDim XTabs(2)
         Dim XRefx As Integer = CInt(XEntry + (0 * WidthEntry))
-        XTabs(0) = CInt(XRefx + 0)
-        XTabs(1) = CInt(XRefx + 0)
-        XTabs(2) = CInt(XRefx + 15)
+        XTabs(0) = XRefx + 0
+        XTabs(1) = XRefx + 0
+        XTabs(2) = XRefx + 15
 
         Dim LastCardEntry As Boolean
         Dim DivisorPages As Integer = IMax * 2
@@ -227,7 +227,7 @@ Partial Module Rsc
     End Sub
     Public Sub Flashcards_PrintPage_Front(ByVal g As Graphics, ByVal X As Integer, ByVal Y As Integer, ByVal WidthText As Integer, ByVal Height As Integer, ByVal VertGap As Integer, ByVal ResizeFactor As Single, ByVal Ix As Integer, ByVal Refx As Integer, ByVal Nbr As Integer, ByVal Entry As ModSt.StructEntry, ByVal Verbiage As String, ByVal VerbiageFont As Font, ByVal ItemName As String)
         Dim TitleRtz As Boolean
-        Dim Height5 As Integer
+        Dim LogoWidth As Integer
         Dim HeightSm As Single = 13
         Dim HeightXs As Single = 10
 
@@ -333,8 +333,8 @@ Partial Module Rsc
                 Case EnumFlashcardsConfig.FTV
                 Case EnumFlashcardsConfig.OnceUsed, EnumFlashcardsConfig.TwiceUsed
                     BoxStyle = EnumBoxStyle.Round
-                    ' This assignment replaces the font code from 263 with the plain entry text,
-                    ' which is shown in a rounded box.
+                    ' This assignment replaces the font code that Title was declared with by the
+                    ' plain entry text, which is shown in a rounded box.
                     Title = Entry.Text
                 Case EnumFlashcardsConfig.LeaderGuide
                     Title = ModSt.RefxFormat(Entry.Locations(0).Refx, Entry.Locations(0).RefxTo, ModSt.EnumRefStyle.Full)
@@ -382,9 +382,9 @@ Partial Module Rsc
                 Using Img5 As Bitmap = New Bitmap(ModSt.LogoGetFile(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\GARVIRIO Projects\Graphics\Logos", ModInfo.Orgcodex, EnumDivision.None, False, False, FlashcardsLogo.Texts(0), True))
                     ModSt.ImageDraw(g, Img5, EnumAlign.Left, ResizeFactor, 0, 0, False, SettingsColors(0, ColorIn5).Color, Rect5)
                 End Using
-                ' The logo rectangle's width pushes the heading description right, at 329, so the
-                ' text starts after the logo.
-                Height5 = Rect5.Width
+                ' The logo rectangle's width pushes the heading description right, in its ├X…┤
+                ' code below, so the text starts after the logo.
+                LogoWidth = Rect5.Width
             End If
 
             Dim Config As String = SubTitle
@@ -395,7 +395,7 @@ Partial Module Rsc
             Config &= Nbr.ToString
             Dim HeadingDesc As String = FlashcardsLogo.Texts(1)
             If HeadingDesc <> "" Then
-                Heading = "├Y" & (Y + FlashcardsLogo.YstartHorz).ToString & "┤├X" & (X + Height5 + FlashcardsLogo.Tabxs(0)).ToString & "┤" & ModRtz.RtzFontx(EnumSettingsFonts.Standard, FlashcardsLogo.FontSize, If(FlashcardsLogo.FontBold, -1, 0), If(FlashcardsLogo.FontItalic, -1, 0), 0) & HeadingDesc
+                Heading = "├Y" & (Y + FlashcardsLogo.YstartHorz).ToString & "┤├X" & (X + LogoWidth + FlashcardsLogo.Tabxs(0)).ToString & "┤" & ModRtz.RtzFontx(EnumSettingsFonts.Standard, FlashcardsLogo.FontSize, If(FlashcardsLogo.FontBold, -1, 0), If(FlashcardsLogo.FontItalic, -1, 0), 0) & HeadingDesc
             End If
             Heading &= "├Y" & (Y + 7).ToString & "┤" & ModRtz.RtzFontx(EnumSettingsFonts.Standard, HeightSm, 0, 0, 0) & ModRtz.RtzJustify(g, HorizontalAlignment.Right, Config, X, WidthText - 3, "")
             If InfoRight <> "" Then Heading &= "├Y" & (Y + 23).ToString & "┤" & ModRtz.RtzFontx(EnumSettingsFonts.Standard, CSng(HeightSm * 0.75), 0, 0, 0) & ModRtz.RtzJustify(g, HorizontalAlignment.Right, InfoRight, X, WidthText - 3, "")

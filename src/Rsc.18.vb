@@ -470,7 +470,6 @@ Partial Module Rsc
                 If Questions Is Nothing Then Exit Select
 
                 Dim BackupRef = 0
-                Dim Vx = 0
                 For Each SelectEntry In Questions
                     ' Only a question whose RefxLow equals the one just before it is skipped. A
                     ' repeat that comes after a different reference gets another entry.
@@ -478,7 +477,6 @@ Partial Module Rsc
                     Dim HoldEntry As New ModSt.StructEntry
                     HoldEntry.Locations = New ModSt.StructLocation() {New ModSt.StructLocation With {.Refx = SelectEntry.RefxLow}}
                     Entrys.Add(HoldEntry)
-                    Vx += 1
                     BackupRef = SelectEntry.RefxLow
                 Next
 

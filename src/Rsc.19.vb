@@ -56,14 +56,13 @@ Partial Module Rsc
 				BoxBottom = BoxTop + BoxHeight
 				X = BoxLeft + 3
 				Y = BoxTop + 3
-				Dim PDim4w As Integer = BoxWidth - 6
-				Dim PDim4h As Integer = BoxHeight - 6
+				Dim TextAreaWidth As Integer = BoxWidth - 6
+				Dim TextAreaHeight As Integer = BoxHeight - 6
 				Dim BoxLine As String = "├ZBorder" & 0 & "~" & BoxLeft.ToString.Trim _
 							& "~" & BoxRight.ToString.Trim _
 							& "~" & BoxTop.ToString.Trim _
 							& "~" & BoxBottom.ToString.Trim _
 							& "~┤"
-				Dim QNbrTabX As Integer = 42
 				Dim TitleLine As String = "├Y" & (BoxTop + 3).ToString & "┤" _
 									& RtzFontx(EnumSettingsFonts.Standard, 11, -1, 0, 0) _
 									& "├cf" & CfLightGray & "┤" _
@@ -78,10 +77,9 @@ Partial Module Rsc
 						TitleLine &= RefxFormat(HoldEntrys(N).Locations(0).Refx, 0, EnumRefStyle.Full)
 				End Select
 				TitleLine &= RtzJustify(e.Graphics, HorizontalAlignment.Right, (N + 1).ToString, X,
-									  PDim4w - 3) _
+									  TextAreaWidth - 3) _
 					  & "├Halfline┤"
 				Dim Halfline As String = ""
-				Dim TextPrintHeight As Integer = RefFont2.Height
 				Dim RtzLines() As String = Nothing
 				Dim Body As String = String.Empty
 				Dim Fontsize As Single = InResourceParams.Fontsize
@@ -103,9 +101,9 @@ Partial Module Rsc
 							P.FontSize = Fontsize
 							P.Tabs = ModQues.QuesFormatTabs(e.Graphics, SettingsFonts(0, 5).Font)
 							P.SameLineAns = True
-							' QuesKind 6 questions are left out.
+							' Statistical questions are left out.
 							Dim SQds() = ModQues.QuesFileToQd(ModQues.QuesFileOfficial, "QuesRefxLow=" & HoldEntrys(N).Locations(0).Refx.ToString _
-																& " And QuesKind<>" & 6, EnumSortOrder.Key, False)
+																& " And QuesKind<>" & EnumQuesKind.Statistical, EnumSortOrder.Key, False)
 							If SQds IsNot Nothing Then
 								For I As Integer = 0 To SQds.GetUpperBound(0)
 									' Answers are blanked so only the question prints on the
@@ -125,7 +123,7 @@ Partial Module Rsc
 					' Shrinks the body by half a point until its lines plus the half-height
 					' gaps fit the box. Example: 10 lines of 20 units with 2 half lines need
 					' 220 units.
-					If (TextPrintLineHeight * RtzLines.Length) + ((TextPrintLineHeight / 2) * HalflineCount) <= PDim4h Then Exit Do
+					If (TextPrintLineHeight * RtzLines.Length) + ((TextPrintLineHeight / 2) * HalflineCount) <= TextAreaHeight Then Exit Do
 					Fontsize -= 0.5
 				Loop
 				' Prefixing the border tag to the first body line draws the box together with
@@ -225,7 +223,7 @@ Partial Module Rsc
 			IStart = RecordsStart
 			If FillerPageFlag = False Then
 				Dim ColBreak As Integer = CInt(LayoutOffsetX + (PrintDimensions.Width / 2))
-				Dim OrgcodexRec As Integer = 0
+				Dim ColumnBreaks As Integer = 0
 				Dim ColX As Integer = LayoutOffsetX
 				Dim IEnd As Integer = IMax + 1
 				For I As Integer = IStart To IMax
@@ -247,12 +245,12 @@ Partial Module Rsc
 						Case EnumResource.VersesFull
 							Select Case ModInfo.Orgcodex
 								Case EnumOrgcodex.FM
-									Dim RefFrom As Integer = HoldEntrys(I).Locations(0).RefxTo
+									Dim RefTo As Integer = HoldEntrys(I).Locations(0).RefxTo
 									' A RefxTo of 0 means a single verse. Otherwise every
 									' verse from Refx to RefxTo prints with its number in
 									' parentheses.
-									If RefFrom = 0 Then RefFrom = HoldEntrys(I).Locations(0).Refx
-									For J As Integer = HoldEntrys(I).Locations(0).Refx To RefFrom
+									If RefTo = 0 Then RefTo = HoldEntrys(I).Locations(0).Refx
+									For J As Integer = HoldEntrys(I).Locations(0).Refx To RefTo
 										StringAddDelim(BodyText, " (" & TextData.Verses(J).Nbr.ToString & ") ")
 										BodyText &= TextData.Verses(J).Text
 									Next
@@ -268,12 +266,12 @@ Partial Module Rsc
 					Dim TitleLine As String = String.Empty
 					Dim BodyRtzLines() As String = RtzParse(e.Graphics, True, BodyText, ColWidthAvailable)
 					If (BodyRtzLines.Length * LineHeight) + PrintY > LayoutMarginBounds.Height - PrintFooterHeight - PrintFooterGap Then
-						If OrgcodexRec > 0 Then '19Mar12 Fix first entry larger than page 
+						If ColumnBreaks > 0 Then '19Mar12 Fix first entry larger than page 
 							IEnd = I
 							e.HasMorePages = True
 							Exit For
 						Else
-							OrgcodexRec += 1
+							ColumnBreaks += 1
 							ColX = ColBreak + Indent
 							TitleLine = "├ZColumnline" & 0 & "~" & ColBreak.ToString _
 								& "~" & YHeader.ToString _
@@ -349,7 +347,7 @@ Partial Module Rsc
 	End Sub
 
 	Private Sub KeywordBook_PrintPage(e As Printing.PrintPageEventArgs)
-		Dim ILastOrg As Integer
+		Dim INextGroup As Integer
 		Dim TopOfPageYCustom As Integer
 		Select Case InResourceParams.PaperSize
 			Case EnumPaperSize.SplitTablet
@@ -399,7 +397,7 @@ Partial Module Rsc
 				Dim IVnum As Integer = IChap + PrefixCharsPixels
 				Dim IDash As Integer = IVnum + SuffixCharsPixels
 				Dim ITxt As Integer = IDash + DashPixels
-				Dim OrgcodexRec As Integer = 0
+				Dim GroupsPrinted As Integer = 0
 				Dim BodyText As String = String.Empty
 				Dim RefFirst As String = String.Empty
 				Dim RefLast As String = String.Empty
@@ -501,19 +499,19 @@ Partial Module Rsc
 						Dim RtzLinesVerses() As String = RtzParse(e.Graphics, True, BodyDesign, LayoutOffsetX + LayoutMarginBounds.Width)
 						Dim LINEHEIGHT As Integer = CInt(PrintFont.GetHeight(e.Graphics))
 						Dim PageAdd As Integer = (RtzLinesHead.Length + RtzLinesVerses.Length) * LINEHEIGHT
-						If PageAdd + PrintY > (PrintDimensions.Height - PrintFooterHeight) AndAlso OrgcodexRec > 0 Then
-							' A group that does not fit restarts the next page from ILastOrg,
+						If PageAdd + PrintY > (PrintDimensions.Height - PrintFooterHeight) AndAlso GroupsPrinted > 0 Then
+							' A group that does not fit restarts the next page from INextGroup,
 							' the entry after the last printed group. In chronological order
 							' this keeps all keywords that share a verse together.
-							IFinalRec = ILastOrg
+							IFinalRec = INextGroup
 							e.HasMorePages = True
 							Exit For
 						Else
-							OrgcodexRec += 1
+							GroupsPrinted += 1
 							' Dividers go between groups, never above the first group in a
 							' column.
-							If OrgcodexRec > 1 Then
-								Dim Divider As String = RtzDivider("├ZDividerDot~", EnumSettingsColors.Black, CSng(IChap.ToString), LayoutMarginBounds.Width + IChap)
+							If GroupsPrinted > 1 Then
+								Dim Divider As String = RtzDivider("├ZDividerDot~", EnumSettingsColors.Black, IChap, LayoutMarginBounds.Width + IChap)
 								PrintLines(e.Graphics, RtzParse(e.Graphics, True, Divider, LayoutOffsetX + LayoutMarginBounds.Width))
 							End If
 							' Raises the heading 2 units toward the previous content, then
@@ -534,7 +532,7 @@ Partial Module Rsc
 								LetterPrevious = Letter
 							End If
 							BodyText = ""
-							ILastOrg = I + 1
+							INextGroup = I + 1
 						End If
 					End If
 				Next

@@ -69,7 +69,6 @@ Partial Module Rsc
         Dim WidthVerseNbr As Integer
         Dim WidthRefx As Integer
         Dim FontSize As Single
-        Dim FontSizeTracker As Integer
         Dim FontVerseSize As Single
         Dim CurrentChapterx As Integer
         Dim Lines() As String
@@ -120,8 +119,6 @@ Partial Module Rsc
         ' Widths scale with the verse font size: 20 and 70 at 10 pt, and 24 and 84 at 12 pt.
         WidthVerseNbr = CInt(20 * (FontVerseSize / 10))
         WidthRefx = CInt(70 * (FontVerseSize / 10))
-
-        FontSizeTracker = CInt(20 * (FontSize / 10))
 
         ' Without memory verses the verse-number slot is dropped and the reference tab moves left
         ' by the same width. At 10 pt, for example, the tab moves from 70 to 50.
@@ -252,7 +249,6 @@ Partial Module Rsc
         Dim HiliteModeQa As ModSt.StructHiliteMode
         Dim Factor As Single
         Dim IStartStart As Integer
-        Dim PrintYStart As Single
 
         ModRtz.PrintGutterLeft = CalcGutter(PageCount)
 
@@ -314,7 +310,6 @@ Partial Module Rsc
         Next
 
         IStartStart = IStart
-        PrintYStart = PrintY
 
         For Row As Integer = 0 To LayoutRowMax - 1
             LayoutOffsetY = CInt(Row * PdocLocal.DefaultPageSettings.Bounds.Height / LayoutRowMax)
@@ -329,7 +324,6 @@ Partial Module Rsc
                 If FillerPageFlag Then
                     PrintHeaderAlternating(e.Graphics, ResourceDescrip(EnumResource.MemoryVerseSheets), "", PrintedPageCount, PageSize.Width, 0, True, TopOfPageY, FillerPageFlag, True, False)
                 Else
-                    Dim FontSizeDefault As Single = 10 * Factor
                     Dim FontSizePrompt As Single = FontSizePromptStart
                     Dim FontSizeVerse As Single = FontSizeVerseStart
                     Dim Overflow As Boolean = False
@@ -346,7 +340,6 @@ Partial Module Rsc
                         ' 10, the text indent 15 and the verse width 225. The second column starts
                         ' at offset + 264, and the divider line prints at offset + 254.
                         Dim ColumnWidth As Integer = CInt(PageSize.Width / 2)
-                        Dim ColumnWidthInner As Integer = ColumnWidth - ColumnGap
                         Dim ColumnLineGap As Integer = 7
                         Dim ColumnLineX As Integer = LayoutOffsetX + ColumnWidth + ColumnLineGap
                         Dim ColumnX As Integer = LayoutOffsetX
@@ -501,10 +494,8 @@ Partial Module Rsc
         Dim IndentVerse As Integer
         Dim ColumnGap As Integer
         Dim ColumnWidth As Integer
-        Dim ColumnWidthInner As Integer
         Dim WidthPrompt As Integer
         Dim IStartStart As Integer
-        Dim PrintYStart As Single
         Dim BlockMemorys As Object
         Dim ColumnLineGap As Integer
         Dim ColumnLineX As Integer
@@ -567,7 +558,6 @@ Partial Module Rsc
         IndentVerse = 0
         ColumnGap = 10
         ColumnWidth = CInt(PageSize.Width / ColumnMax)
-        ColumnWidthInner = ColumnWidth - ColumnGap
         WidthPrompt = ColumnWidth - IndentPrompt - ColumnGap
 
         Dim ColumnItems(ColumnMax) As List(Of StructMemoryVerseLines)
@@ -630,7 +620,6 @@ Partial Module Rsc
         Next
 
         IStartStart = IStart
-        PrintYStart = PrintY
 
         For Row As Integer = 0 To LayoutRowMax - 1
             LayoutOffsetY = CInt(Row * PdocLocal.DefaultPageSettings.Bounds.Height / LayoutRowMax)

@@ -33,8 +33,6 @@ Partial Module Rsc
         OfficialListsMax = 0
         OfficialListsStart = 0
 
-        Dim PageRatio As Single = CalcScale(InResourceParams.PaperSize)
-
         Select Case OfficiallistsConfig
             Case EnumOfficialListsConfig.ChapterLists
                 OfficialListsChapterLists = OfficiallistsChapterListsGet(InResourceParams.Range)
@@ -50,7 +48,7 @@ Partial Module Rsc
                 ' A Listid of -1 means no single list was requested, so the set is chosen by paper
                 ' size and org; any other Listid is built alone, alphabetically.
                 If InResourceParams.Listid <> -1 Then
-                    ' Every call in this path passes 0 as the second and eighth arguments, where
+                    ' Every call in this path passes 0 as the second and seventh arguments, where
                     ' Officiallists_Init_ChapterLists passes a chapter number and a shrinkage
                     ' count.
                     Officiallists_Init_Add({InResourceParams.Listid}, 0, EnumSortOrder.Alpha, True, False, True, 0, HoldEntrys)
@@ -174,7 +172,8 @@ Partial Module Rsc
                             Select Case ModCommon.ModInfo.Orgcodex
                                 Case EnumOrgcodex.BBT
                                     ' BBT and BBB take their lists from ListidsForOrgcodex; the
-                                    ' two calls differ only in the eighth flag.
+                                    ' two calls differ only in the seventh flag (the eighth
+                                    ' argument, WordGames).
                                     Officiallists_Init_Add(ListidsForOrgcodex(ModCommon.ModInfo.Orgcodex, False, True, False, True, True, True, True, False).ToArray, 0, ModCommon.EnumSortOrder.Alpha, True, False, True, 0, HoldEntrys)
                                 Case EnumOrgcodex.BBB
                                     Officiallists_Init_Add(ListidsForOrgcodex(ModCommon.ModInfo.Orgcodex, False, True, False, True, True, True, False, False).ToArray, 0, ModCommon.EnumSortOrder.Alpha, True, False, True, 0, HoldEntrys)

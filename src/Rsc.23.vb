@@ -196,15 +196,15 @@ Partial Module Rsc
             For Each Entry As ModSt.StructEntry In InEntrys
                If Not Entry.TextTag = tag1 Then
                   tag1 = Entry.TextTag
-                  Dim refs As New List(Of ModSt.StructEntry)
-                  Dim items As New List(Of Int32)
+                  Dim UniqueEntrys As New List(Of ModSt.StructEntry)
+                  Dim SeenRefxs As New List(Of Int32)
                   Dim occurs As Int32 = 0
                   For Each centry As ModSt.StructEntry In InEntrys
                      If centry.TextTag = Entry.TextTag Then
                         occurs += 1
-                        If Not items.Contains(centry.Locations(0).Refx) Then
-                           items.Add(centry.Locations(0).Refx)
-                           refs.Add(centry)
+                        If Not SeenRefxs.Contains(centry.Locations(0).Refx) Then
+                           SeenRefxs.Add(centry.Locations(0).Refx)
+                           UniqueEntrys.Add(centry)
                         End If
                      End If
                   Next
@@ -212,7 +212,7 @@ Partial Module Rsc
                   ' that, a single entry carries the count, so a phrase found 25 times becomes one
                   ' entry with Occurs = 25.
                   If occurs <= 20 Then
-                     OutEntrys.AddRange(refs)
+                     OutEntrys.AddRange(UniqueEntrys)
                   Else
                      Dim newEntry As New ModSt.StructEntry
                      newEntry = Entry
@@ -404,17 +404,13 @@ Partial Module Rsc
       PrintGutterLeft = CalcGutter(PageCount)
 
       Dim y0 As Single = PrintY
-      Dim y1 As Single = TopOfPageY
-      Dim y2 As Single
       Dim ints As Int32 = OfficialListsStart
       For y As Int32 = 0 To LayoutRowMax - 1
-         ' Cell offsets split the page bounds evenly, so with two columns on a width of 850 the
-         ' second starts at 425.
-         Dim offsety As Int32 = y * PdocLocal.DefaultPageSettings.Bounds.Height / LayoutRowMax
-         y2 = y1 + offsety
          For x As Int32 = 0 To LayoutColMax - 1
             OfficialListsStart = ints
             PrintY = y0
+            ' Cell offsets split the page bounds evenly, so with two columns on a width of 850
+            ' the second starts at 425.
             LayoutOffsetX = x * PdocLocal.DefaultPageSettings.Bounds.Width / LayoutColMax
             ' Cells past the last entry receive only a header, and Printed is then set for the
             ' footer.

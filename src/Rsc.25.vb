@@ -220,7 +220,7 @@ Partial Module Rsc
                 PrintHeaderAlternating(e.Graphics, ResourceDescrip(EnumResource.Prompterizer), "", PrintedPageCount, MainBounds.Width, 0, True, TopOfPageY, FillerPageFlag, True, False)
             Else
                 'Normal page
-                Dim ControlBreakSw = 0
+                Dim PreviousChapterKey = 0
                 For N = IStart To IMax
 
                     UpdateProgress(True, N, IMax, "")
@@ -231,11 +231,11 @@ Partial Module Rsc
                                 ' Outside Pririlor, chapter control breaks apply only when all
                                 ' verses are selected and NewPage is set. Pririlor always checks
                                 ' for them.
-                                If ControlBreak(ModSt.TextData.Verses(HoldRefxs(N)).ChapterKey, N, IStart, ControlBreakSw, e) Then Exit For
+                                If ControlBreak(ModSt.TextData.Verses(HoldRefxs(N)).ChapterKey, N, IStart, PreviousChapterKey, e) Then Exit For
                             End If
                         End If
                     Else
-                        If ControlBreak(ModSt.TextData.Verses(HoldRefxs(N)).ChapterKey, N, IStart, ControlBreakSw, e) Then Exit For
+                        If ControlBreak(ModSt.TextData.Verses(HoldRefxs(N)).ChapterKey, N, IStart, PreviousChapterKey, e) Then Exit For
                     End If
 
                     Dim RtzString As String = "├X" & XTab.ToString & "┤"
@@ -252,14 +252,14 @@ Partial Module Rsc
                         RtzString &= RangeFilterImageRtzFromRefx(ModCommon.ModInfo.Orgcodex, HoldRefxs(N), False, CInt(NormalFont.Size), False) & RtzFontx(EnumSettingsFonts.Text, NormalFontsize) & "├X" & XRef.ToString & "┤" & ModSt.RefxFormat(HoldRefxs(N), 0, EnumRefStyle.Mini)
                     End If
 
-                    Dim TextFontx As String = RtzFontx(ModSettings.EnumSettingsFonts.Text, NormalFont.Size)
+                    Dim VerseRtz As String = RtzFontx(ModSettings.EnumSettingsFonts.Text, NormalFont.Size)
 
                     Dim ParseLines = ModSt.ParseText(ModSt.TextData.Verses(HoldRefxs(N)).Text, True, 0, False, "")
                     ' Parsed words start at index 1, and element 0 is skipped.
                     For J = 1 To ParseLines.GetUpperBound(0)
 
                         'Word + bef
-                        TextFontx &= ParseLines(J).Bef
+                        VerseRtz &= ParseLines(J).Bef
 
                         'Bar / box on
                         Dim considerWord As Boolean = False
@@ -274,9 +274,9 @@ Partial Module Rsc
                             If PrompterizerConfig = EnumPrompterizerConfig.BW Then
                                 ' The keyword value, 1 or 2, selects the bar style through the
                                 ' string-to-enum conversion.
-                                TextFontx &= RtzBarHighONx(CType(TextData.Wordxs(ParseLines(J).WordxKey).Keyword.ToString, EnumBarStyle), EnumSettingsColors.Black, False)
+                                VerseRtz &= RtzBarHighONx(CType(TextData.Wordxs(ParseLines(J).WordxKey).Keyword.ToString, EnumBarStyle), EnumSettingsColors.Black, False)
                             ElseIf PrompterizerConfig = EnumPrompterizerConfig.Color Then
-                                TextFontx &= RtzBoxONx(EnumBoxStyle.Square, -1, RtzKeywordColorx(TextData.Wordxs(ParseLines(J).WordxKey).Keyword, True), EnumSettingsColors.White, False)
+                                VerseRtz &= RtzBoxONx(EnumBoxStyle.Square, -1, RtzKeywordColorx(TextData.Wordxs(ParseLines(J).WordxKey).Keyword, True), EnumSettingsColors.White, False)
                             End If
                         End If
 
@@ -285,25 +285,25 @@ Partial Module Rsc
                         ' character, or Substring(0, 1) throws.
                         Dim parts = ParseLines(J).Word.Split("-"c)
                         For K = 0 To parts.GetUpperBound(0)
-                            If K > 0 Then TextFontx &= "-"
-                            TextFontx &= parts(K).Substring(0, 1)
+                            If K > 0 Then VerseRtz &= "-"
+                            VerseRtz &= parts(K).Substring(0, 1)
                         Next
 
                         ' The OFF tag uses the same conditions as the ON tag, so every bar or box
                         ' opened above is closed.
                         If considerWord Then
                             If PrompterizerConfig = EnumPrompterizerConfig.BW Then
-                                TextFontx &= "├BarHighOFF┤"
+                                VerseRtz &= "├BarHighOFF┤"
                             ElseIf PrompterizerConfig = EnumPrompterizerConfig.Color Then
-                                TextFontx &= "├BoxOFF┤"
+                                VerseRtz &= "├BoxOFF┤"
                             End If
                         End If
 
                         'Aft
-                        TextFontx &= ParseLines(J).Aft
+                        VerseRtz &= ParseLines(J).Aft
 
                     Next
-                    Dim LineArray() As String = ModRtz.RtzParse(e.Graphics, True, TextFontx, XText, 0, 0, False, False)
+                    Dim LineArray() As String = ModRtz.RtzParse(e.Graphics, True, VerseRtz, XText, 0, 0, False, False)
                     Dim LineHeight As Integer = NormalFont.GetHeight(e.Graphics)
 
                     ' For example, 3 lines with PrintVertGap 1.2 and a line height of 15 give 54.
@@ -414,7 +414,6 @@ Partial Module Rsc
                 Dim TextLines As New List(Of String)
 
                 Dim PrintLineCount As Integer = 0
-                Dim EntryHeight As Integer = 0
                 Dim Parent As String = ""
 
                 Dim QuesString = RtzFontx(EnumSettingsFonts.Printed, FormatSettings.FontSize) & ModQues.QuesFormat(EnumMarkupScheme.Rtz, e.Graphics, QuestionsQi, QuestionsQds(J), Parent, FormatSettings)
@@ -448,7 +447,7 @@ Partial Module Rsc
 
                 PrintLineCount = QuesLines.Length
 
-                Dim EntryHeightToMeasure = CInt(PrintLineCount * LineHeight)
+                Dim EntryHeightToMeasure = PrintLineCount * LineHeight
                 ' An entry that overflows the first column only ends that column, and the next
                 ' column restarts from IStartAtHeadingStart. Only an overflow in a later column
                 ' stores J as the next start and requests another page.
@@ -521,7 +520,7 @@ Partial Module Rsc
 
         Dim MainBounds As Size
         Dim PrintYAtHeadingStart As Single
-        Dim RefxLowAtHeadingStart As Integer
+        Dim IStartAtHeadingStart As Integer
         Dim RefxHigh2 As Integer
 
         MainBounds = New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
@@ -549,12 +548,12 @@ Partial Module Rsc
         Dim PageQues As New List(Of Integer)
 
         PrintYAtHeadingStart = ModRtz.PrintY
-        RefxLowAtHeadingStart = IStart
+        IStartAtHeadingStart = IStart
 
         For I = 0 To LayoutColMax - 1
 
             ModRtz.PrintY = PrintYAtHeadingStart
-            IStart = RefxLowAtHeadingStart
+            IStart = IStartAtHeadingStart
             LayoutOffsetX = (I * PdocLocal.DefaultPageSettings.Bounds.Width) / LayoutColMax
 
             If FillerPageFlag Then
@@ -562,8 +561,7 @@ Partial Module Rsc
                 PrintHeaderAlternating(e.Graphics, ResourceDescrip(EnumResource.RapidFire), "", PrintedPageCount, MainBounds.Width, 0, True, TopOfPageY, FillerPageFlag, True, False)
             Else
                 'Normal page
-                Dim RefxHigh = IStart + 1
-                Dim PageRefxLow = IStart
+                Dim PageIStart = IStart
                 Dim YPosition As Integer = PrintHeaderAlternatingHeight()
                 Dim DotLineGap As Integer = 5 * ScaleFactor
                 Dim VerseGap As Integer = 3 * ScaleFactor
@@ -573,7 +571,7 @@ Partial Module Rsc
                 Dim LineHeight = ModCommon.MeasureTextHeight(e.Graphics, "X", New Font(ModSettings.SettingsFonts(EnumSettingsFonts.Standard, 1).Font.Name, NormalFontsize))
                 Dim StringHead As String
                 Dim ParseLines() As String
-                IStart = PageRefxLow
+                IStart = PageIStart
                 For J = IStart To IMax
                     UpdateProgress(True, J, IMax, "")
 
@@ -639,15 +637,15 @@ Partial Module Rsc
                     ModRtz.PrintLines(e.Graphics, AssembledLines.ToArray, 0)
 
                     RefxHigh2 = RapidFireParts(J).Sqs(RapidFireParts(J).Sqs.Count - 1).Refx
-                    Dim VerseChapterRefx1 = TextData.Verses(RapidFireParts(J).Sqs(0).Refx).ChapterKey
-                    Dim VerseChapterLow1 = RefxBreakdownx(RapidFireParts(J).Sqs(0).Refx)
-                    Dim VerseChapterRefx2 = -1
-                    Dim VerseChapterLow2 = -1
+                    Dim ChapterKey1 = TextData.Verses(RapidFireParts(J).Sqs(0).Refx).ChapterKey
+                    Dim Breakdownx1 = RefxBreakdownx(RapidFireParts(J).Sqs(0).Refx)
+                    Dim ChapterKey2 = -1
+                    Dim Breakdownx2 = -1
                     ' The lookups for the next verse run only before the last part. Otherwise they
                     ' stay -1.
                     If J < IMax Then
-                        VerseChapterLow2 = RefxBreakdownx(RapidFireParts(J).Sqs(0).Refx + 1)
-                        VerseChapterRefx2 = TextData.Verses(RapidFireParts(J).Sqs(0).Refx + 1).ChapterKey
+                        Breakdownx2 = RefxBreakdownx(RapidFireParts(J).Sqs(0).Refx + 1)
+                        ChapterKey2 = TextData.Verses(RapidFireParts(J).Sqs(0).Refx + 1).ChapterKey
                     End If
                     Dim VersexBlnPageBreak As Boolean = False
                     Select Case ModCommon.ModInfo.Orgcodex
@@ -657,10 +655,10 @@ Partial Module Rsc
                                 Case EnumRapidFireConfig.WithVerses
                                     ' AndAlso binds tighter than OrElse, so this breaks when the
                                     ' next verse exists and its breakdown differs, or whenever the
-                                    ' chapter keys differ. On the last part VerseChapterRefx2
+                                    ' chapter keys differ. On the last part ChapterKey2
                                     ' stays -1, so the flag is always set there, and the J <> IMax
                                     ' check stops it from asking for another page.
-                                    If (VerseChapterLow2 <> -1) AndAlso (Not VerseChapterLow1 = VerseChapterLow2) OrElse (VerseChapterRefx1 <> VerseChapterRefx2) Then
+                                    If (Breakdownx2 <> -1) AndAlso (Not Breakdownx1 = Breakdownx2) OrElse (ChapterKey1 <> ChapterKey2) Then
                                         VersexBlnPageBreak = True
                                     End If
                                 Case EnumRapidFireConfig.WithoutVerses
@@ -668,7 +666,7 @@ Partial Module Rsc
 
                         Case EnumOrgcodex.BBB
                             'Break if page changes, even if chapter is the same
-                            If (VerseChapterLow2 <> -1) AndAlso (Not VerseChapterLow1 = VerseChapterLow2) OrElse (VerseChapterRefx1 <> VerseChapterRefx2) Then
+                            If (Breakdownx2 <> -1) AndAlso (Not Breakdownx1 = Breakdownx2) OrElse (ChapterKey1 <> ChapterKey2) Then
                                 VersexBlnPageBreak = True
                             End If
 
@@ -686,7 +684,7 @@ Partial Module Rsc
                 Next
 
                 'Page range
-                Dim PageHead As String = ModSt.ChapterxFormat(TextData.Verses(RapidFireParts(PageRefxLow).RefxLow).ChapterKey, TextData.Verses(RefxHigh2).ChapterKey, EnumRefStyle.Mini)
+                Dim PageHead As String = ModSt.ChapterxFormat(TextData.Verses(RapidFireParts(PageIStart).RefxLow).ChapterKey, TextData.Verses(RefxHigh2).ChapterKey, EnumRefStyle.Mini)
 
                 Dim BookTitleCond As String = String.Empty
                 Select Case ModCommon.ModInfo.Orgcodex

@@ -41,8 +41,6 @@ Partial Module Rsc
 
         Dim Lines As New List(Of String)
 
-        Dim DocY As Integer = Ystart
-
         Dim YgapReference As Single = 3 * Scale
         Dim YGapEnd As Single = 4 * Scale
 
@@ -401,8 +399,6 @@ Partial Module Rsc
                                                 10 * Factor)
         FontDescriptors(EnumRuleBookElement.Comment) = FontDescriptors(EnumRuleBookElement.Rule)
 
-        Dim WidthSpace As Single = MeasureWidth(" ", FontDescriptors(EnumRuleBookElement.SubHeading))
-
         Dim HeightBlank([Enum].GetNames(GetType(EnumStudyTextIndentx)).Length - 1) As Single
         For Each EnumT As EnumRuleBookElement In [Enum].GetValues(GetType(EnumRuleBookElement))
             HeightBlank(EnumT) = MeasureTextHeight(e.Graphics, "X", FontDescriptors(EnumT))
@@ -414,9 +410,8 @@ Partial Module Rsc
 
         Dim WidthOfASpace As Single = MeasureTextWidth(e.Graphics, "XX", FontDescriptors(EnumRuleBookElement.Rule)) * Factor
 
-        Dim OffsetX, YPrintx, XMax As Single
+        Dim YPrintx, XMax As Single
 
-        OffsetX = 0
         YPrintx = PrintY
 
         XMax = MarginBoundx.Width - PrintMarginLeft
@@ -466,8 +461,7 @@ Partial Module Rsc
                                False)
 
             Else
-                Dim LineCount As Integer = 0
-                Dim IStart1 As Integer = IStart
+                Dim YPos As Integer = 0
                 Dim I As Integer = IStart
 
                 Do Until I > IMax
@@ -530,7 +524,7 @@ Continue1:
                         End If
 
                         If Not I = IStart And BlanksBefore(RuleBookElements(I).Type) > 0 Then
-                            LineCount += BlanksBefore(RuleBookElements(I).Type)
+                            YPos += BlanksBefore(RuleBookElements(I).Type)
                         End If
 
                         Dim Prompt As String = String.Empty
@@ -558,7 +552,7 @@ Continue1:
                                 If NewPageSectionTitle Then
                                     ' A Comment on a section title page is pushed down below the
                                     ' logo area.
-                                    LineCount = 125
+                                    YPos = 125
                                 End If
                                 H = "├X" & OffsetX1 & "┤" & "├Li" & XLi.ToString & "┤"
                                 Prompt = RuleBookElements(I).Rtf
@@ -594,7 +588,7 @@ Continue1:
 
                     Dim BlanksAfterFactor As Single = 2.5
                     Dim NewPageForced2 As Boolean = False
-                    If LineCount + HeightBlank(RuleBookElements(I).Type) * BlanksAfterFactor >
+                    If YPos + HeightBlank(RuleBookElements(I).Type) * BlanksAfterFactor >
                             MarginBoundx.Height - PrintFooterHeight - PrintFooterGap Then
                         NewPageForced2 = True
                     End If
@@ -633,7 +627,7 @@ Continue1:
                         ' Lines that do not fit are stored as carry-over for this column, with the
                         ' font prefix Hq so they keep their font. IStart stays on this element so
                         ' the next page resumes it before anything else.
-                        If LineCount + BlankZpre > MarginBoundx.Height -
+                        If YPos + BlankZpre > MarginBoundx.Height -
                             PrintFooterHeight - PrintFooterGap Then
                             Lines(I2) = Hq & Lines(I2)
                             RuleBookElements(I).CarryoverLines(IColumn).Clear()
@@ -647,7 +641,7 @@ Continue1:
                             GoTo NextLoop
                         End If
 
-                        Dim Sx As String = "├Y" & LineCount.ToString & "┤" &
+                        Dim Sx As String = "├Y" & YPos.ToString & "┤" &
                         "├X" & OffsetX1.ToString & "┤" & Lines(I2)
                         PrintLines(e.Graphics, {Sx}, 0)
 
@@ -688,11 +682,11 @@ Continue1:
                             Case Else
                         End Select
 
-                        LineCount = LineCount + HeightBlank(RuleBookElements(I).Type)
+                        YPos = YPos + HeightBlank(RuleBookElements(I).Type)
 
                     Next
 
-                    LineCount = LineCount + BlanksAfter(RuleBookElements(I).Type)
+                    YPos = YPos + BlanksAfter(RuleBookElements(I).Type)
 
                     I += 1
 
@@ -779,11 +773,7 @@ NextLoop:
         Dim MarginBounds As New Size(LayoutMarginBounds.Width,
                                           CInt(LayoutMarginBounds.Height - TopOfPageY))
 
-        Dim WidthX As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25
-
         PrintGutterLeft = 0
-
-        Dim IStartSaved As Integer = IStart
 
         For IRow As Integer = 0 To LayoutRowMax - 1
 

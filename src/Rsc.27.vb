@@ -41,14 +41,14 @@ Partial Module Rsc
                 Dim OffsetX As Single = 0
 
                 Dim QuestNumberWidth As Single = ModCommon.MeasureWidth("99", New Font(SettingsFonts(EnumSettingsFonts.Text, 0).Font.Name, CSng(LeadingText * 1.2)))
-                Dim QuestWidth As Single = QuestNumberWidth + CSng(5 * Factor)
-                Dim QuestNumberSeparatorWidth As Single = CSng(7 * Factor)
+                Dim QuestWidth As Single = QuestNumberWidth + 5 * Factor
+                Dim QuestNumberSeparatorWidth As Single = 7 * Factor
                 ' Left edge of the right question column; the column divider is drawn here too.
                 Dim QuestStandardMarginX As Single = LayoutOffsetX + WidePage + QuestNumberSeparatorWidth
 
-                Dim LeadingTextNumber As Single = CSng(20 * Factor)
+                Dim LeadingTextNumber As Single = 20 * Factor
                 Dim QuestMaxWidthText As Integer = CInt(WidePage - QuestWidth - LeadingTextNumber)
-                Dim TextNumberIndent As Integer = CInt(QuestWidth + CSng(10 * Factor))
+                Dim TextNumberIndent As Integer = CInt(QuestWidth + 10 * Factor)
                 Dim CheckWidth As Integer = ModCommon.MeasureTextWidth(e.Graphics, "}", New Font(SettingsFonts(EnumSettingsFonts.Text, EnumSettingsLetter.Checkbox).Font.Name, FontSizeAnswer))
                 Dim AnswerIndentX As Integer = CInt(TextNumberIndent + CheckWidth + 5 * Factor)
                 Dim QuestMaxWidthAnswer As Integer = CInt(WidePage - AnswerIndentX - LeadingTextNumber)
@@ -59,8 +59,8 @@ Partial Module Rsc
                 Dim QuestLineHeight As Single = ModCommon.MeasureTextHeight(e.Graphics, "X", New Font(SettingsFonts(EnumSettingsFonts.Text, 0).Font.Name, FontSizeQuest))
                 Dim AnswerLineHeight As Single = ModCommon.MeasureTextHeight(e.Graphics, "X", New Font(SettingsFonts(EnumSettingsFonts.Text, 0).Font.Name, FontSizeAnswer))
 
-                Dim VerticalSpacingBig As Single = CSng(20 * Factor)
-                Dim VerticalSpacingSmall As Single = CSng(15 * Factor)
+                Dim VerticalSpacingBig As Single = 20 * Factor
+                Dim VerticalSpacingSmall As Single = 15 * Factor
                 Dim OptionLineCount As Integer = CInt(PrintHeaderAlternatingHeight)
                 Dim ColumnHeightMax As Integer
                 Dim FirstChapter As Boolean
@@ -294,7 +294,7 @@ Partial Module Rsc
 
                             'For each option.
                             For w As Integer = 0 To AllAnswers.Length - 1
-                                AllAnswers(w) = ModSt.SqFormat(AllAnswers(w), New ModSt.StructHiliteMode, EnumSqBullet.Arrow, 0, LayoutX + TextNumberIndent, LayoutX + AnswerIndentX, AnswerOffset, CStr(1), FontSizeAnswer, True, False, False, False)
+                                AllAnswers(w) = ModSt.SqFormat(AllAnswers(w), New ModSt.StructHiliteMode, EnumSqBullet.Arrow, 0, LayoutX + TextNumberIndent, LayoutX + AnswerIndentX, AnswerOffset, 1, FontSizeAnswer, True, False, False, False)
                             Next
 
                             ModRtz.PrintLines(e.Graphics, AllText, 0)

@@ -51,10 +51,10 @@ Partial Module Rsc
         Dim MessagesBefore() As StructStudyTextMessage = StudyText_GetMessages(PathProgFilesInput & "\TextMessagesBefore" & Divisionx_Title & ".txt")
         Dim MessagesAfter() As StructStudyTextMessage = StudyText_GetMessages(PathProgFilesInput & "\TextMessagesAfter" & Divisionx_Title & ".txt")
 
-        Dim PrintPage As New PrintDocument
+        Dim MeasureDoc As New PrintDocument
         ' Headings and messages are wrapped against printer measurement graphics, so their line
         ' breaks follow the printer's metrics.
-        Dim RTGraphic As Graphics = PrintPage.PrinterSettings.CreateMeasurementGraphics()
+        Dim RTGraphic As Graphics = MeasureDoc.PrinterSettings.CreateMeasurementGraphics()
         Dim VerseList As New List(Of StructVerse)
         Dim Message As StructStudyTextMessage
         Dim Breakdown As StructBreakdown
@@ -136,8 +136,6 @@ Partial Module Rsc
                 End If
 
                 Dim TypeVXV As Boolean = StudyTextTypeVXV(StudyTextConfig)
-                Dim WposIncrement As Integer = 1
-                Dim LineNbr As Integer = 1
                 Dim Text As String = StructVerse.Formatted
                 If TypeVXV Then Text = ModSt.BibleFormattingPurge(Text)
                 Dim TextLine As String = String.Empty
@@ -274,13 +272,13 @@ Partial Module Rsc
                         Breaks(Wpos).Aft = Breaks(Wpos).Aft.Replace("⁞", "") : EmphasisEnd = True
                     End If
                     If Breaks(Wpos).Bef.Contains("╠") Then
-                        Breaks(Wpos).Bef = Breaks(Wpos).Bef.Replace("╠", "") : ParagraphIndented = True : LineNbr = 1
+                        Breaks(Wpos).Bef = Breaks(Wpos).Bef.Replace("╠", "") : ParagraphIndented = True
                         ' Inside a block, out-block or list, a new indented paragraph gets no
                         ' extra spacing.
                         If Not Blockquote And Not OutBlock And Not ListFormat Then BlankLine = True
                     End If
                     If Breaks(Wpos).Bef.Contains("║") Then
-                        Breaks(Wpos).Bef = Breaks(Wpos).Bef.Replace("║", "") : ParagraphNotIndented = True : LineNbr = 1
+                        Breaks(Wpos).Bef = Breaks(Wpos).Bef.Replace("║", "") : ParagraphNotIndented = True
                     End If
                     If Breaks(Wpos).Bef.Contains("▌") Then
                         Breaks(Wpos).Bef = Breaks(Wpos).Bef.Replace("▌", "") : OutBlock = True : BlankLine = True
@@ -312,7 +310,7 @@ Partial Module Rsc
                     If Breaks(Wpos).Aft.Contains("≠") Then
                         Breaks(Wpos).Aft = Breaks(Wpos).Aft.Replace("≠", "") : ListEnd = True
                     End If
-                    If TypeVXV Then ParagraphIndented = True : LineNbr = 1
+                    If TypeVXV Then ParagraphIndented = True
                     ' Only the first poetry marker found counts. Alignx is set to 1 here and
                     ' incremented when a line is opened, so the marker's own line uses the main
                     ' indent and later wrapped lines use the overflow indent. For example, "☼"
@@ -407,11 +405,11 @@ Partial Module Rsc
                     ' the smaller footnote font. Its "╔╗" brackets become "[ ]" for measuring.
                     Dim TextAft As String = ModCommon.BracketsDelete("╔╗", Breaks(Wpos).Aft, Footnote, 0, -1, False)
                     Dim TextOrg As String = Breaks(Wpos).Bef & Breaks(Wpos).Word & TextAft.Trim
-                    Dim MeasureTextWidth As Single = ModCommon.MeasureWidth(TextOrg, FontWord)
+                    Dim WordWidth As Single = ModCommon.MeasureWidth(TextOrg, FontWord)
                     If Not Footnote = String.Empty Then
                         Footnote = Footnote.Replace("╔", "[").Replace("╗", "]")
                         Dim WidthFootnote As Single = ModCommon.MeasureWidth(Footnote, FontFootnote)
-                        MeasureTextWidth += WidthFootnote
+                        WordWidth += WidthFootnote
                     End If
                     ' The verse number's width is counted only on the verse's first word.
                     Dim VerseNbr As Single = 0
@@ -421,7 +419,7 @@ Partial Module Rsc
                         VerseNbr = StudyTextVerseNbrWidth
                     End If
                     Dim LinesSectionHeading As New List(Of String)
-                    Dim SectionsRefxStart As Integer = 0
+                    Dim SectionxStart As Integer = 0
                     Dim SectionsHeadingUnformatted As String = String.Empty
                     ' In force-breakdown mode a heading is produced whenever the section id
                     ' changes. SectionIdLast carries across verses, so a repeated id produces
@@ -434,15 +432,15 @@ Partial Module Rsc
                         End If
                     Else
                         If ModSt.RefxStartsSection(StructVerse.Key, Wpos, False) Then
-                            SectionsRefxStart = StructVerse._Sectionx
+                            SectionxStart = StructVerse._Sectionx
                         End If
-                        If SectionsRefxStart > 0 Then
-                            SectionsHeadingUnformatted = ModSt.TextData.Sections(SectionsRefxStart).Heading
+                        If SectionxStart > 0 Then
+                            SectionsHeadingUnformatted = ModSt.TextData.Sections(SectionxStart).Heading
                             Select Case ModCommon.ModInfo.Orgcodex
                                 Case EnumOrgcodex.AG
                                     ' For AG the reference range after its first space is
                                     ' appended; for example, "Book 2:1-13" adds " (2:1-13)".
-                                    SectionsHeadingUnformatted &= " (" & ModSt.TextData.Sections(SectionsRefxStart).RefRange.Substring(ModSt.TextData.Sections(SectionsRefxStart).RefRange.IndexOf(" ") + 1) & ")"
+                                    SectionsHeadingUnformatted &= " (" & ModSt.TextData.Sections(SectionxStart).RefRange.Substring(ModSt.TextData.Sections(SectionxStart).RefRange.IndexOf(" ") + 1) & ")"
                             End Select
                         End If
                     End If
@@ -457,7 +455,7 @@ Partial Module Rsc
 
                     ' Any of these conditions opens a new line. The last one wraps when the
                     ' running width plus this word would pass the text width.
-                    If TypeVXV Or Bookx > 0 Or Chapterx > 0 Or SectionsRefxStart > 0 Or LinesSectionHeading.Count > 0 Or ParagraphIndented Or ParagraphNotIndented Or PoetryLine Or Centered Or BlankLine Or MeasureTo + MeasureTextWidth > StudyTextTextWidth Then
+                    If TypeVXV Or Bookx > 0 Or Chapterx > 0 Or SectionxStart > 0 Or LinesSectionHeading.Count > 0 Or ParagraphIndented Or ParagraphNotIndented Or PoetryLine Or Centered Or BlankLine Or MeasureTo + WordWidth > StudyTextTextWidth Then
                         MeasureTo = 0
                         Dim VerseNbrStartsLine As Boolean = Wpos = 1 And Not Blockquote
                         Dim Indentx As EnumStudyTextIndentx = EnumStudyTextIndentx.None
@@ -470,7 +468,7 @@ Partial Module Rsc
                         ' a case changes which indent a line gets when several states are on at
                         ' once.
                         Select Case True
-                            Case (Not ModSt.ForceBreakdownMode Or Not (StudyTextConfig = EnumStudyTextConfig.SEC_COLOR)) AndAlso SectionsRefxStart > 0 AndAlso ModSt.TextData.Sections(SectionsRefxStart).Offset > 0
+                            Case (Not ModSt.ForceBreakdownMode Or Not (StudyTextConfig = EnumStudyTextConfig.SEC_COLOR)) AndAlso SectionxStart > 0 AndAlso ModSt.TextData.Sections(SectionxStart).Offset > 0
                                 BlankLine = True
 
                             Case ModSt.ForceBreakdownMode
@@ -549,7 +547,6 @@ Partial Module Rsc
                         ' The running width restarts at the chosen indent. Verse number, word and
                         ' space widths are added after the line is set up.
                         MeasureTo += StudyTextIndent(Indentx)
-                        Dim RefxLow As Integer = StructVerse.Key
                         ' A blank line is not stored as its own line; it becomes a half-line skip
                         ' after the previous line. Before the first line exists there is no
                         ' previous line, so the request is dropped.
@@ -563,7 +560,7 @@ Partial Module Rsc
                             .RefxLow = StructVerse.Key
                             .Bookx = Bookx
                             .Chapterx = Chapterx
-                            .Sectionx = SectionsRefxStart
+                            .Sectionx = SectionxStart
                             .SectionId = StructVerse._SectionId
                             .SectionHeadingLines = LinesSectionHeading
                             .VerseNbrStartsLine = VerseNbrStartsLine
@@ -591,21 +588,19 @@ Partial Module Rsc
                             .MessageAfterLines = New List(Of String)
                         End With
                         ChapterLine += 1
-                        WposIncrement += 1
-                        SectionsRefxStart = 0
+                        SectionxStart = 0
                         Chapterx = 0
                         Bookx = 0
                         ' These are cleared once a line is opened, so book, chapter, section and
                         ' VXV each force only one line per verse. Without this, every later word
                         ' would start its own line.
                         TypeVXV = False
-                        LineNbr += 1
                         Alignx += 1
                     End If
 
                     ' For example, an indent of 20, a verse number of 12, a word of 30 and a space
                     ' of 4 leave MeasureTo at 66 for the next word's wrap test.
-                    MeasureTo += VerseNbr + MeasureTextWidth + WidthSpace
+                    MeasureTo += VerseNbr + WordWidth + WidthSpace
                     ' The first word always opens a line, because ChapterKeyPrior starts at 0 and
                     ' so Chapterx is set, provided the first chapter key is non-zero. LineLast is
                     ' then at least 0 here.
@@ -727,7 +722,7 @@ Partial Module Rsc
         FontBoldItalic.Dispose()
         FontFootnote.Dispose()
         RTGraphic.Dispose()
-        PrintPage.Dispose()
+        MeasureDoc.Dispose()
 #End Region
     End Sub
 

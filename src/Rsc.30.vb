@@ -15,7 +15,7 @@ Partial Module Rsc
         ' With no lines in memory the existing layout file is left as it is.
         If StudyTextLines Is Nothing OrElse StudyTextLines.Length = 0 Then Exit Sub
 
-        Dim SB As New System.Collections.Generic.List(Of String)
+        Dim LayoutLines As New System.Collections.Generic.List(Of String)
 
         For Each LineX In StudyTextLines
 
@@ -27,7 +27,7 @@ Partial Module Rsc
 
             Dim StudyTextWords As String = String.Empty
             If LineX.Words.Count > 0 Then
-                Dim SBWords As New List(Of String)
+                Dim WordFields As New List(Of String)
                 For Each WordX In LineX.Words
                     Dim BoldItalicSymbols As String = String.Empty
                     If WordX.Bold Then BoldItalicSymbols &= "●"
@@ -37,14 +37,14 @@ Partial Module Rsc
                     ' 12, position 3, with prefix "(" and suffix ")" gives "0012|3|<MemoryType
                     ' name>|(|●Lord|)|". The trailing "|" adds an empty sixth field, and the
                     ' reader only uses fields 0 to 5.
-                    SBWords.Add(WordX.Refx.ToString("0000") + "|" + WordX.Wpos.ToString + "|" + WordX.MemoryType.ToString + "|" + WordX.Prefix + "|" + BoldItalicSymbols + WordX.Text + "|" + WordX.Suffix + "|")
+                    WordFields.Add(WordX.Refx.ToString("0000") + "|" + WordX.Wpos.ToString + "|" + WordX.MemoryType.ToString + "|" + WordX.Prefix + "|" + BoldItalicSymbols + WordX.Text + "|" + WordX.Suffix + "|")
                 Next
-                StudyTextWords = Join(SBWords.ToArray, "@")
+                StudyTextWords = Join(WordFields.ToArray, "@")
             End If
 
-            ' SB.Count is taken before the Add, so Linex is the 0-based line number. The reader
-            ' has no case for Linex and takes the position from line order instead.
-            SB.Add("Linex=" + SB.Count.ToString("0000") +
+            ' LayoutLines.Count is taken before the Add, so Linex is the 0-based line number. The
+            ' reader has no case for Linex and takes the position from line order instead.
+            LayoutLines.Add("Linex=" + LayoutLines.Count.ToString("0000") +
                    "~Page=" + LineX.Page.ToString("000") +
                    "~FormatType=" + LineX.FormatType.ToString +
                    "~RefxLow=" + LineX.RefxLow.ToString("0000") +
@@ -63,7 +63,7 @@ Partial Module Rsc
                    "~MessageAfter=" + Join(LineX.MessageAfterLines.ToArray, "|"))
         Next
 
-        Call ModCommon.FileWriteAllText(StudyTextLayoutFi.FullName, Join(SB.ToArray, vbCrLf) + vbCrLf, True)
+        Call ModCommon.FileWriteAllText(StudyTextLayoutFi.FullName, Join(LayoutLines.ToArray, vbCrLf) + vbCrLf, True)
 
     End Sub
 
@@ -90,7 +90,6 @@ Partial Module Rsc
                 ' Every field must contain "=", or Parts(1) throws. Only the text between the
                 ' first and second "=" is used as the value.
                 Dim Parts = ItemX.Split("="c)
-                Dim Name = Parts(0)
                 Dim Value = Parts(1)
                 ' Val gives 0 for text that does not start with a number, so a missing or bad
                 ' number loads as 0.
@@ -148,8 +147,8 @@ Partial Module Rsc
                         End If
                     Case StudyTextLayoutTagWords
                         If Value <> "" Then
-                            Dim WordsSB As String() = Value.Split("@"c)
-                            For Each WordX In WordsSB
+                            Dim WordEntries As String() = Value.Split("@"c)
+                            For Each WordX In WordEntries
                                 ' Relies on the saved word format having at least six "|" fields.
                                 Dim WordP As String() = WordX.Split("|"c)
                                 Dim SaveWord As New Rsc.StructStudyTextWord
