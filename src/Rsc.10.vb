@@ -72,11 +72,9 @@ Partial Module Rsc
 
   Private Sub AuxPageAd_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim DocSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
-    Dim Xmax As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25 ' 25 is space for page number
     PrintGutterLeft = CalcGutter(PageCount)
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 
-    PrintY = PrintY
     Dim YstartAd As Single = PrintY
 
     Dim Section As Integer
@@ -101,12 +99,12 @@ Partial Module Rsc
   Private Sub AuxPageAd_PrintPage_Ad(ByVal g As Graphics, ByVal DocSize As Size, ByVal Scale As Single, ByVal Xstart As Single, ByVal Section As Integer)
 
     Dim Verbiages As List(Of StructVerbiage)
-    Verbiages = VerbiageGetFromCsv(EnumDivision.None, Nothing, CType(EnumResource.AuxPageAd, EnumResource).ToString, CType(EnumSubTag.Image, EnumSubTag).ToString, Section, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
+    Verbiages = VerbiageGetFromCsv(EnumDivision.None, Nothing, EnumResource.AuxPageAd.ToString, EnumSubTag.Image.ToString, Section, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
     If Verbiages.Count > 0 Then
       VerbiageImagePrint(g, DocSize, Scale, Verbiages(0))
     End If
 
-    Verbiages = VerbiageGetFromCsv(EnumDivision.None, Nothing, CType(EnumResource.AuxPageAd, EnumResource).ToString, CType(EnumSubTag.App, EnumSubTag).ToString, Section, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
+    Verbiages = VerbiageGetFromCsv(EnumDivision.None, Nothing, EnumResource.AuxPageAd.ToString, EnumSubTag.App.ToString, Section, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
     If Verbiages.Count > 0 Then
       PreTitle_PrintPage_PrintTitles(g, DocSize, Scale, vbNullString, 1, "")
       Dim tmpList As New List(Of String)
@@ -128,16 +126,14 @@ Partial Module Rsc
 
   Private Sub AuxPageForward_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim DocSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
-    Dim Xmax As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25 ' 25 is space for page number
     PrintGutterLeft = CalcGutter(PageCount)
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 
-    Dim SkipLines As Single = 12
     Dim YstartForward As Single = 0
     Dim Section As Integer = ResourcePageCount
 
     Dim Verbiages As List(Of StructVerbiage)
-    Verbiages = VerbiageGetFromCsv(EnumDivision.None, Nothing, CType(EnumResource.AuxPageForward, EnumResource).ToString, Nothing, Section, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
+    Verbiages = VerbiageGetFromCsv(EnumDivision.None, Nothing, EnumResource.AuxPageForward.ToString, Nothing, Section, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
     If Verbiages.Count > 0 Then
 
       For Row = 0 To LayoutRowMax - 1
@@ -149,17 +145,15 @@ Partial Module Rsc
           PrintY = LayoutOffsetY + YstartForward
           LayoutOffsetX = Col * PdocLocal.DefaultPageSettings.Bounds.Width / LayoutColMax
 
-          Dim Xstart As Integer = LayoutOffsetX
-
           EnumerationCounter = 0
 
           PrintLines(e.Graphics, {$"├Y{PrintY}┤"})
 
           For Each Verbiage In Verbiages
-            If Verbiage.SubTag = CType(EnumSubTag.Image, EnumSubTag).ToString Then
+            If Verbiage.SubTag = EnumSubTag.Image.ToString Then
               VerbiageImagePrint(e.Graphics, DocSize, Scale, Verbiage, True)
             Else
-              If Verbiage.SubTag = CType(EnumSubTag.Divider, EnumSubTag).ToString Then
+              If Verbiage.SubTag = EnumSubTag.Divider.ToString Then
                 Dim PenDivider As New Pen(Color.Black, 2)
                 PenDivider.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
                 Dim x1 As Integer = PrintMarginLeft + LayoutOffsetX + Verbiage.Tabxs(0)
@@ -196,20 +190,18 @@ Partial Module Rsc
 
   Private Sub AuxPageBreakdown_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim DocSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
-    Dim Xmax As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25 ' 25 is space for page number
     PrintGutterLeft = CalcGutter(PageCount)
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 
-    PrintY = PrintY
     Dim YstartInstructions As Single = PrintY
 
-    Dim vInstructions As List(Of StructVerbiage) = VerbiageGetFromCsv(InResourceParams.Division, Nothing, CType(EnumResource.AuxPageBreakdown, EnumResource).ToString, CType(EnumSubTag.Instructions, EnumSubTag).ToString, 1, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
+    Dim vInstructions As List(Of StructVerbiage) = VerbiageGetFromCsv(InResourceParams.Division, Nothing, EnumResource.AuxPageBreakdown.ToString, EnumSubTag.Instructions.ToString, 1, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
     ' The chart and About text are shared by all divisions (section 0). The instructions are
     ' division-specific and read from section 1.
-    Dim vChart As List(Of StructVerbiage) = VerbiageGetFromCsv(EnumDivision.None, Nothing, CType(EnumResource.AuxPageBreakdown, EnumResource).ToString, CType(EnumSubTag.Chart, EnumSubTag).ToString, 0, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
+    Dim vChart As List(Of StructVerbiage) = VerbiageGetFromCsv(EnumDivision.None, Nothing, EnumResource.AuxPageBreakdown.ToString, EnumSubTag.Chart.ToString, 0, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
 
     If vChart.Count > 0 Then
-      Dim vAbout As List(Of StructVerbiage) = VerbiageGetFromCsv(EnumDivision.None, Nothing, CType(EnumResource.AuxPageBreakdown, EnumResource).ToString, CType(EnumSubTag.About, EnumSubTag).ToString, 0, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
+      Dim vAbout As List(Of StructVerbiage) = VerbiageGetFromCsv(EnumDivision.None, Nothing, EnumResource.AuxPageBreakdown.ToString, EnumSubTag.About.ToString, 0, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
 
       For Row = 0 To LayoutRowMax - 1
         LayoutOffsetY = Row * PdocLocal.DefaultPageSettings.Bounds.Height / LayoutRowMax
@@ -234,7 +226,7 @@ Partial Module Rsc
     Select Case ModCommon.ModInfo.Orgcodex
       Case EnumOrgcodex.BBT, EnumOrgcodex.BBB, EnumOrgcodex.AG, EnumOrgcodex.BQF,
             EnumOrgcodex.CMA, EnumOrgcodex.NAZ, EnumOrgcodex.SIM
-        Dim v As List(Of StructVerbiage) = VerbiageGetFromCsv(InResourceParams.Division, Nothing, CType(EnumResource.PreTitle, EnumResource).ToString, CType(EnumSubTag.Image, EnumSubTag).ToString, 0, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
+        Dim v As List(Of StructVerbiage) = VerbiageGetFromCsv(InResourceParams.Division, Nothing, EnumResource.PreTitle.ToString, EnumSubTag.Image.ToString, 0, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
         If v.Count > 0 Then
           VerbiageImagePrint(g, DocSize, Scale, v(0), True)
         End If
@@ -242,7 +234,6 @@ Partial Module Rsc
       Case Else
     End Select
 
-    Dim Ystart As Single = PrintY
     Dim tmpList As New List(Of String)
 
     ' Instructions are printed only when the first entry has text. Chart(0) is read unguarded,
@@ -289,7 +280,7 @@ Partial Module Rsc
 
     Dim c As ModRtz.StructCluster = ModRtz.ClusterInit
     c.Y = Ytop
-    c.FontBody = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, CType(Chart(0).FontSize, Single))
+    c.FontBody = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, Chart(0).FontSize)
     ' Rows are one and a half font heights tall, rounded to an Integer.
     Dim RowHeight As Integer = CInt(c.FontBody.Height * 1.5)
     c.TotalHeightBody = RowHeight
@@ -426,26 +417,26 @@ Partial Module Rsc
     AuxPageChartParams = New StructAuxPageChartParams
     ' Every scalar setting goes through Val, so an absent value becomes 0. Scale 0 is passed
     ' because these lookups carry no drawn sizes.
-    AuxPageChartParams.PageLimit = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, CType(EnumSubTag.PageLimit, EnumSubTag).ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
-    AuxPageChartParams.ColGroupMax = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, CType(EnumSubTag.ColGroupMax, EnumSubTag).ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
+    AuxPageChartParams.PageLimit = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, EnumSubTag.PageLimit.ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
+    AuxPageChartParams.ColGroupMax = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, EnumSubTag.ColGroupMax.ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
     AuxPageChartParams.ColNames = New List(Of String)
-    Dim tmp = VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, CType(EnumSubTag.ColNames, EnumSubTag).ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag))
+    Dim tmp = VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, EnumSubTag.ColNames.ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag))
     ' Column names and widths are "~"-separated lists. Widths are scaled to the paper size as they
     ' are read.
     AuxPageChartParams.ColNames.AddRange(tmp.Split("~"))
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
     AuxPageChartParams.ColWidths = New List(Of Integer)
-    tmp = VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, CType(EnumSubTag.ColWidths, EnumSubTag).ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag))
+    tmp = VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, EnumSubTag.ColWidths.ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag))
     For Each x In tmp.Split("~")
       AuxPageChartParams.ColWidths.Add(Val(x) * Scale)
     Next
-    AuxPageChartParams.RowHeightFactor = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, CType(EnumSubTag.RowHeightFactor, EnumSubTag).ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
-    AuxPageChartParams.RowMax = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, CType(EnumSubTag.RowMax, EnumSubTag).ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
-    AuxPageChartParams.RepeatOnPage = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, CType(EnumSubTag.RepeatOnPage, EnumSubTag).ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
+    AuxPageChartParams.RowHeightFactor = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, EnumSubTag.RowHeightFactor.ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
+    AuxPageChartParams.RowMax = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, EnumSubTag.RowMax.ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
+    AuxPageChartParams.RepeatOnPage = Val(VerbiageAssign(VerbiageGetFromCsv(InResourceParams.Division, Nothing, Resource.ToString, EnumSubTag.RepeatOnPage.ToString, 0, InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)))
 
     ' The chart verbiage is looked up by the current package resource, not by the Resource
     ' argument. At least one Chart entry must exist, or indexing item 0 fails.
-    Dim listVerbiages As List(Of StructVerbiage) = VerbiageGetFromCsv(InResourceParams.Division, Nothing, PackageResources(PackageCount).ToString, CType(EnumSubTag.Chart, EnumSubTag).ToString, 0, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
+    Dim listVerbiages As List(Of StructVerbiage) = VerbiageGetFromCsv(InResourceParams.Division, Nothing, PackageResources(PackageCount).ToString, EnumSubTag.Chart.ToString, 0, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
     AuxPageChartParams.Verbiage = listVerbiages(0)
     Dim PdocMeasuring As New Printing.PrintDocument
     ' Row heights are measured against the default printer's measurement graphics, so the fit
@@ -456,7 +447,7 @@ Partial Module Rsc
 ' rows per page. The font drops by 0.5 until the chart fits within PageLimit pages.
 Recalc:
     If AuxPageChartParams.Font IsNot Nothing Then AuxPageChartParams.Font.Dispose()
-    AuxPageChartParams.Font = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, CType(AuxPageChartParams.Verbiage.FontSize, Single))
+    AuxPageChartParams.Font = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, AuxPageChartParams.Verbiage.FontSize)
     AuxPageChartParams.RowHeight = MeasureTextHeight(gMeasuring, "X", AuxPageChartParams.Font)
     AuxPageChartParams.RowHeight *= AuxPageChartParams.RowHeightFactor
 
@@ -557,7 +548,6 @@ ExitRecalc:
 
   Private Sub AuxPageChart_PrintPage(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim DocSize As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - TopOfPageY)
-    Dim Xmax As Single = LayoutMarginBounds.Width - PrintMarginLeft - 25 ' 25 is space for page number
     PrintGutterLeft = CalcGutter(PageCount)
     Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
 

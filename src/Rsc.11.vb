@@ -434,14 +434,14 @@ Partial Module Rsc
 				For Each FilterEntry As ModSt.StructEntry In InResourceParams.FilterEntrys
 					Dim Pattern As String
 					Dim Concords() As ModSt.StructConcord
-					' Filter values 51, 52 and 53 select words that begin with, end with or
-					' contain the text.
+					' The list ids WordsStartWith, WordsEndWith and WordsContain select words
+					' that begin with, end with or contain the text.
 					Select Case FilterEntry.Value
-						Case 51
+						Case ModSt.EnumListid.WordsStartWith
 							Category = ModQues.EnumQuesCategoryBBX.BeginWith
-						Case 52
+						Case ModSt.EnumListid.WordsEndWith
 							Category = ModQues.EnumQuesCategoryBBX.EndWith
-						Case 53
+						Case ModSt.EnumListid.WordsContain
 							Category = ModQues.EnumQuesCategoryBBX.Contain
 					End Select
 					Pattern = ModQues.QuesSqlWordgamePattern(Category, FilterEntry.Text)
@@ -485,9 +485,9 @@ Partial Module Rsc
 					If RefxEntrys IsNot Nothing Then
 						Dim NewBlanks() As ModTest.StructBlanks = Nothing
 						Select Case Resource
-							' Resources 14 and 15 build blanks word by word. All others build
+							' Crosswords and WordSearch build blanks word by word. All others build
 							' them per verse and are given the blanks collected so far.
-							Case 14, 15
+							Case EnumResource.Crosswords, EnumResource.WordSearch
 								NewBlanks = Blanks_FromTextDoWord(ModSt.TextData.Verses(Refxs(Order(iRefx))).Text, Refxs(Order(iRefx)), RefxEntrys)
 							Case Else
 								NewBlanks = Blanks_FromTextDoVerse(ModSt.TextData.Verses(Refxs(Order(iRefx))).Text, Refxs(Order(iRefx)), RefxEntrys, BlanksOut)

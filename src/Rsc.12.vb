@@ -86,7 +86,6 @@ Partial Module Rsc
                 Dim WrdxUse As Integer = WrdxsUsed(Wrdx)                                                                          'Set WrdxUse (the Wrdx of Word w/ *)
                 Dim WrdxAdds() As Integer = Nothing
                 Dim WrdxAddsCt As Integer = 0
-                Dim TooManyBlanksForThisVerse As Boolean = False
 
                 ' An anchor already inside an earlier window is skipped, so two items never share
                 ' verse words.
@@ -137,8 +136,6 @@ Partial Module Rsc
                             End If
                         End If
 
-                        If WrdxEmpty(0) And WrdxEmpty(1) Or WrdxEmpty(0) And WrdxFilled(1) Or WrdxEmpty(1) And WrdxFilled(0) Then TooManyBlanksForThisVerse = True
-
                         If WrdxFilled(0) And WrdxFilled(1) Then Exit Do
                     Loop
 
@@ -164,7 +161,6 @@ Partial Module Rsc
                     ' QuesCt_Wrdx, so a later anchor can still grow into them.
                     If QuesCt = 6 Then
 
-                        Dim VersePhrase As String = String.Empty
                         ' The upper bound is one more than the window length because slot 0 stays
                         ' empty, matching the parse arrays, which are used from index 1. Example:
                         ' window 5..11 holds 7 words, the array is 0..7 and slots 1..7 are filled.
@@ -176,7 +172,6 @@ Partial Module Rsc
                             ' keeps later anchors out of these words.
                             ParseAster(I).Word = ParseAster(I).Word.Replace("*", "").Replace("_", " ")
                             QuesCt_Wrdx(I) = True
-                            VersePhrase += ParseAster(I).Bef + ParseAster(I).Word + ParseAster(I).Aft
                             WrdxOutx += 1
                             WrdxOut(WrdxOutx) = ParseAster(I)
                             ' Only words still starred (the anchor and any extras not cleared
@@ -219,17 +214,6 @@ Partial Module Rsc
         'Make Entry_Words into "*" - one blank for each Verse.
 
         'Make new VerseText with each Entry in *word.
-
-        Dim QuesCt As Integer
-        Dim Flags() As Boolean = ModTest.ReplaceAsterisksFlags(ModTest.EnumTestType.BlanksSpaced)
-        Select Case ModCommon.ModInfo.Orgcodex
-            Case ModCommon.EnumOrgcodex.BBT
-                QuesCt = 2
-            Case ModCommon.EnumOrgcodex.BBB
-                QuesCt = 1
-            Case Else
-                QuesCt = 3
-        End Select
 
         Dim WordsWithAsterisks As New List(Of String)                                       'Words with * from each Entry.
 
@@ -508,12 +492,12 @@ Partial Module Rsc
 
                     If Not FoundLev AndAlso FilterEntry IsNot Nothing Then                                                      'AutolistEntrys
                         For Each Entry As ModSt.StructEntry In FilterEntry
-                            ' Entry.Value 51, 52 and 53 select begin-with, end-with and contain
-                            ' matching of the word against Entry.Text.
+                            ' Entry.Value WordsStartWith, WordsEndWith and WordsContain select begin-with,
+                            ' end-with and contain matching of the word against Entry.Text.
                             Dim CategoryBBX As ModQues.EnumQuesCategoryBBX : Select Case Entry.Value
-                                Case 51 : CategoryBBX = ModQues.EnumQuesCategoryBBX.BeginWith
-                                Case 52 : CategoryBBX = ModQues.EnumQuesCategoryBBX.EndWith
-                                Case 53 : CategoryBBX = ModQues.EnumQuesCategoryBBX.Contain
+                                Case ModSt.EnumListid.WordsStartWith : CategoryBBX = ModQues.EnumQuesCategoryBBX.BeginWith
+                                Case ModSt.EnumListid.WordsEndWith : CategoryBBX = ModQues.EnumQuesCategoryBBX.EndWith
+                                Case ModSt.EnumListid.WordsContain : CategoryBBX = ModQues.EnumQuesCategoryBBX.Contain
                             End Select
                             If ModQues.QuesWordBeginContainEnd(CategoryBBX, ParseArg2(Wrdx).Word, Entry.Text) Then FoundLev = True
                         Next
@@ -620,7 +604,6 @@ Partial Module Rsc
 
                     If QuesCt = 6 Then
 
-                        Dim VersePhrase As String = String.Empty
                         Dim WrdxOut(ResultWrdx(1) - ResultWrdx(0) + 1) As ModCommon.StructParse
                         Dim WrdxOutx As Integer = 0
 
@@ -634,7 +617,6 @@ Partial Module Rsc
                                     ParseArg2(I).Word = ParseArg2(I).Word.Replace("-", "")
                             End Select
                             QuesCt_Wrdx(I) = True
-                            VersePhrase += ParseArg2(I).Bef + ParseArg2(I).Word + ParseArg2(I).Aft
                             WrdxOutx += 1
                             WrdxOut(WrdxOutx) = ParseArg2(I)
                             WrdxOut(WrdxOutx).Common = Not WrdxAster(I)

@@ -73,7 +73,6 @@ Partial Module Rsc
 			'pop blank test quesitons by order of appearance until blanksreqd are allocated
 
 
-            '20110608 Tdl 591	
             'initially all blanks were converted from the bible to blanks based upon verse serial position
             'a a restrcition was put on the creation of the blanks based upon serial count ratios of the
             'answers to the questions and the verses
@@ -163,7 +162,7 @@ Partial Module Rsc
         'Test Answers
         '------------
         Dim TestaMax As Integer = BubbleTestTas.Length
-        Dim PageCountx As Integer
+        Dim AnswersPrinted As Integer
         ' One pass prints every index, because 3 * LinesMax >= Length, so this loop ends after its
         ' first iteration. An empty answer list gives 0 rows and also ends.
         Do
@@ -172,23 +171,23 @@ Partial Module Rsc
             ' integer.
             Dim LinesMax As Integer = Int((BubbleTestTas.Length / 3) + 0.9)
             For Line As Integer = 0 To LinesMax - 1
-                For TempRow As Integer = 0 To 2
+                For AnswerCol As Integer = 0 To 2
                     ' Answers fill column by column. With 4 rows, column 0 holds answers 0-3,
                     ' column 1 holds 4-7 and column 2 holds 8-9.
-                    Dim TestAX As Integer = TempRow * LinesMax + Line
+                    Dim TestAX As Integer = AnswerCol * LinesMax + Line
                     If TestAX <= BubbleTestTas.GetUpperBound(0) Then
-                        Dim TestACol As Integer = TempRow * LineWidth
+                        Dim TestACol As Integer = AnswerCol * LineWidth
                         Dim TestACodex As String = ModTest.TestCodeConvert(TestAX)
                         ' Right-aligns each code within a 70-unit slot, so the ". " separators
                         ' line up in each column.
                         TestACol += 70 - ModCommon.MeasureTextWidth(e.Graphics, TestACodex, ModRtz.PrintFont)
                         RtfPage &= "├X" & TestACol.ToString & "┤" & TestACodex & ". " & BubbleTestTas(TestAX).Text.Replace("+", " ")
-                        PageCountx = PageCountx + 1
+                        AnswersPrinted = AnswersPrinted + 1
                     End If
-                Next TempRow
+                Next AnswerCol
                 RtfPage &= Chr(10)
             Next Line
-            TestaMax = TestaMax - PageCountx
+            TestaMax = TestaMax - AnswersPrinted
         Loop Until TestaMax <= 0
 
         RtfPage &= ModRtz.RtzDivider("├ZDividerDot~", ModSettings.EnumSettingsColors.Black, 0, e.MarginBounds.Width)
@@ -203,7 +202,6 @@ Partial Module Rsc
         '--------------
         Dim QuestionIndent As Integer = e.MarginBounds.Width / 2
         Dim OptionIndent As Integer = 6
-        Dim OptionLineCount As Integer = 1
         Dim BulletFont As New Font("Wingdings 3", 12)
         Dim BulletX As Integer = ModCommon.MeasureTextWidth(e.Graphics, "}", BulletFont)
         BulletFont.Dispose()
@@ -278,7 +276,6 @@ Partial Module Rsc
 
             Dim TempLine(TempLineMaxLimit - 1) As String
             Dim TempLine1 As String = String.Empty
-            Dim BracketIf As Integer
             For I As Integer = 0 To TempLineMaxLimit - 1
                 Dim J As Integer = TempLineMaxLimit + I
                 TempLine1 = ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, 10, 0, 0, 0)
@@ -289,8 +286,6 @@ Partial Module Rsc
                     TempLine1 &= ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Wingdings3, 12, 0, 0, 0) & "}"
                     TempLine1 &= ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, 10, 0, 0, 0)
                 End If
-                'crement linecount by number of brackets
-                BracketIf = BracketIf + ModCommon.IndexOfCount(TempLineType(I), "[")
                 'insert text for Option
                 TempLine1 &= "├X" & BulletX.ToString & "┤" & TempLineType(I)
                 TempLine1 &= "├X" & (QuestionIndent + OptionIndent).ToString & "┤"
@@ -301,8 +296,6 @@ Partial Module Rsc
                         TempLine1 &= ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Wingdings3, 12, 0, 0, 0) & "}"
                         TempLine1 &= ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, 10, 0, 0, 0)
                     End If
-                    'crement linecount by number of brackets
-                    BracketIf = BracketIf + ModCommon.IndexOfCount(TempLineType(J), "[")
                     'insert text for Option
                     TempLine1 &= "├X" & (QuestionIndent + BulletX + OptionIndent).ToString & "┤" & TempLineType(J)
 
@@ -422,7 +415,6 @@ Partial Module Rsc
             Dim VerseWidth As Integer = e.MarginBounds.Width * (1 - WidthPercent) 'Verse
             Dim VerseLeftMargin As Integer = MainWidth + 5
             Dim VerseX As Integer = VerseLeftMargin + 5
-            Dim VerseY As Integer = ModRtz.PrintY
 
             If CommentaryVerse Then
                 'guide lines
@@ -590,7 +582,6 @@ Partial Module Rsc
 
                             If LineHeightTotal + ContentYLineNext + ContentYStart > e.MarginBounds.Height - ModRtz.PrintFooterHeight Then
 
-                                '20110201 Tdl 1229
                                 If RtfTemp1(Line).Length >= "├Halfline┤".Length Then
                                     If RtfTemp1(Line).Substring(0, "├Halfline┤".Length) = "├Halfline┤" Then
                                         ' A line that starts with a half-line marker gets a line

@@ -303,16 +303,15 @@ Partial Module Rsc
          FillerPageFlag = True
       End If
 
-      Dim CurrentLists(0 To LayoutColMax - 1) As EnumListid
       Dim TopPrintY As Single = PrintY
-      Dim StartStart As Integer = IStart
+      Dim IStartPage As Integer = IStart
 
-      For LayoutColIcon As Integer = 0 To LayoutColMax - 1
+      For LayoutCol As Integer = 0 To LayoutColMax - 1
          PrintY = TopPrintY
-         IStart = StartStart
+         IStart = IStartPage
          ' For example, with a page width of 1100 and two layout columns, column 1 starts at the
          ' gutter plus 550.
-         LayoutOffsetX = CInt(PrintGutterLeft + (LayoutColIcon * PdocLocal.DefaultPageSettings.Bounds.Width / LayoutColMax))
+         LayoutOffsetX = CInt(PrintGutterLeft + (LayoutCol * PdocLocal.DefaultPageSettings.Bounds.Width / LayoutColMax))
 
          Dim PrintHeadHeight As Integer = CInt(PrintHeaderAlternatingHeight)
          PrintY += PrintHeadHeight
@@ -322,12 +321,12 @@ Partial Module Rsc
          Dim ColLetters As String = String.Empty
 
          If FillerPageFlag = False Then
-            Dim IconDividerX As Integer = 0
+            Dim DividerX As Integer = 0
             Select Case ConcordanceConfig
                Case EnumConcordanceConfig.TwoColumns, EnumConcordanceConfig.TwoColumnsLists
                   ' The two-column configurations split the margin width in half. The second text
                   ' column and its divider line start here.
-                  IconDividerX = CInt(LayoutOffsetX + (PrintMarginBounds.Width / 2))
+                  DividerX = CInt(LayoutOffsetX + (PrintMarginBounds.Width / 2))
             End Select
 
 
@@ -343,40 +342,36 @@ Partial Module Rsc
 
             Select Case ModInfo.Orgcodex
                Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR
-                  Xtab = MeasureTextWidth(CType(e.Graphics, Graphics), "ZZZ 99:99", FontVerse)
+                  Xtab = MeasureTextWidth(e.Graphics, "ZZZ 99:99", FontVerse)
 
                Case Else
-                  Xtab = MeasureTextWidth(CType(e.Graphics, Graphics), "ZZ 99:99", FontVerse)
+                  Xtab = MeasureTextWidth(e.Graphics, "ZZ 99:99", FontVerse)
             End Select
-            Dim XDash As Single = MeasureTextWidth(CType(e.Graphics, Graphics), "–", FontVerse)
+            Dim XDash As Single = MeasureTextWidth(e.Graphics, "–", FontVerse)
 
             Dim Xsection As Single
             Dim Xbodyref As Single
             Dim Xcont As Single
             Dim Xbeginend As Single
-            Dim Xverse2 As Single
-            Dim Xdots As Single
             Select Case ConcordanceConfig
                Case EnumConcordanceConfig.SingleColumn
                   Xbodyref = 160.0!
                   Xcont = 50.0!
                   Xbeginend = 70.0!
-                  Xverse2 = 90.0!
-                  Xdots = Xbodyref - 10
                Case EnumConcordanceConfig.TwoColumns, EnumConcordanceConfig.TwoColumnsLists
                   Xsection = 15 * Scale
                   Xbodyref = Xsection + Xfont
             End Select
             ' References sit at Xbodyref. The dash goes after a reference-width slot (Xtab) plus 2
             ' scaled units, and the verse text goes after the dash.
-            Dim XbodyrefVerseCont As Single = CSng((Xbodyref + Xtab + 2 * Scale))
-            Dim Xverse As Single = CSng(XbodyrefVerseCont + XDash + 2 * Scale)
+            Dim XbodyrefVerseCont As Single = Xbodyref + Xtab + 2 * Scale
+            Dim Xverse As Single = XbodyrefVerseCont + XDash + 2 * Scale
             Dim Xverselinecont2 As Single = 20.0!
 
             Dim Xverseend As Single
             Select Case ConcordanceConfig
                Case EnumConcordanceConfig.SingleColumn
-                  Xverseend = CSng(PrintMarginBounds.Width - Xverse - 10)
+                  Xverseend = PrintMarginBounds.Width - Xverse - 10
                Case EnumConcordanceConfig.TwoColumns, EnumConcordanceConfig.TwoColumnsLists
                   ' For example, a margin width of 700 and an Xverse of 120 leave 350 - 120 - 15 =
                   ' 215 for the context text.
@@ -408,9 +403,9 @@ Partial Module Rsc
                If Concordances(j).Text <> "" Then
                   Select Case ConcordanceConfig
                      Case EnumConcordanceConfig.SingleColumn
-                        ColumnFeedY = CSng(YhlineHt * 1!)
+                        ColumnFeedY = YhlineHt * 1!
                      Case EnumConcordanceConfig.TwoColumns, EnumConcordanceConfig.TwoColumnsLists
-                        ColumnFeedY = CSng(YhlineHt * 2!)
+                        ColumnFeedY = YhlineHt * 2!
                   End Select
                End If
 
@@ -430,8 +425,8 @@ Partial Module Rsc
 
                   ' Right-hand column rows are indented 20 past the divider. The column-line tag
                   ' carries the divider X, the column top IY and the height down to the footer.
-                  Xnoreset = CInt(IconDividerX + Xverselinecont2)
-                  Rtz0 = "├ZColumnline" & 0 & "~" & IconDividerX.ToString & "~" & IY.ToString & "~" &
+                  Xnoreset = CInt(DividerX + Xverselinecont2)
+                  Rtz0 = "├ZColumnline" & 0 & "~" & DividerX.ToString & "~" & IY.ToString & "~" &
                             (PrintMarginBounds.Height - IY - PrintFooterHeight).ToString & "┤"
                   Rtz0 &= "├Y" & IY.ToString & "┤"
                End If
@@ -446,8 +441,6 @@ Partial Module Rsc
 
                   If Concordances(j).OccursLineCount > 1 Then
                      Rtz &= RtzFontx(EnumSettingsFonts.Standard, ConcordanceFontsizeVerse, 0, -1, 0) & " CONTINUED..." & vbNewLine
-                  Else
-                     CurrentLists(LayoutColIcon) = Concordances(j).FenvavoListid
                   End If
 
                End If
@@ -492,7 +485,7 @@ Partial Module Rsc
                         Case EnumOrgcodex.UPCSR, EnumOrgcodex.UPCJR
                            ' References outside the subset division are boxed in gray.
                            If Not SubsetDivisionRefs.Contains(TextData.Verses(Concordances(j).Concord.Location.Refx).Ref) Then
-                              RefNew = RtzBoxONx(EnumBoxStyle.Square, CType(-1, EnumSettingsColors), EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) & RefNew & "├BoxOFF┤"
+                              RefNew = RtzBoxONx(EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) & RefNew & "├BoxOFF┤"
                            End If
                      End Select
                      Rtz &= RtzFontx(EnumSettingsFonts.Text, ConcordanceFontsizeRef, 0, 0, 0)
@@ -582,7 +575,7 @@ Partial Module Rsc
             End Select
          End If
 
-      Next ' LayoutColIcon
+      Next ' LayoutCol
 
       ' print a filler page if the page count must be made even
       If ProgInfo.Id = EnumProgId.Pririlor And IStart > IMax And InResourceParams.MakePageCountEvenFlag And IsOdd(PageCount) _

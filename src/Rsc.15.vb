@@ -75,8 +75,6 @@ Partial Module Rsc
         Dim XStart As Integer
         Dim YStart As Integer
 
-        Dim ThisRefx As Integer
-
         Select Case Compass
             Case EnumCompass.East
                 YStart = 12
@@ -91,8 +89,6 @@ Partial Module Rsc
                 Call Crosswords_GridAssign(Compass, New Point(XStart, YStart), 0, 0, 1)
 
         End Select
-
-        ThisRefx = RangeChaptersMax(Range)
 
         ' Each pass places at most one answer, scanning all unused Blanks. The first answer is
         ' already placed, so at most BlanksMax - 1 passes are needed.
@@ -207,7 +203,7 @@ Partial Module Rsc
         Dim XC_End As Integer
         Dim YC_End As Integer
 
-        CompassAddEnd(Compass, CStr(Blanks(S).Qa(0).Answer), Pt, XAdd, YAdd, XC_End, YC_End)
+        CompassAddEnd(Compass, Blanks(S).Qa(0).Answer, Pt, XAdd, YAdd, XC_End, YC_End)
 
         'Check is made against list of first letters of all words to determine if it will cause an error (join with another word)
         If Pt.X >= 0 And XC_End <= GridXMax - 1 And XC_End >= 0 And Pt.Y >= 0 And YC_End <= GridYMax - 1 And YC_End >= 0 Then
@@ -237,9 +233,9 @@ Partial Module Rsc
                     XC = Pt.X
                     YC = Pt.Y
 
-                    Dim Word As Char
+                    Dim AnswerChar As Char
 
-                    For Each Word In Blanks(S).Qa(0).Answer
+                    For Each AnswerChar In Blanks(S).Qa(0).Answer
 
                         ' The crossing cell already holds the matching letter and its side
                         ' neighbours belong to the crossed word, so it is exempt from both tests.
@@ -248,7 +244,7 @@ Partial Module Rsc
                             ' Every other cell must be empty or already hold the same letter. The
                             ' two cells beside it, across the word's direction, must be empty, so
                             ' the new word never lies alongside another.
-                            If CrosswordsGrid(XC, YC).Letter = "" Or CrosswordsGrid(XC, YC).Letter = Word Then
+                            If CrosswordsGrid(XC, YC).Letter = "" Or CrosswordsGrid(XC, YC).Letter = AnswerChar Then
 
                                 Select Case Compass
 
@@ -331,10 +327,10 @@ Partial Module Rsc
         XC = Pt.X
         YC = Pt.Y
 
-        Dim Word As Char
-        For Each Word In Blanks(s).Qa(0).Answer
+        Dim AnswerChar As Char
+        For Each AnswerChar In Blanks(s).Qa(0).Answer
 
-            CrosswordsGrid(XC, YC).Letter = Word
+            CrosswordsGrid(XC, YC).Letter = AnswerChar
 
             ' Each word through a crossing cell appends it again, so CrosswordsPt can hold the
             ' same point more than once.
@@ -371,8 +367,8 @@ Partial Module Rsc
         Dim f As Font
         Dim fNumber As Font
 
-        Dim TextHold As String
-        Dim TextVertical As String
+        Dim TextAcross As String
+        Dim TextDown As String
 
         Dim YEndClues As Integer 'Y position after ACROSS and DOWN clues are printed
 
@@ -415,8 +411,8 @@ Partial Module Rsc
         Dim CellPen As New Pen(Color.Black, 0.5)
         Dim TextBrush As New SolidBrush(Color.Black)
 
-        TextHold = "├\ul1┤├\b1┤ACROSS├\b0┤├\ul0┤"
-        TextVertical = "├\ul1┤├\b1┤DOWN├\b0┤├\ul0┤"
+        TextAcross = "├\ul1┤├\b1┤ACROSS├\b0┤├\ul0┤"
+        TextDown = "├\ul1┤├\b1┤DOWN├\b0┤├\ul0┤"
 
         YEndClues = CInt(PrintY)
 
@@ -456,10 +452,10 @@ Partial Module Rsc
                             If CrosswordsGrid(X, iY).Clues(i) <> "" Then
 
                                 Select Case i
-                                    Case 1
-                                        TextHold &= vbLf & n.ToString & "├Li" & 25 & "┤" & CrosswordsGrid(X, iY).Clues(i)
-                                    Case 2
-                                        TextVertical &= vbLf & n.ToString & "├Li" & 25 & "┤" & CrosswordsGrid(X, iY).Clues(i)
+                                    Case EnumCompass.East
+                                        TextAcross &= vbLf & n.ToString & "├Li" & 25 & "┤" & CrosswordsGrid(X, iY).Clues(i)
+                                    Case EnumCompass.South
+                                        TextDown &= vbLf & n.ToString & "├Li" & 25 & "┤" & CrosswordsGrid(X, iY).Clues(i)
 
                                 End Select
 
@@ -492,9 +488,9 @@ Partial Module Rsc
 
         'Clues
 
-        Y += 5 '20180102 BUG FIX
+        Y += 5
 
-        CluesPrint(e, 9, 25, Y, TextHold, TextVertical)
+        CluesPrint(e, 9, 25, Y, TextAcross, TextDown)
 
         CellBrush.Dispose()
         CellPen.Dispose()
@@ -510,7 +506,7 @@ Partial Module Rsc
         PrintFooter(e, ModListViewExReport.EnumReportsFooter.Permitted, "", EnumSettingsFonts.Standard, e.MarginBounds.Width, e.MarginBounds.Height, True, False)
 
         ' Uses IStart after the increment above, so the page for IMax is still printed.
-        e.HasMorePages = IStart <= IMax '20180102
+        e.HasMorePages = IStart <= IMax
 
     End Sub
     Private Sub Discussion_Init(ByVal TempConfig As EnumDiscussionConfig)
@@ -556,7 +552,7 @@ Partial Module Rsc
 
         End Select
 
-        Dim YPrintMaxPrevious As Integer
+        Dim BookPrev As Integer
         Dim LineIndentAuto As Integer
 
         If FillerPageFlag = False Then
@@ -568,7 +564,7 @@ Partial Module Rsc
             For i3 As Integer = IStart To IMax
                 UpdateProgress(True, i3, IMax, "")
 
-                If ControlBreak(RefxBookx(Discussion(i3).Refx, False), i3, IStart, YPrintMaxPrevious, e) = True Then
+                If ControlBreak(RefxBookx(Discussion(i3).Refx, False), i3, IStart, BookPrev, e) = True Then
                     Exit For
 
                 End If
@@ -640,19 +636,19 @@ Partial Module Rsc
 
         'The building and storage of a line is done using an intermediate array of structures
 
-        Dim PrintWidth As Integer
+        Dim ColumnHeight As Integer
 
         Select Case InResourceParams.PaperSize
 
             Case EnumPaperSize.DELUXE_VIRTUAL, EnumPaperSize.DELUXE
-                ResourceFontsize = 7 : ResourceColWidth = 215 : PrintWidth = 725 ' Scaled print size
+                ResourceFontsize = 7 : ResourceColWidth = 215 : ColumnHeight = 725 ' Scaled print size
 
             Case EnumPaperSize.BASIC_VIRTUAL, EnumPaperSize.BASIC, EnumPaperSize.Stapled
                 'Column width of 150 allows the Endnote to appear in a narrower width thereby reducing the required column width (reduce DASH dot distance)
-                ResourceFontsize = 7 : ResourceColWidth = 150 : PrintWidth = 630 ' Scaled print size
+                ResourceFontsize = 7 : ResourceColWidth = 150 : ColumnHeight = 630 ' Scaled print size
 
             Case EnumPaperSize.Letter
-                ResourceFontsize = 9 : ResourceColWidth = 350 : PrintWidth = 975   ' Normal print size
+                ResourceFontsize = 9 : ResourceColWidth = 350 : ColumnHeight = 975   ' Normal print size
 
         End Select
 
@@ -662,9 +658,9 @@ Partial Module Rsc
         Dim TempFont As New Font(SettingsFonts(0, EnumSettingsFonts.Standard).Font.Name, ResourceFontsize)
         Dim LineHeight As Integer = TempFont.Height
 
-        ' PrintWidth serves as the column height. For example, a 12-unit line on Letter gives
-        ' CInt(975 / 12) = 81 rows.
-        ResourceRowMax = CInt(PrintWidth / LineHeight)
+        ' The column holds ColumnHeight / LineHeight rows. For example, a 12-unit line on Letter
+        ' gives CInt(975 / 12) = 81 rows.
+        ResourceRowMax = CInt(ColumnHeight / LineHeight)
 
         'Add Literal elements to controls calculated width
         'One time calculation per resource
@@ -688,7 +684,6 @@ Partial Module Rsc
             ' throws an index error.
             TextSplit = T.Split(CType("~", Char))
 
-            Dim Private_Ref As String = TextSplit(0)
             ThisRefx = RefRefx(TextSplit(0))
 
             Dim Private_Tag As String = TextSplit(1)
@@ -748,7 +743,7 @@ Partial Module Rsc
 
             'Sort DISPLAY
             If iLayoutRow = 0 And iLayoutColRow = 0 Then
-                ReDim Preserve TempHold(CInt(((iLayoutCol + 1) * ResourceRowMax) + iLayoutRow - 1))
+                ReDim Preserve TempHold(((iLayoutCol + 1) * ResourceRowMax) + iLayoutRow - 1)
 
             End If
 
@@ -870,13 +865,11 @@ Partial Module Rsc
                             Dim LineArray() As String = PrintText(RowTextBreakedIndex).Split(CType("~", Char))
 
                             Dim TextRe As String = LineArray(0) 'Column 1
-                            Dim TextVerse As String = LineArray(1) 'Column 2
-                            Dim TextTag As String = LineArray(2)
 
                             Text = Text & RtzFontx(EnumSettingsFonts.Standard, ResourceFontsize, 0, 0, 0)
 
                             If TextRe <> "" Then
-                                Text = Text & "├X" & CStr(LayoutOffsetX + ColX(RowTextBreakedIndex)).ToString & "┤" & LineArray(0) & "├RtzDots" & CStr(LayoutOffsetX + ColX(RowTextBreakedIndex) + TagWidth - 2).ToString & "┤" &
+                                Text = Text & "├X" & (LayoutOffsetX + ColX(RowTextBreakedIndex)).ToString & "┤" & LineArray(0) & "├RtzDots" & (LayoutOffsetX + ColX(RowTextBreakedIndex) + TagWidth - 2).ToString & "┤" &
                                     "├X" & (LayoutOffsetX + ColX(RowTextBreakedIndex) + TagWidth).ToString & "┤" & LineArray(1)
 
                             End If

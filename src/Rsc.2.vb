@@ -255,7 +255,7 @@ Partial Friend Module Rsc
                             ' verbiage CSV has at least one row for it, so renaming a member drops
                             ' or adds its page.
                             For Each TempResource As EnumResource In [Enum].GetValues(GetType(EnumResource))
-                                If CType(TempResource, EnumResource).ToString.StartsWith("AuxPage") Then
+                                If TempResource.ToString.StartsWith("AuxPage") Then
                                     Dim VerbiageExists = VerbiageGetFromCsv(InResourceParams.Division, "", TempResource.ToString, "", 0,
                                                                             InResourceParams.PaperSize, 0, InResourceParams.ColorFlag)
                                     If VerbiageExists.Count > 0 Then ResourceAdd(TempResource, 0)
@@ -727,7 +727,7 @@ Partial Friend Module Rsc
                     ' upper-cased, so a description such as "Junior" gives "JUN". A description
                     ' shorter than three characters makes Substring throw. A blank masters version
                     ' adds nothing because the leading space is trimmed off.
-                    PdfName += ProductNbr + DivisionDescrip(InResourceParams.Division, False, (InResourceParams.Division = EnumDivision.UPCSR_Experienced)).Substring(0, 3).ToUpper.ToString + "-" + PdfItem + (" " + InResourceParams.FenvavoMastersVersionNbr).TrimEnd
+                    PdfName += ProductNbr + DivisionDescrip(InResourceParams.Division, False, (InResourceParams.Division = EnumDivision.UPCSR_Experienced)).Substring(0, 3).ToUpper + "-" + PdfItem + (" " + InResourceParams.FenvavoMastersVersionNbr).TrimEnd
                     ' Replace is case-sensitive and changes every "-DELUXE" in the whole name, not
                     ' only the one from PdfItem.
                     PdfName = PdfName.Replace("-DELUXE", "-QUIZBOOK") '' Special case for Masters, which otherwise will have two confusingly different names

@@ -43,7 +43,6 @@ Partial Module Rsc
         Dim Delux() As EnumPaperSize = {EnumPaperSize.DELUXE, EnumPaperSize.DELUXE_VIRTUAL}
         Dim Basic() As EnumPaperSize = {EnumPaperSize.BASIC, EnumPaperSize.BASIC_VIRTUAL}
         Dim Letter() As EnumPaperSize = {EnumPaperSize.Letter}
-        Dim Horz() As EnumPaperSize = {EnumPaperSize.HORZ, EnumPaperSize.HORZ_VIRTUAL}
         Dim Strip() As EnumPaperSize = {EnumPaperSize.HORZ}
         Dim DeluxBasic() As EnumPaperSize = {EnumPaperSize.DELUXE, EnumPaperSize.BASIC,
                                              EnumPaperSize.DELUXE_VIRTUAL, EnumPaperSize.BASIC_VIRTUAL}
@@ -103,7 +102,7 @@ Partial Module Rsc
               Case EnumResource.PackageQuizBookDeluxe : PaperSizes = {EnumPaperSize.DELUXE_VIRTUAL}
               Case EnumResource.FenvavoColorCodedPages, EnumResource.FenvavoConcordance, EnumResource.FenvavoStudyScriptures,
                  EnumResource.FenvavoStudyPkg, EnumResource.FENVAVOWorkbook, EnumResource.FenvavoFlashcards,
-                 EnumResource.PackageConcordanceLists, CType(62, EnumResource), CType(63, EnumResource) :
+                 EnumResource.PackageConcordanceLists, EnumResource.PackageFenvavoWorkBook, EnumResource.PackageFenvavoStudyPkg :
                 PaperSizes = Letter
             End Select
 

@@ -106,16 +106,16 @@ Partial Module Rsc
 
         'on the BASIC version of a document
         'reset the forecolors to the basic report layout
-        ColorHold(0) = SettingsColors(0, 10).Color
-        ColorHold(1) = SettingsColors(0, 1).Color
-        ColorHold(2) = SettingsColors(0, 2).Color
+        ColorHold(0) = SettingsColors(0, EnumSettingsColors.Used3).Color
+        ColorHold(1) = SettingsColors(0, EnumSettingsColors.Used1).Color
+        ColorHold(2) = SettingsColors(0, EnumSettingsColors.Used2).Color
         Select Case ModInfo.Orgcodex
             ' AG and AUW keep their own colors.
             Case EnumOrgcodex.AG, EnumOrgcodex.AUW
             Case Else
-                SettingsColors(0, 1).Color = Color.LawnGreen
-                SettingsColors(0, 2).Color = Color.RoyalBlue
-                SettingsColors(0, 10).Color = Color.Firebrick
+                SettingsColors(0, EnumSettingsColors.Used1).Color = Color.LawnGreen
+                SettingsColors(0, EnumSettingsColors.Used2).Color = Color.RoyalBlue
+                SettingsColors(0, EnumSettingsColors.Used3).Color = Color.Firebrick
         End Select
 
 
@@ -339,7 +339,7 @@ PrintNextPage:
 
                     Case EnumResource.LeaderGuide, EnumResource.LeaderGuideSampler
                         Select Case CurrentConfig
-                            Case 3
+                            Case EnumLeaderGuideConfig.MemoryVerseSheets
                                 MemoryVerseSheets_PrintPage(e)
                             Case Else
                                 LeaderGuide_PrintPage(e)
@@ -493,7 +493,7 @@ NewSection:
                 End If
             End If
 
-            'bug fix for Topical Bible list type where manual setting of a keyword page limit can cause the page
+            'Topical Bible list type: a manual setting of a keyword page limit can cause the page
             'limit to be reached before the keyword section ends and prevents execution in the section started on.
             'basically we are turning off the IStart counter if the print page limit has already been reached
             If PdocLocal.PrinterSettings.ToPage > 0 And PageCount >= PdocLocal.PrinterSettings.ToPage Then
@@ -576,7 +576,7 @@ EndPrint:
     ''' All three adjusts are reset first, so no value carries over from the previous resource.
     ''' </summary>
     Private Sub PrintPage_MarginAdjustments()
-        Dim CreateOfficalListsBBTBook As Boolean
+        Dim ShiftMarginLeft As Boolean
 
         PrintMarginLeftAdjust = 0
         PrintMarginTopAdjust = 0
@@ -589,14 +589,14 @@ EndPrint:
                             Case EnumResource.FenvavoStudyScriptures
                                 Select Case FenvavoStudyScripturesConfig
                                     Case EnumFenvavoStudyScripturesConfig.Portrait, EnumFenvavoStudyScripturesConfig.Landscape
-                                        CreateOfficalListsBBTBook = True
+                                        ShiftMarginLeft = True
                                 End Select
                             Case EnumResource.FenvavoStudyPkg, EnumResource.FENVAVOWorkbook, EnumResource.PackageFenvavoStudyPkg
-                                CreateOfficalListsBBTBook = True
+                                ShiftMarginLeft = True
                         End Select
                         ' The left shift of 15 applies only to Letter paper for AG and AUW with
                         ' these resources.
-                        If CreateOfficalListsBBTBook Then PrintMarginLeftAdjust = 15
+                        If ShiftMarginLeft Then PrintMarginLeftAdjust = 15
                 End Select
                 ' Every Letter page gets 15 more layout height.
                 PrintHeightAdjust = 15

@@ -97,8 +97,6 @@ Partial Module Rsc
         LeaderGuideUnits.Clear()
         LeaderGuideUnits.AddRange(LeaderGuideUnitsX)
 
-        Dim PrivateMessagesPrefix As New List(Of String)
-
 
         'Validate that each Ref is used once
         Dim RefxUsage(ModSt.TextData.Verses.GetUpperBound(0)) As Integer
@@ -284,10 +282,6 @@ PrintPageNbr:
 
     Private Sub LeaderGuide_PrintPage_DrawUnits(g As Graphics, DocSize As Size, Scale As Single, Xstart As Single, Ystart As Single, Unit As StructUnit)
 
-        Dim VerseSets As New List(Of String)
-
-        Dim FontMemoryVerse As New Font(SettingsFonts(0, EnumSettingsFonts.ArialBlack).Font.Name, 18, FontStyle.Bold)
-        Dim FontSD As New Font(SettingsFonts(0, EnumSettingsFonts.ArialBlack).Font.Name, 12, FontStyle.Bold)
         Dim ColumnStartForRead As Integer = 0
         Dim ColumnWidthForRead As Integer = 45
         ' An even page reads Parts(0) and an odd page reads Parts(1), so every unit needs at least
@@ -302,8 +296,8 @@ PrintPageNbr:
         Dim ColumnReadY As Single = Ystart - 10
         Dim ColumnReadHeight As Single
 
-        Dim VerseromanTitle As String = "Have students take turns reading " & ModSt.RefxFormat(Unit.Parts(ColumnStartForRead).RefxLow, Unit.Parts(ColumnStartForRead).RefxHigh, ModSt.EnumRefStyle.Mini) & " aloud using their Study Guide."
-        LeaderGuide_PrintPage_DrawReadTheText(g, VerseromanTitle, ColumnReadX, ColumnReadWidth, ColumnReadY, ColumnReadHeight)
+        Dim ReadVerbiage As String = "Have students take turns reading " & ModSt.RefxFormat(Unit.Parts(ColumnStartForRead).RefxLow, Unit.Parts(ColumnStartForRead).RefxHigh, ModSt.EnumRefStyle.Mini) & " aloud using their Study Guide."
+        LeaderGuide_PrintPage_DrawReadTheText(g, ReadVerbiage, ColumnReadX, ColumnReadWidth, ColumnReadY, ColumnReadHeight)
 
         'Rapid FireColumnX
         Dim ColumnRapidFireX As Single = Xstart + ColumnWidthForRead
@@ -346,7 +340,6 @@ PrintPageNbr:
         Dim ystart As Integer = LayoutOffsetY
 
         'Section Header
-        Dim FontTitle As New Font(SettingsFonts(0, EnumSettingsFonts.ArialBlackSmall).Font.Name, 30, FontStyle.Bold)
         Dim Blockx As Integer
         Dim Title As String = "BBB Made Easy Suppy List"
         Dim Line1 As String = "├Y" & ystart.ToString & "┤" &
@@ -363,13 +356,6 @@ PrintPageNbr:
         Const RowFontSize2 As Single = 8
         Dim RowHeightStart As Single = PrintMarginTop + PrintY - 5
         Const ColCount As Integer = 2
-        Dim LeaderGuideUnitx As Integer
-        For i As Integer = 0 To LeaderGuideUnits.Count - 1
-            If LeaderGuideUnits(i).Blockx = Blockx Then
-                LeaderGuideUnitx = i
-                Exit For
-            End If
-        Next
         Dim FontDayHeading As New Font(SettingsFonts(0, EnumSettingsFonts.ArialBlackSmall).Font.Name, 15, FontStyle.Bold)
         Dim DayWidth As Single = PrintMarginLeft + x + FontDayHeading.Height + HeaderHeight
         Dim DayX As Single = DayWidth
@@ -393,7 +379,6 @@ PrintPageNbr:
             Cluster.Y = StartingRowHeight
             Cluster.FontBody = New Font(SettingsFonts(0, EnumSettingsFonts.Arial).Font.Name, RowFontSize1)
             Cluster.HeightFactor = 0.65
-            Dim TotalHeight As Single = 0
             For Colx As Integer = 0 To ColCount - 1
                 Dim Cell As StructCell = CellInit()
                 With Cell
@@ -411,7 +396,6 @@ PrintPageNbr:
                 Cluster.Cells.Add(Cell)
 
                 DayX += Cell.Width
-                TotalHeight += Cell.Width
 
             Next
             Dim HeightDay As Single = ClusterDraw(g, Cluster)
@@ -434,7 +418,6 @@ PrintPageNbr:
                 Next
                 Dim Height As Single = ClusterDraw(g, RowCluster)
                 StartingRowHeight += Height
-                LeaderGuideUnitx += 1
             Next
 
             DayX += FontDayHeading.Height + 20
@@ -474,7 +457,6 @@ PrintPageNbr:
             PrintLines(g,
               LeaderGuide_PrintPage_DrawHeading(g, EnumSettingsFonts.ArialBlack, 16, Xstart, -1, Ystart, "Relay Quote Game " & (Gamex + 1).ToString, "", NextStartY), 0)
 
-            Dim RowSpacing As Single = 20
             Dim FontSize As Single = 15
             Dim BodyX As Single = Xstart + 25
             Dim BodyY As Single = Ystart + NextStartY + FontSize

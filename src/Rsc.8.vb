@@ -2,7 +2,6 @@ Partial Module Rsc
     Private Sub LeaderGuide_PrintPage_DrawWorksheet(ByVal g As System.Drawing.Graphics, ByVal ResolutionFactor As Single, ByVal DocSize As Drawing.Size, ByVal Xstart As Integer, ByVal Ystart As Integer, ByVal Pagex As Integer)
         ' Callers pass Xstart unscaled. Every later X here is already in device units.
         Xstart = Xstart * ResolutionFactor
-        Dim BlockFont As New Font(ModSettings.SettingsFonts(0, ModSettings.EnumSettingsFonts.SelectAKey_TEXT).Font.Name, 30, System.Drawing.FontStyle.Bold)
         Dim BlockHead As String = "BBB WORKSHEET FOR PRACTICE – Block "
         Dim HeadN As String = BlockHead & LeaderGuideWorksheet(Pagex).Blockx.ToString & ""
         Dim HeadX As Single = Xstart + 10
@@ -90,7 +89,7 @@ Partial Module Rsc
             ' height plus the gap out from Xstart.
             Dim SessionLeft As Integer = Xstart - (SessionHeight * ResolutionFactor) - SessionGapFromTopOfTheBox
             Dim SessionTop As Integer = Y
-            DrawTextVertical(g, Color.Black, SettingsColors(0, GridYMax).Color, MyFontHead, EnumAlign.Left, "Session " & SessionX.ToString, DocSize, SessionLeft, SessionTop, SessionHeight)
+            DrawTextVertical(g, Color.Black, SettingsColors(0, ModSettings.EnumSettingsColors.LeaderGuideBackground).Color, MyFontHead, EnumAlign.Left, "Session " & SessionX.ToString, DocSize, SessionLeft, SessionTop, SessionHeight)
             Dim S As String = "CIRCLE BBB BUCKS EARNED PER PLAYER FOR EACH UNIT (MIN 25, MAX 50)"
             Dim Font As Font = New Font("Arial", 8, System.Drawing.FontStyle.Bold)
             Dim MaxWidth As Single = GridBounds(1) - GridBounds(0)
@@ -130,7 +129,6 @@ Partial Module Rsc
         Next
     End Sub
     Private Sub Homework_Init(ByVal TempConfig As EnumRapidFireConfig)
-        Dim Config As Object = TempConfig
         LeaderGuideUnits.Clear()
         LeaderGuide_Init_Units(EnumResource.LeaderGuide)
         ' IMax is the last index, so the page loop visits every unit from index 0.
@@ -140,17 +138,17 @@ Partial Module Rsc
     Private Sub Homework_PrintPage(ByVal e As Printing.PrintPageEventArgs)
         Dim CurrentUnit As StructUnit
         Dim Scale As Single
-        Dim r As Single
+        Dim BasePrintY As Single
         Dim DocSize As Drawing.Size = New Drawing.Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height - ModCommon.TopOfPageY)
         Scale = CalcScale(InResourceParams.PaperSize)
         If IStart > IMax And ModCommon.ProgInfo.Id = EnumProgId.Pririlor Then FillerPageFlag = True
         ModRtz.PrintGutterLeft = CalcGutter(PageCount)
         CurrentUnit = LeaderGuideUnits(IStart)
-        r = ModRtz.PrintY
+        BasePrintY = ModRtz.PrintY
         ' Each layout column repeats the same page content. Every column restarts at the Y
-        ' position saved in r, offset by LayoutOffsetY.
+        ' position saved in BasePrintY, offset by LayoutOffsetY.
         For ColX As Integer = 0 To LayoutColMax - 1
-            ModRtz.PrintY = (LayoutOffsetY) + r
+            ModRtz.PrintY = (LayoutOffsetY) + BasePrintY
             ' Columns divide the full page width evenly. For example, a width of 1100 with two
             ' columns gives offsets 0 and 550.
             LayoutOffsetX = ((ColX * PdocLocal.DefaultPageSettings.Bounds.Width) / LayoutColMax)
@@ -164,23 +162,18 @@ Partial Module Rsc
                         ModCommon.UpdateProgress(True, IStart, IMax, "")
                         PrintHeaderAlternating(e.Graphics, ResourceDescrip(EnumResource.Homework), HeadLeft, PrintedPageCount, DocSize.Width, 0, True, ModCommon.TopOfPageY, FillerPageFlag, True, False)
 
-                        Dim Y As Integer = LayoutOffsetY - 20
-                        Dim VerseList As List(Of String) = New List(Of String)
-                        Dim FontStyleBoldUnit As New Font(ModSettings.SettingsFonts(0, ModSettings.EnumSettingsFonts.ReportHead).Font.Name, 18, System.Drawing.FontStyle.Bold)
-                        Dim FontStyleBoldLabel As New Font(ModSettings.SettingsFonts(0, ModSettings.EnumSettingsFonts.ReportHead).Font.Name, 12, System.Drawing.FontStyle.Bold)
-
-                        Dim Indentx As Integer
+                        Dim Partx As Integer
                         Dim Gutterx As Integer
                         Dim TitleX As Integer
-                        ' Page parity picks both the unit part (Indentx 0 or 1) and the side the
+                        ' Page parity picks both the unit part (Partx 0 or 1) and the side the
                         ' title is drawn on. It must match the parity test at 212, or a unit's
                         ' parts would split across units.
                         If IsEven(PageCount) Then
-                            Indentx = 0
+                            Partx = 0
                             Gutterx = 40
                             TitleX = LayoutOffsetX + 15
                         Else
-                            Indentx = 1
+                            Partx = 1
                             Gutterx = 25
                             ' On odd pages the title sits past the right edge of the text area. On
                             ' even pages it sits 15 in from the column's left edge.
@@ -198,7 +191,7 @@ Partial Module Rsc
                         Dim RapidFireY As Single = LayoutOffsetY + 15
                         Dim RapidFireMaxHeight As Single = 600
                         Dim RapidFireHeight As Single = 0
-                        LeaderGuide_PrintPage_DrawRapidFire(e.Graphics, EnumResource.Homework, EnumRapidFireConfig.UpToAndThru, DocSize, Scale, CurrentUnit.Parts(Indentx), "RAPID FIRE", RapidFireX, RapidFireWidth, RapidFireY, RapidFireMaxHeight, RapidFireHeight)
+                        LeaderGuide_PrintPage_DrawRapidFire(e.Graphics, EnumResource.Homework, EnumRapidFireConfig.UpToAndThru, DocSize, Scale, CurrentUnit.Parts(Partx), "RAPID FIRE", RapidFireX, RapidFireWidth, RapidFireY, RapidFireMaxHeight, RapidFireHeight)
 
                         'VERSE MEMORY
                         Dim VerseMemoryY As Single = LayoutOffsetY + DocSize.Height - 100
@@ -267,7 +260,7 @@ Partial Module Rsc
             MyCell.X = BoxesX
             MyCell.Width = BoxWidth
             MyCell.BorderWidth = 0.5
-            MyCell.Heading.Backcolor = ModSettings.SettingsColors(0, GridYMax).Color
+            MyCell.Heading.Backcolor = ModSettings.SettingsColors(0, ModSettings.EnumSettingsColors.LeaderGuideBackground).Color
             MyCell.Heading.Forecolor = System.Drawing.Color.Black
             MyCell.Heading.Text = "5 MINUTES"
             Select Case ColX
@@ -345,16 +338,14 @@ Partial Module Rsc
         ModRtz.RtzLinesPrefix(VerseLines, "├X" & Xstart.ToString & "┤")
         ' The bubble height is the line count times the height of "X" in the bubble font.
         Dim BubbleHeightTemp As Single = VerseLines.Length * LineHeight
-        Dim InitialPage As String = String.Empty
 
         LeaderGuide_PrintPage_DrawBubble(g, "", "READ THE WORD", VerseLines, Xstart, Width, Ystart, BubbleHeightTemp, EnumSettingsColors.White, EnumSettingsColors.LeaderGuideBorder, BubbleHeight)
     End Sub
     Private Sub LeaderGuide_PrintPage_DrawRapidFire(ByVal g As System.Drawing.Graphics, ByVal Resource As EnumResource, ByVal TempRapidFireConfig As EnumRapidFireConfig, ByVal DocSize As Drawing.Size, ByVal Scale As Single, ByVal Part As StructUnitPart, ByVal Title As String, ByVal Xstart As Single, ByVal Width As Single, ByVal Ystart As Single, ByVal MaxHeight As Single, ByRef ActualHeight As Single)
         Dim DocSize2 As Drawing.Size = New Drawing.Size(Width, DocSize.Height)
-        Dim FontStyle As EnumSettingsFonts = EnumSettingsFonts.Standard
+        Dim BodyFontx As EnumSettingsFonts = EnumSettingsFonts.Standard
         Dim FontSize As Single = 9
-        Dim Font As Font = New Font(ModSettings.SettingsFonts(0, FontStyle).Font.Name, FontSize)
-        Dim LineHeight As Single = ModCommon.MeasureTextHeight(g, "X", Font)
+        Dim Font As Font = New Font(ModSettings.SettingsFonts(0, BodyFontx).Font.Name, FontSize)
         Dim HeadingMarginY As Single = 7
         Dim HeadingStyle As EnumSettingsFonts = EnumSettingsFonts.ArialBlack
         Dim HeadingFontSize As Single = 15
@@ -378,7 +369,7 @@ Partial Module Rsc
             LinesX = 0
             Part.RapidFireY = RapidFireY
             Dim DummyY As Single = RapidFireY
-            Part.RapidFireLines = RapidFire_GetParsedLines(g, TempRapidFireConfig, FontStyle, FontSize2, DocSize2, Scale, Part, Shrunken, False, Xstart, DummyY, LinesX)
+            Part.RapidFireLines = RapidFire_GetParsedLines(g, TempRapidFireConfig, BodyFontx, FontSize2, DocSize2, Scale, Part, Shrunken, False, Xstart, DummyY, LinesX)
             Part.RapidFireHeight = DummyY - RapidFireY
             Heightx += Part.RapidFireHeight
 
@@ -403,7 +394,7 @@ Partial Module Rsc
         ActualHeight = PrintY - Ystart
     End Sub
     Private Sub LeaderGuide_PrintPage_DrawCurve(ByVal g As System.Drawing.Graphics, ByVal Xstart As Single, ByVal Ystart As Single, ByVal Width As Single, ByVal Flip As Boolean)
-        Dim Bezier = New System.Drawing.Pen(ModSettings.SettingsColors(0, GridYMax).Color, Width)
+        Dim Bezier = New System.Drawing.Pen(ModSettings.SettingsColors(0, ModSettings.EnumSettingsColors.LeaderGuideBackground).Color, Width)
         ' The smoothing mode set here stays on g for any later drawing.
         g.SmoothingMode = Drawing.Drawing2D.SmoothingMode.HighQuality
         Dim Y0 As Integer = 115
@@ -507,7 +498,6 @@ Partial Module Rsc
         Dim GameFontHeading As Single = 12
         Dim SubHeadingHeight As Single = 10
         Dim SubItemHeadingHeight As Single = 20
-        Dim GameFont As Single = 12
         Dim TotalY As Single = ModRtz.PrintMarginTop + ModRtz.PrintY - 8
         Dim GridLineWidth As Integer = 4
         Dim MyCluster As StructCluster
@@ -596,7 +586,6 @@ Partial Module Rsc
         ' Each Halfline marker counts as a full extra line, so the bubble height is an upper bound
         ' for them.
         Dim BubbleHeightTemp As Single = VerseLines.Length * LineHeight + (HalflineCount * LineHeight)
-        Dim InitialPage As String = String.Empty
         LeaderGuide_PrintPage_DrawBubble(g, "STEP 5", "REWARD ZONE", VerseLines, Xstart, Width, Ystart, BubbleHeightTemp, EnumSettingsColors.LeaderGuideBackground, EnumSettingsColors.LeaderGuideBorder, BubbleHeight)
     End Sub
 End Module

@@ -32,8 +32,8 @@ Partial Module Rsc
         'Draw HEADING
         If Not Heading = "" Then
             Dim HeadingFontx As ModSettings.EnumSettingsFonts = ModSettings.EnumSettingsFonts.TimesNewRoman
-            Dim HeadingFontsize As Object = 12
-            Dim HeadingLines() As String = LeaderGuide_PrintPage_DrawHeading(g, HeadingFontx, CSng(HeadingFontsize), Xstart, -1, Ystart, Heading, "", HeadingHeight)
+            Dim HeadingFontsize As Single = 12
+            Dim HeadingLines() As String = LeaderGuide_PrintPage_DrawHeading(g, HeadingFontx, HeadingFontsize, Xstart, -1, Ystart, Heading, "", HeadingHeight)
             ModRtz.PrintLines(g, HeadingLines, 0)
             If DrawBubble Then
                 ' Adds 5 of space under the heading when the body is drawn in a bubble.
@@ -50,7 +50,6 @@ Partial Module Rsc
         Dim Xmargin As Single = Xstart - XOffset
 
         Dim Ymargin As Single = Y + HeadingHeight + 4
-        Dim XMaxWidth As Single = Width - X
 
         Dim Sefx As ModSettings.EnumSettingsFonts = ModSettings.EnumSettingsFonts.TimesNewRoman
 
@@ -66,7 +65,6 @@ Partial Module Rsc
 
             Dim BulletIndent As Single = 0                                                                                  'Bullets are indented below text-line
             Dim TextIndent As Single = Xmargin
-            Dim BulletCode As String = String.Empty
             If Bullets Then
                 BulletIndent = 15
                 TextIndent = Xmargin + BulletIndent                             'Text width must be reduced
@@ -195,8 +193,6 @@ Partial Module Rsc
                                                        Xstart As Single, Width As Single, Ystart As Single, Heading As String,
                                                        Subheading As String, ByRef HeadingHeight As Single) As String()
 
-        Dim SubheadingFontRatio As Single = 0.6
-
         Dim Font As Font = New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, Fontsize)
         Dim TextHeight As Single = ModCommon.MeasureTextHeight(g, "X", Font)
 
@@ -218,18 +214,17 @@ Partial Module Rsc
     Private Sub LeaderGuide_PrintPage_DrawPageNbr(g As Graphics, DocSize As Size, PageNbr As Integer)
 
         Dim Sefx As ModSettings.EnumSettingsFonts = ModSettings.EnumSettingsFonts.Standard
-        ' X holds the vertical position, written as the Y tag, and Y holds the horizontal one,
-        ' written as the X tag. Odd pages put the number 10 in from the right of the cell; even
-        ' pages put it 10 left of the cell start.
-        Dim X As Integer = LayoutOffsetY + DocSize.Height - 2             'bottom
-        Dim Y As Integer = LayoutOffsetX
+        ' Odd pages put the number 10 in from the right of the cell; even pages put it 10 left
+        ' of the cell start.
+        Dim Y As Integer = LayoutOffsetY + DocSize.Height - 2             'bottom
+        Dim X As Integer = LayoutOffsetX
         If IsOdd(PageNbr) Then
-            Y = Y + (DocSize.Width - 10)
+            X = X + (DocSize.Width - 10)
         Else
-            Y = Y + -10
+            X = X + -10
         End If
         Dim Font As New Font(ModSettings.SettingsFonts(0, Sefx).Font.Name, 12, FontStyle.Bold)
-        Dim RtzText As String = "├Y" & X.ToString & "┤" & ModRtz.RtzColorx(ModSettings.EnumSettingsColors.Used0, False) & ModRtz.RtzFontx(Sefx, Font.Size, CInt(Font.Bold), 0, 0) & "├X" & Y.ToString & "┤" & PageNbr.ToString
+        Dim RtzText As String = "├Y" & Y.ToString & "┤" & ModRtz.RtzColorx(ModSettings.EnumSettingsColors.Used0, False) & ModRtz.RtzFontx(Sefx, Font.Size, CInt(Font.Bold), 0, 0) & "├X" & X.ToString & "┤" & PageNbr.ToString
         Dim Lines() As String = {RtzText}
 
         ModRtz.PrintLines(g, Lines, 0)
@@ -372,21 +367,16 @@ Partial Module Rsc
 
         'FITB
         Dim Sectionx As Integer = 0
-        Dim BW As Boolean
-        Dim Color As Boolean
         Dim ColorX As String = "BW"
         Dim FitbTag As String = ""
         Select Case TitlesNextResource
             Case EnumResource.StudyText
                 If StudyTextTypeColor(TitlesNextConfig) Then
-                    Color = True                                            'Color
                     ColorX = "Color"
                 End If
                 If StudyTextTypeFitb(TitlesNextConfig) Then
                     FitbTag = "Fitb"                                        'Fitb
                 End If
-            Case EnumResource.LeaderGuide
-                BW = True
         End Select
 
 
@@ -404,7 +394,6 @@ Partial Module Rsc
 
             Case TitlesPageCount = 0
                 'The emblem
-                Dim InsetY As Single = 15 * Scale
                 For I = 0 To LayoutRowMax - 1
                     ' Splits the page evenly into rows. For example, 2 rows on a 1100-high page
                     ' start at 0 and 550.
@@ -428,7 +417,6 @@ Partial Module Rsc
 
             Case Else
 
-                Dim InsetY As Single = 12
                 Dim InsetYx As Single = 0
                 For I = 0 To LayoutRowMax - 1
                     LayoutOffsetY = (I * PdocLocal.DefaultPageSettings.Bounds.Height) / LayoutRowMax
@@ -470,7 +458,7 @@ Partial Module Rsc
 
                         'Get copyright location
                         Dim CopyrightJx As List(Of StructVerbiage) = VerbiageGetFromCsv(InResourceParams.Division, Package, "Copyright", "", 1, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag)
-                        Dim CopyrightFont As New Font(ModSettings.SettingsFonts(0, ModSettings.EnumSettingsFonts.Standard).Font.Name, CSng(CopyrightJx(0).FontSize))
+                        Dim CopyrightFont As New Font(ModSettings.SettingsFonts(0, ModSettings.EnumSettingsFonts.Standard).Font.Name, CopyrightJx(0).FontSize)
                         Select Case TitlesNextResource
                             Case EnumResource.RapidFire, EnumResource.KeywordBook, EnumResource.LeaderGuide, EnumResource.StudyText
                                 CopyrightJx.AddRange(VerbiageGetFromCsv(InResourceParams.Division, Package, "Copyright", "", 2, InResourceParams.PaperSize, Scale, InResourceParams.ColorFlag))
@@ -520,8 +508,8 @@ Partial Module Rsc
                                 'Draw FMV as copyright line
                                 FmvLines(0) = "├Y" & FmvY.ToString & "┤" & FmvLines(0)
                                 Dim x As String = String.Empty
-                                Dim BorderFontSize As ModSettings.EnumSettingsColors                'do not change border on text
-                                Dim BorderColorFontSize As ModSettings.EnumSettingsColors
+                                Dim BoxBorderColorx As ModSettings.EnumSettingsColors                'do not change border on text
+                                Dim BoxBackgroundColorx As ModSettings.EnumSettingsColors
                                 Dim CopyrightBorder As String
                                 ' Axs paper uses a different rounded-box suffix from the other
                                 ' sizes.
@@ -531,10 +519,10 @@ Partial Module Rsc
                                     Case Else
                                         x = "~1~0~1"                                        'Axn regular size
                                 End Select
-                                BorderFontSize = ModSettings.EnumSettingsColors.Black
-                                BorderColorFontSize = ModSettings.EnumSettingsColors.White
+                                BoxBorderColorx = ModSettings.EnumSettingsColors.Black
+                                BoxBackgroundColorx = ModSettings.EnumSettingsColors.White
                                 CopyrightBorder = "├Y" & FmvY.ToString & "┤├X" & (LayoutOffsetX + ModRtz.PrintGutterLeft).ToString & "┤├ZDrawRounded§" &
-                                                                    DocSize.Width.ToString & "~" & MarginAbove.ToString & "~" & CInt(BorderColorFontSize) & "~" & CInt(BorderFontSize) & x & "┤"
+                                                                    DocSize.Width.ToString & "~" & MarginAbove.ToString & "~" & CInt(BoxBackgroundColorx) & "~" & CInt(BoxBorderColorx) & x & "┤"
                                 ' The box is printed before the notice lines so they are drawn on
                                 ' top of it.
                                 ModRtz.PrintLines(e.Graphics, {CopyrightBorder}, 0)
