@@ -5,48 +5,44 @@ Partial Module Rsc
     Private Sub StudyText_PrintPage(e As PrintPageEventArgs)
         Dim BlackLineFlag As Boolean
         Dim RedLineFlag As Boolean
-        Dim HeaderTopOfPageY As Single
-        Dim ChapterBookHead As Single
-        Dim TextLeftOffset2 As Single
-        Dim ResurfaceLayorderFlag As Boolean
-        Dim VrsePrtr As Integer
+        Dim NotesWidth As Single
+        Dim NotesLeftOffset As Single
+        Dim InsertEndedFlag As Boolean
+        Dim TextLineHeight As Integer
         Dim ScaleX As Single
-        Dim FooterFontsize As Single
-        Dim BookEndSecHead As Single
-        Dim verseNbrFontsize As Single
+        Dim TextLeftOffset As Single
         Dim spaceheight As Single
         Dim SectionGap As Single
         Dim barheight As Single
-        Dim verseNbrEndAt As Single
-        Dim verseTextStartAt As Single
+        Dim GapLinesBookStart As Single
+        Dim GapLinesChapterStart As Single
         Dim HeaderHeight As Single
         Dim HeaderYEnd As Single
         Dim PrintYTop As Single
         Dim ResourceLogLine As String
-        Dim ChapterLines As Integer
+        Dim SectionLineHeight As Integer
         Dim FontFillLine As Font
-        Dim AverageCharWidth As Single
         Dim hilitemode As ModSt.StructHiliteMode
         Dim SaveLineTops() As List(Of Integer)
         Dim RowTopY As Single
         Dim Kx As Integer
-        Dim ParameterLimit As Rsc.StructStudyTextWord
+        Dim StudyWord As Rsc.StructStudyTextWord
         Dim StringA As String
         Dim Lines() As String
         Dim SuffixCut As String
-        Dim SuffixWordnoteKeying As String
-        Dim ParseCharAt As Integer
-        Dim VerseLoop As Integer
+        Dim WordRtz As String
+        Dim NoteOpenAt As Integer
+        Dim NoteCloseAt As Integer
         Dim WordnoteLetter As String
         Dim WordNote As StructWordNote
         Dim WordnoteText As String
-        Dim GoldPartsPart1 As String
-        Dim UpJupcJmpVisual As String
+        Dim HilitedText As String
+        Dim DownArrowRtz As String
 
         Dim PrintBounds As Size
         PrintBounds = New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height + ModRtz.PrintHeightAdjust - ModRtz.PrintFooterHeight)
         ModRtz.PrintMarginLeft = 55
-        Dim FitbFlag = StudyTextTypeVXV(StudyTextConfig)
+        Dim VxvFlag = StudyTextTypeVXV(StudyTextConfig)
         Dim CalcTextRed = StudyTextTypeColor(StudyTextConfig)
         Dim CalcTextFitb = StudyTextTypeFitb(StudyTextConfig)
         Dim FontStandard = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeFootnote)
@@ -57,41 +53,39 @@ Partial Module Rsc
         If StudyTextNotesMode Then
             Select Case ModCommon.ModInfo.Orgcodex
                 Case EnumOrgcodex.BQF, EnumOrgcodex.SIM
-                    BookEndSecHead = LayoutMarginBounds.Width / 2 - StudyTextTextWidth / 2
+                    TextLeftOffset = LayoutMarginBounds.Width / 2 - StudyTextTextWidth / 2
                     ' The text is wider than the margin, so it is pinned to the left edge rather
                     ' than starting negative.
-                    If BookEndSecHead < 0 Then BookEndSecHead = 0
-                    ChapterBookHead = (LayoutMarginBounds.Width - StudyTextTextWidth) / 2 - 10
+                    If TextLeftOffset < 0 Then TextLeftOffset = 0
+                    NotesWidth = (LayoutMarginBounds.Width - StudyTextTextWidth) / 2 - 10
                 Case Else
                     If IsOdd(ResourcePageCount) Then
-                        BookEndSecHead = LayoutMarginBounds.Width - StudyTextTextWidth
-                        TextLeftOffset2 = 0
+                        TextLeftOffset = LayoutMarginBounds.Width - StudyTextTextWidth
+                        NotesLeftOffset = 0
                     Else
-                        BookEndSecHead = 0
-                        TextLeftOffset2 = StudyTextTextWidth + 10
+                        TextLeftOffset = 0
+                        NotesLeftOffset = StudyTextTextWidth + 10
                     End If
-                    ChapterBookHead = LayoutMarginBounds.Width - StudyTextTextWidth - 10
+                    NotesWidth = LayoutMarginBounds.Width - StudyTextTextWidth - 10
             End Select
         Else
-            BookEndSecHead = LayoutMarginBounds.Width / 2 - StudyTextTextWidth / 2
-            If BookEndSecHead < 0 Then BookEndSecHead = 0
+            TextLeftOffset = LayoutMarginBounds.Width / 2 - StudyTextTextWidth / 2
+            If TextLeftOffset < 0 Then TextLeftOffset = 0
         End If
         ' The sizes scale with the paper. Example: ScaleX 1 gives a 3 px line space, a 10 px
         ' section gap and a 5 px bar.
         ScaleX = CalcScale(InResourceParams.PaperSize)
         spaceheight = 3 * ScaleX
-        verseNbrFontsize = 10 * ScaleX
-        FooterFontsize = 7 * ScaleX
         SectionGap = 10 * ScaleX
         barheight = 5 * ScaleX
 
         ' Gaps before a chapter number are counted in text lines: 1 at a book start and 2
         ' otherwise. UPCJR/UPCSR use 1 for both.
-        verseNbrEndAt = 1
-        verseTextStartAt = 2
+        GapLinesBookStart = 1
+        GapLinesChapterStart = 2
         Select Case ModCommon.ModInfo.Orgcodex
             Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR
-                verseTextStartAt = 1
+                GapLinesChapterStart = 1
         End Select
 
         ' HeaderHeight is the first text Y in each cell. A PrintY still equal to it means nothing
@@ -113,15 +107,14 @@ Partial Module Rsc
 
         ResourceLogLine = String.Empty
 
-        ' ChapterLines and VrsePrtr hold the pixel height of one section line and one text line,
+        ' SectionLineHeight and TextLineHeight hold the pixel height of one section line and one text line,
         ' not counts.
         Using FontSectionMeasure As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontSection.Size), FontTextMeasure As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeText)
-            ChapterLines = MeasureTextHeight(e.Graphics, "X", FontSectionMeasure)  ' This gives us how many px a section line takes
-            VrsePrtr = MeasureTextHeight(e.Graphics, "X", FontTextMeasure)  ' This gives us how many px a regular line of text takes
+            SectionLineHeight = MeasureTextHeight(e.Graphics, "X", FontSectionMeasure)  ' This gives us how many px a section line takes
+            TextLineHeight = MeasureTextHeight(e.Graphics, "X", FontTextMeasure)  ' This gives us how many px a regular line of text takes
         End Using
         ' Define a local font for filled lines 
         FontFillLine = New Font(ModSettings.SettingsFonts(0, 0).Font.Name, StudyTextFontsizeText)
-        AverageCharWidth = MeasureTextWidth(e.Graphics, " ", FontFillLine)
 
         ' For this program, a start past the last line means all text is printed, and this page is
         ' drawn blank.
@@ -169,10 +162,10 @@ Partial Module Rsc
             End Select
         End If
 
-        ' By default the page may run through the last line. HourglassLastSeen of IMax + 1 means
+        ' By default the page may run through the last line. NextIStart of IMax + 1 means
         ' everything was printed unless a break lowers it.
-        Dim hourglassLocationLast = IMax
-        Dim HourglassLastSeen = IMax + 1
+        Dim LastLineIndex = IMax
+        Dim NextIStart = IMax + 1
 
         ' Layout-in mode uses the page numbers recorded on each line by an earlier layout-out
         ' pass. This finds the first and last line of the current page. IStart stays -1 when no
@@ -183,10 +176,10 @@ Partial Module Rsc
                 If StudyTextLines(Kx).Page = ResourcePageCount Then
                     If IStart = -1 Then IStart = Kx
                     ' This finds the highest index for the page
-                    hourglassLocationLast = Kx
+                    LastLineIndex = Kx
                 End If
             Next
-            HourglassLastSeen = hourglassLocationLast  ' in StudyTextLayoutModeIn mode, we keep going until the next page is entered
+            NextIStart = LastLineIndex  ' in StudyTextLayoutModeIn mode, we keep going until the next page is entered
         End If
 
         If StudyTextInserts.Count > 0 Then
@@ -256,7 +249,7 @@ Partial Module Rsc
                                 ' An even insert page with no odd carry-over ends the insert. The
                                 ' index and page count are adjusted once, after all cells, at the
                                 ' end of this method.
-                                ResurfaceLayorderFlag = True
+                                InsertEndedFlag = True
                             End If
                         Else
                             ' Print the shaded box for the inserts
@@ -268,7 +261,7 @@ Partial Module Rsc
                         End If
                         ' The insert pages consume no text, so the next page restarts at the same
                         ' line.
-                        HourglassLastSeen = IStart
+                        NextIStart = IStart
                         e.HasMorePages = True
                     Else
 
@@ -276,7 +269,6 @@ Partial Module Rsc
                         ' On the start of each page, update the top/bottom margin text marks
                         Dim NotesGrid() As StructNotesGrid = Nothing
                         Dim NoteXFilled As Integer = 0
-                        Dim NoteKey As Integer = 0
 
                         Dim AccumlatingTopPageMarginInfo As List(Of String) = New List(Of String)
 
@@ -291,9 +283,9 @@ Partial Module Rsc
                         End If
 
                         Dim PageFullFlag As Boolean = False
-                        Dim NbrProgressbar As Integer = 0
+                        Dim LinesFitted As Integer = 0
 
-                        For IX = IStart To hourglassLocationLast
+                        For IX = IStart To LastLineIndex
 
                             ModCommon.UpdateProgress(True, IX, IMax, "")
 
@@ -303,20 +295,20 @@ Partial Module Rsc
                             If StudyTextInserts.Count > 0 And StudyTextInsertsIndex < StudyTextInserts.Count Then
                                 If StudyTextLines(IX).RefxLow = StudyTextInserts(StudyTextInsertsIndex) Then
                                     ' The insert begins this page
-                                    HourglassLastSeen = IX
+                                    NextIStart = IX
                                     e.HasMorePages = True
                                     Exit For
                                 End If
                             End If
 
-                            Dim spacegapPrefix As Single = verseTextStartAt
+                            Dim GapLines As Single = GapLinesChapterStart
                             If (ForceBreakdownMode = False Or StudyTextConfig <> EnumStudyTextConfig.SEC_COLOR) AndAlso StudyTextLines(IX).Bookx > 0 Then
-                                spacegapPrefix = verseNbrEndAt ' differentiates between chapter gaps/book gaps and verse nbr gaps
+                                GapLines = GapLinesBookStart ' differentiates between chapter gaps/book gaps and verse nbr gaps
                                 ' In VB, And binds tighter than Or. Normally a book start stops
                                 ' the page unless it is the page's first line; in breakdown mode
                                 ' it stops the page only once PrintY is past 650.
                                 If ForceBreakdownMode = False And IX <> IStart Or ForceBreakdownMode And PrintY > 650 Then
-                                    HourglassLastSeen = IX
+                                    NextIStart = IX
                                     e.HasMorePages = True
                                     Exit For
                                 End If
@@ -328,7 +320,7 @@ Partial Module Rsc
                                 ' Book names longer than 10 characters print at 75%. Example: 20
                                 ' pt becomes 15 pt.
                                 If BookPrint.Length > 10 Then FontsizePrint *= 0.75
-                                Dim AddBookLine = "├Y" & (PrintY + HeaderYEnd).ToString & "┤" & "├RtzXOffset" & (LayoutOffsetX + BookEndSecHead).ToString & "┤" & RtzFontx(EnumSettingsFonts.Standard, FontsizePrint, -1, 0, 0) & RtzJustify(e.Graphics, HorizontalAlignment.Center, BookPrint, 0, StudyTextTextWidth, "")
+                                Dim AddBookLine = "├Y" & (PrintY + HeaderYEnd).ToString & "┤" & "├RtzXOffset" & (LayoutOffsetX + TextLeftOffset).ToString & "┤" & RtzFontx(EnumSettingsFonts.Standard, FontsizePrint, -1, 0, 0) & RtzJustify(e.Graphics, HorizontalAlignment.Center, BookPrint, 0, StudyTextTextWidth, "")
                                 PrintLines(e.Graphics, {AddBookLine}, 0)
                             End If
 
@@ -339,11 +331,11 @@ Partial Module Rsc
                             ' lines at 16 px reserve 64 px.
                             If StudyTextLines(IX).MessageBeforeLines.Count > 0 Then
                                 ' Since we are adding in the message before line, we determine here how much it will take
-                                Yhead = Yhead + (VrsePrtr * (StudyTextLines(IX).MessageBeforeLines.Count + 1))
+                                Yhead = Yhead + (TextLineHeight * (StudyTextLines(IX).MessageBeforeLines.Count + 1))
                             End If
                             If StudyTextLines(IX).MessageAfterLines.Count > 0 Then
                                 ' Since we are adding in the message after line, we determine here how much it will take
-                                Yhead = Yhead + (VrsePrtr * (StudyTextLines(IX).MessageAfterLines.Count + 1))
+                                Yhead = Yhead + (TextLineHeight * (StudyTextLines(IX).MessageAfterLines.Count + 1))
                             End If
 
                             Dim RowHeaderTL As Integer = 0
@@ -352,7 +344,7 @@ Partial Module Rsc
                             ' 10 when not first on the page gives 55.
                             If StudyTextLines(IX).SectionHeadingLines.Count > 0 Then
                                 ' Depending on how many lines it contains, it might take multiple lines
-                                RowHeaderTL = ChapterLines * StudyTextLines(IX).SectionHeadingLines.Count + barheight
+                                RowHeaderTL = SectionLineHeight * StudyTextLines(IX).SectionHeadingLines.Count + barheight
                                 If IX <> IStart Then   ' prevent starting a page with an extra section gap
                                     RowHeaderTL += SectionGap
                                 End If
@@ -365,16 +357,16 @@ Partial Module Rsc
                             Dim Ychapter As Integer = 0
                             ' This below reserves space for the chapter number
                             If (ForceBreakdownMode = False Or StudyTextConfig <> EnumStudyTextConfig.SEC_COLOR) AndAlso StudyTextLines(IX).Chapterx > 0 Then
-                                Ychapter += (VrsePrtr * 1 + spaceheight)
+                                Ychapter += (TextLineHeight * 1 + spaceheight)
                                 If IX <> IStart Then RowHeaderTL += SectionGap
                                 ChaptX += 2
                             Else
-                                Ychapter += VrsePrtr
+                                Ychapter += TextLineHeight
                             End If
 
                             Dim LinesAuto As Integer = 0
                             Dim VerseNbrStartsLine As Boolean = False
-                            If FitbFlag AndAlso StudyTextLines(IX).VerseNbrStartsLine Then
+                            If VxvFlag AndAlso StudyTextLines(IX).VerseNbrStartsLine Then
                                 Select Case ModCommon.ModInfo.Orgcodex
                                     Case EnumOrgcodex.BQF, EnumOrgcodex.SIM
                                         VerseNbrStartsLine = True
@@ -396,41 +388,41 @@ Partial Module Rsc
                             If ChaptX > 2 Then ChaptX = 2
                             Dim MaxLines As Integer = ChaptX
                             If LinesAuto > ChaptX Then MaxLines = LinesAuto
-                            YspaceNeeded = (VrsePrtr + spaceheight) * MaxLines
+                            YspaceNeeded = (TextLineHeight + spaceheight) * MaxLines
 
                             'This checks to see if the next line is going to exceed the maximum Print Area length
                             If StudyTextLayoutModeOut Or StudyTextBasicIndependent Then
                                 ' For BasicIndependent - each book is one drawing so we can't have it printed out on two pages
                                 If PrintY + Yhead + RowHeaderTL + Ychapter + YspaceNeeded > PrintBounds.Height + RowOffsetY - ModRtz.PrintFooterHeight Then
                                     PageFullFlag = True
-                                    HourglassLastSeen = IX
+                                    NextIStart = IX
                                     e.HasMorePages = True
                                     Exit For
                                 End If
                             End If
                             ' Counts lines that passed the fit check. A count above 1 tells the
                             ' chapter gap below that something was already printed on this page.
-                            NbrProgressbar += 1
+                            LinesFitted += 1
 
 
                             'Print before message lines
-                            Dim NbrChaptersPrinted As Boolean = False
+                            Dim ChapterNbrPrinted As Boolean = False
                             If StudyTextLines(IX).MessageBeforeLines.Count > 0 Then
 
                                 ' With a message before a chapter start, the chapter number is
-                                ' printed ahead of the message. NbrChaptersPrinted stops it from
+                                ' printed ahead of the message. ChapterNbrPrinted stops it from
                                 ' being printed a second time below.
                                 If StudyTextLines(IX).Chapterx > 0 Then
                                     ' Print the chapter nbr
-                                    StudyText_PrintPage_ChapterNbr(e, IX, LayoutOffsetX + BookEndSecHead, ResourceLogLine)
-                                    PrintY += VrsePrtr * 2.5
-                                    NbrChaptersPrinted = True
+                                    StudyText_PrintPage_ChapterNbr(e, IX, LayoutOffsetX + TextLeftOffset, ResourceLogLine)
+                                    PrintY += TextLineHeight * 2.5
+                                    ChapterNbrPrinted = True
                                 Else
-                                    PrintY += VrsePrtr * 0.5
+                                    PrintY += TextLineHeight * 0.5
                                 End If
 
                                 Dim MessageLine As String
-                                MessageLine = "├X" & (LayoutOffsetX + BookEndSecHead).ToString & "┤" & RtzColorx(EnumSettingsColors.Black, CalcTextRed) & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontMessage.Size, StudyTextFontMessage.Bold, StudyTextFontMessage.Italic, StudyTextFontMessage.Underline)
+                                MessageLine = "├X" & (LayoutOffsetX + TextLeftOffset).ToString & "┤" & RtzColorx(EnumSettingsColors.Black, CalcTextRed) & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontMessage.Size, StudyTextFontMessage.Bold, StudyTextFontMessage.Italic, StudyTextFontMessage.Underline)
                                 For Each str As String In StudyTextLines(IX).MessageBeforeLines
                                     StringA = MessageLine & str
                                     PrintLines(e.Graphics, {StringA}, 0)
@@ -452,7 +444,7 @@ Partial Module Rsc
                                 For WordX = 0 To StudyTextLines(IX).SectionHeadingLines.Count - 1
                                     SectLines(WordX) = RtzFontx(EnumSettingsFonts.Standard, StudyTextFontSection.Size, StudyTextFontSection.Bold, StudyTextFontSection.Italic, StudyTextFontSection.Underline) & StudyTextLines(IX).SectionHeadingLines(WordX)
                                 Next
-                                RtzLinesX(SectLines, LayoutOffsetX + BookEndSecHead)
+                                RtzLinesX(SectLines, LayoutOffsetX + TextLeftOffset)
                                 PrintLines(e.Graphics, SectLines, 0)
 
                                 PrintY += barheight
@@ -476,13 +468,13 @@ Partial Module Rsc
                                     End If
                                 End If
                             Else
-                                If NbrChaptersPrinted = False And StudyTextLines(IX).Chapterx > 0 Then
+                                If ChapterNbrPrinted = False And StudyTextLines(IX).Chapterx > 0 Then
                                     ' Print the chapter nbr
-                                    If FitbFlag And ModSt.TextData.Sections Is Nothing Then
+                                    If VxvFlag And ModSt.TextData.Sections Is Nothing Then
                                         ' Since the chapter nbr is printed here, you have to add in another blank space before it to account for the chapter/book gap
-                                        If NbrProgressbar > 1 Or StudyTextLines(IX).Bookx > 0 Then PrintY += VrsePrtr * spacegapPrefix
+                                        If LinesFitted > 1 Or StudyTextLines(IX).Bookx > 0 Then PrintY += TextLineHeight * GapLines
                                     End If
-                                    StudyText_PrintPage_ChapterNbr(e, IX, LayoutOffsetX + BookEndSecHead, ResourceLogLine)
+                                    StudyText_PrintPage_ChapterNbr(e, IX, LayoutOffsetX + TextLeftOffset, ResourceLogLine)
                                 End If
                             End If
 
@@ -496,22 +488,22 @@ Partial Module Rsc
                             ' is kept.
                             If ForceBreakdownMode = False Then
                                 For I = 0 To StudyTextLines(IX).Words.Count - 1
-                                    ParameterLimit = StudyTextLines(IX).Words(I)
-                                    If ParameterLimit.Wpos = 1 Then
+                                    StudyWord = StudyTextLines(IX).Words(I)
+                                    If StudyWord.Wpos = 1 Then
                                         Select Case ModCommon.ModInfo.Orgcodex
                                             ' UPCJR/UPCSR always use the measured width, whatever
                                             ' memory type the verse has.
                                             Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR
-                                                ParameterLimit.MemoryType = EnumRangeFilter.Proportional
+                                                StudyWord.MemoryType = EnumRangeFilter.Proportional
                                         End Select
-                                        Select Case ParameterLimit.MemoryType
+                                        Select Case StudyWord.MemoryType
                                             Case EnumRangeFilter.Proportional
-                                                Dim VerseNbrWidth = MeasureWidth(ModSt.TextData.Verses(ParameterLimit.Refx).Nbr.ToString, StudyTextFontVerseNbr)
-                                                ParameterLimit.OffsetToText = VerseNbrWidth + StudyTextVerseNbrAftGap
+                                                Dim VerseNbrWidth = MeasureWidth(ModSt.TextData.Verses(StudyWord.Refx).Nbr.ToString, StudyTextFontVerseNbr)
+                                                StudyWord.OffsetToText = VerseNbrWidth + StudyTextVerseNbrAftGap
                                             Case EnumRangeFilter.None, EnumRangeFilter.Memory, EnumRangeFilter.Club300, EnumRangeFilter.ConsecStart, EnumRangeFilter.ConsecContinue, EnumRangeFilter.ConsecEnd
-                                                ParameterLimit.OffsetToText = StudyTextVerseNbrWidth + StudyTextVerseNbrAftGap
+                                                StudyWord.OffsetToText = StudyTextVerseNbrWidth + StudyTextVerseNbrAftGap
                                         End Select
-                                        StudyTextLines(IX).Words(I) = ParameterLimit
+                                        StudyTextLines(IX).Words(I) = StudyWord
                                     End If
                                 Next
                             End If
@@ -522,8 +514,7 @@ Partial Module Rsc
                             ' A fill line spreads its leftover width evenly between the words.
                             ' Example: 400 available, 340 used by 6 words gives 5 gaps of 12 each.
                             If StudyTextLines(IX).FormatType = EnumStudyTextFormatType.Fill Then
-                                Dim EncapWidth As Single = 0
-                                Dim PrintLine As List(Of String) = New List(Of String)
+                                Dim WordsWidth As Single = 0
                                 For WordX2 = 0 To StudyTextLines(IX).Words.Count - 1
                                     Dim Struct2 = StudyTextLines(IX).Words(WordX2)
                                     Dim ItalicBoldEither As Boolean = True
@@ -546,32 +537,30 @@ Partial Module Rsc
                                                     End Select
                                             End Select
                                     End Select
-                                    Dim Prefix As String = String.Empty
+                                    Dim NoteLetters As String = String.Empty
                                     Dim Substitute As String = "╔╗"
                                     Dim Suffix As String = Struct2.Suffix
                                     Dim CutStart As Integer = 0
                                     Dim CutLenX As Integer = -1
-                                    Dim Prefix2 As String = BracketsDelete(Substitute, Suffix, Prefix, CutStart, CutLenX, False)
-                                    Dim NewText As String = Struct2.Prefix & Struct2.Text & Prefix2.Trim
+                                    Dim SuffixNoNotes As String = BracketsDelete(Substitute, Suffix, NoteLetters, CutStart, CutLenX, False)
+                                    Dim NewText As String = Struct2.Prefix & Struct2.Text & SuffixNoNotes.Trim
                                     Dim WordWidth = ModCommon.MeasureTextWidth(e.Graphics, NewText, FontI)
                                     If FontI IsNot FontFillLine Then FontI.Dispose()
-                                    PrintLine.Add(NewText & ": " & WordWidth.ToString)
                                     ' Note letters taken out of the suffix print in the footnote
                                     ' size, so they are measured with FontStandard.
-                                    If Prefix <> "" Then
-                                        Prefix = Prefix.Replace("╔", "[").Replace("╗", "]")
-                                        Dim WordWidth2 = MeasureTextWidth(e.Graphics, Prefix, FontStandard)
-                                        PrintLine.Add(Prefix & ": " & WordWidth2.ToString)
+                                    If NoteLetters <> "" Then
+                                        NoteLetters = NoteLetters.Replace("╔", "[").Replace("╗", "]")
+                                        Dim WordWidth2 = MeasureTextWidth(e.Graphics, NoteLetters, FontStandard)
                                         WordWidth += WordWidth2
                                     End If
-                                    EncapWidth += WordWidth
-                                    EncapWidth += Struct2.OffsetToText
+                                    WordsWidth += WordWidth
+                                    WordsWidth += Struct2.OffsetToText
                                 Next
 
                                 ' The usable width excludes both the verse-number indent and the
                                 ' text indent.
                                 Dim TextLengthAvailable As Single = StudyTextTextWidth - StudyTextIndent(StudyTextLines(IX).IndentxVerseNbrStart) - StudyTextIndent(StudyTextLines(IX).IndentxTextStart)
-                                Dim FillEncapDifference As Single = TextLengthAvailable - EncapWidth ' This is the most you can fill in
+                                Dim FillEncapDifference As Single = TextLengthAvailable - WordsWidth ' This is the most you can fill in
                                 Dim NbrWordSpaces As Integer = StudyTextLines(IX).Words.Count - 1
                                 FillWordOffset = FillEncapDifference / NbrWordSpaces
                                 ' A negative offset means the words already overflow the line. No
@@ -584,12 +573,12 @@ Partial Module Rsc
 
                             Dim TextStartIndentx As Single = StudyTextIndent(StudyTextLines(IX).IndentxTextStart)
 
-                            Dim ImageOffSetSpaces As String = String.Empty
+                            Dim LineRtz As String = String.Empty
                             Dim JmpBackKeylineFlag As Boolean = False
                             Dim JmpGoKeylineFlag As Boolean = False
                             ' Print out one line from the nbr of words per line
                             For J = 0 To StudyTextLines(IX).Words.Count - 1
-                                ParameterLimit = StudyTextLines(IX).Words(J)
+                                StudyWord = StudyTextLines(IX).Words(J)
                                 ' If x loops on the first word, establish the indentation and start the line
                                 If J = 0 Then
                                     ' Box lines are centered. Example: text width 450 and box 250
@@ -604,7 +593,7 @@ Partial Module Rsc
                                         ' A verse that starts the line uses the verse-number
                                         ' indent. Otherwise the text indent is kept unless it is
                                         ' None.
-                                        If ParameterLimit.Wpos = 1 Then
+                                        If StudyWord.Wpos = 1 Then
                                             If (ForceBreakdownMode = False Or StudyTextConfig <> EnumStudyTextConfig.SEC_COLOR) AndAlso StudyTextLines(IX).VerseNbrStartsLine Then TextStartIndentx = StudyTextIndent(StudyTextLines(IX).IndentxVerseNbrStart)
                                         Else
                                             If StudyTextLines(IX).IndentxTextStart <> EnumStudyTextIndentx.None Then
@@ -619,7 +608,7 @@ Partial Module Rsc
                                 Dim VerseNbrCalc As String = String.Empty
                                 ' The memory dot code carries the memory type, the dot size, the
                                 ' dot value ("0", or 10 in color mode) and the verse number.
-                                If ParameterLimit.Wpos = 1 Then
+                                If StudyWord.Wpos = 1 Then
                                     Dim Dot = "0"
                                     If CalcTextRed Then Dot = 10
                                     Dim VersePadding As String = String.Empty
@@ -627,17 +616,17 @@ Partial Module Rsc
                                         ' In breakdown mode, the full reference is printed at the
                                         ' cell's left and nudged down 3 then back up 3. The text
                                         ' then jumps to the verse-number indent.
-                                        VerseNbrCalc = RtzFontx(EnumSettingsFonts.Standard, StudyTextFontVerseNbr.Size, StudyTextFontVerseNbr.Bold, StudyTextFontVerseNbr.Italic, StudyTextFontVerseNbr.Underline) & "├X" & (LayoutOffsetX + BookEndSecHead).ToString & "┤" & "├RtzYOffset" & CStr(3) & "┤" & ModSt.TextData.Verses(ParameterLimit.Refx).Ref & "├RtzYOffset" & CStr(-3) & "┤"      'Display the Ref
-                                        VersePadding = "├X" & (LayoutOffsetX + BookEndSecHead + StudyTextIndent(StudyTextLines(IX).IndentxVerseNbrStart)).ToString & "┤"
+                                        VerseNbrCalc = RtzFontx(EnumSettingsFonts.Standard, StudyTextFontVerseNbr.Size, StudyTextFontVerseNbr.Bold, StudyTextFontVerseNbr.Italic, StudyTextFontVerseNbr.Underline) & "├X" & (LayoutOffsetX + TextLeftOffset).ToString & "┤" & "├RtzYOffset" & CStr(3) & "┤" & ModSt.TextData.Verses(StudyWord.Refx).Ref & "├RtzYOffset" & CStr(-3) & "┤"      'Display the Ref
+                                        VersePadding = "├X" & (LayoutOffsetX + TextLeftOffset + StudyTextIndent(StudyTextLines(IX).IndentxVerseNbrStart)).ToString & "┤"
                                     Else
-                                        VerseNbrCalc = RtzFontx(EnumSettingsFonts.Standard, StudyTextFontVerseNbr.Size, StudyTextFontVerseNbr.Bold, StudyTextFontVerseNbr.Italic, StudyTextFontVerseNbr.Underline) & "├ZMemoryDot§" & CInt(ParameterLimit.MemoryType) & "~" & StudyTextDotSize.ToString & "~" & Dot & "~" & ModSt.TextData.Verses(ParameterLimit.Refx).Nbr.ToString & "~┤"      'Display the formated verse nbr depending on the filter
+                                        VerseNbrCalc = RtzFontx(EnumSettingsFonts.Standard, StudyTextFontVerseNbr.Size, StudyTextFontVerseNbr.Bold, StudyTextFontVerseNbr.Italic, StudyTextFontVerseNbr.Underline) & "├ZMemoryDot§" & CInt(StudyWord.MemoryType) & "~" & StudyTextDotSize.ToString & "~" & Dot & "~" & ModSt.TextData.Verses(StudyWord.Refx).Nbr.ToString & "~┤"      'Display the formated verse nbr depending on the filter
                                         ' If the line starts with an indented verse, the text goes
                                         ' to an absolute X. Otherwise it moves right by the offset
                                         ' computed above.
                                         If J = 0 And StudyTextLines(IX).VerseNbrStartsLine And StudyTextLines(IX).IndentxTextStart <> EnumStudyTextIndentx.None Then
-                                            VersePadding = "├X" & (LayoutOffsetX + BookEndSecHead + StudyTextIndent(StudyTextLines(IX).IndentxTextStart)).ToString & "┤"
+                                            VersePadding = "├X" & (LayoutOffsetX + TextLeftOffset + StudyTextIndent(StudyTextLines(IX).IndentxTextStart)).ToString & "┤"
                                         Else
-                                            VersePadding = "├RtzXOffset" & ParameterLimit.OffsetToText.ToString & "┤"
+                                            VersePadding = "├RtzXOffset" & StudyWord.OffsetToText.ToString & "┤"
                                         End If
                                     End If
                                     VerseNbrCalc += VersePadding & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontsizeText, 0, 0, 0)
@@ -661,11 +650,11 @@ Partial Module Rsc
                                             ' UPCJR and UPCSR draw a thick black bar over the
                                             ' words up to JumpBeg. UPCSR also draws it from
                                             ' JumpEnd onward.
-                                            If ParameterLimit.Wpos <= ModSt.TextData.Verses(ParameterLimit.Refx).JumpBeg Then
+                                            If StudyWord.Wpos <= ModSt.TextData.Verses(StudyWord.Refx).JumpBeg Then
                                                 BlackLineFlag = True
                                                 UnderlineBlackOnString = ModRtz.RtzBarHighONx(EnumBarStyle.Thick, EnumSettingsColors.Black, False)
                                                 StudyTextBlackUnderlineCodes(RowX, ColX) = UnderlineBlackOnString
-                                            ElseIf ModCommon.ModInfo.Orgcodex = EnumOrgcodex.UPCSR And ParameterLimit.Wpos >= ModSt.TextData.Verses(ParameterLimit.Refx).JumpEnd Then
+                                            ElseIf ModCommon.ModInfo.Orgcodex = EnumOrgcodex.UPCSR And StudyWord.Wpos >= ModSt.TextData.Verses(StudyWord.Refx).JumpEnd Then
                                                 BlackLineFlag = True
                                                 UnderlineBlackOnString = ModRtz.RtzBarHighONx(EnumBarStyle.Thick, EnumSettingsColors.Black, False)
                                                 StudyTextBlackUnderlineCodes(RowX, ColX) = UnderlineBlackOnString
@@ -673,7 +662,7 @@ Partial Module Rsc
 
                                         Case EnumOrgcodex.FM
                                             ' FM underlines whole memory verses in black.
-                                            If ModSt.TextData.Verses(ParameterLimit.Refx)._Memory <> 0 Then
+                                            If ModSt.TextData.Verses(StudyWord.Refx)._Memory <> 0 Then
                                                 BlackLineFlag = True
                                                 UnderlineBlackOnString = ModRtz.RtzBarHighONx(EnumBarStyle.Thick, EnumSettingsColors.Black, False)
                                                 StudyTextBlackUnderlineCodes(RowX, ColX) = UnderlineBlackOnString
@@ -684,7 +673,7 @@ Partial Module Rsc
                                             ' exactly where the next entry starts. The entry index
                                             ' per cell moves forward when the entry's stop is
                                             ' reached.
-                                            If StudyTextBlackUnderlineEntrys IsNot Nothing AndAlso StudyTextBlackUnderlineEntryx(RowX, ColX) < StudyTextBlackUnderlineEntrys.Length AndAlso (StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Refx = ParameterLimit.Refx And StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wpos = ParameterLimit.Wpos) Then
+                                            If StudyTextBlackUnderlineEntrys IsNot Nothing AndAlso StudyTextBlackUnderlineEntryx(RowX, ColX) < StudyTextBlackUnderlineEntrys.Length AndAlso (StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Refx = StudyWord.Refx And StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wpos = StudyWord.Wpos) Then
                                                 BlackLineFlag = True
                                                 UnderlineBlackOnString = ModRtz.RtzBarHighONx(EnumBarStyle.Thick, EnumSettingsColors.Black, False)
                                                 StudyTextBlackUnderlineCodes(RowX, ColX) = UnderlineBlackOnString
@@ -698,10 +687,10 @@ Partial Module Rsc
                                                 ' takes 3 words (10 - 8 + 1) and the next verse
                                                 ' takes the remaining 3. The stop ends up at the
                                                 ' next verse, word 3.
-                                                If StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wpos + StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wlen - 1 > ModSt.TextData.Verses(ParameterLimit.Refx).Words Then
+                                                If StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wpos + StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wlen - 1 > ModSt.TextData.Verses(StudyWord.Refx).Words Then
                                                     ' The entry goes past the end of the verse
                                                     Dim LenX2 As Integer
-                                                    Dim RefxX As Integer = ParameterLimit.Refx
+                                                    Dim RefxX As Integer = StudyWord.Refx
                                                     Dim WposX As Integer = StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wpos
                                                     Dim WlenX As Integer = StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wlen
                                                     While WlenX <> 0
@@ -714,7 +703,7 @@ Partial Module Rsc
                                                         WposX = 1
                                                     End While
                                                 Else
-                                                    StudyTextBlackUnderlineLocationStop(RowX, ColX).Refx = ParameterLimit.Refx
+                                                    StudyTextBlackUnderlineLocationStop(RowX, ColX).Refx = StudyWord.Refx
                                                     StudyTextBlackUnderlineLocationStop(RowX, ColX).Wpos = StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wpos + StudyTextBlackUnderlineEntrys(StudyTextBlackUnderlineEntryx(RowX, ColX)).Locations(0).Wlen - 1
                                                 End If
                                             End If
@@ -736,7 +725,7 @@ Partial Module Rsc
 
                                             ' The underline might start on a new line - the only way to know is that the underline start matches the word
 
-                                            If StudyTextRedUnderlineEntrys IsNot Nothing AndAlso StudyTextRedUnderlineEntryx(RowX, ColX) < StudyTextRedUnderlineEntrys.Length AndAlso (StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Refx = ParameterLimit.Refx And StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wpos = ParameterLimit.Wpos) Then
+                                            If StudyTextRedUnderlineEntrys IsNot Nothing AndAlso StudyTextRedUnderlineEntryx(RowX, ColX) < StudyTextRedUnderlineEntrys.Length AndAlso (StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Refx = StudyWord.Refx And StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wpos = StudyWord.Wpos) Then
                                                 RedLineFlag = True
                                                 Select Case ModCommon.ModInfo.Orgcodex
                                                     Case EnumOrgcodex.AG, EnumOrgcodex.NAZ
@@ -758,10 +747,10 @@ Partial Module Rsc
                                                 ' number of words used in it, which is the last word
                                                 ' position because every later verse starts at word
                                                 ' 1.
-                                                If StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wpos + StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wlen - 1 > ModSt.TextData.Verses(ParameterLimit.Refx).Words Then
+                                                If StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wpos + StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wlen - 1 > ModSt.TextData.Verses(StudyWord.Refx).Words Then
                                                     ' The entry goes past the end of the verse
                                                     Dim LenX2 As Integer
-                                                    Dim RefxX As Integer = ParameterLimit.Refx
+                                                    Dim RefxX As Integer = StudyWord.Refx
                                                     Dim WposX As Integer = StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wpos
                                                     Dim WlenX As Integer = StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wlen
                                                     While WlenX <> 0
@@ -774,7 +763,7 @@ Partial Module Rsc
                                                         WposX = 1
                                                     End While
                                                 Else
-                                                    StudyTextRedUnderlineLocationStop(RowX, ColX).Refx = ParameterLimit.Refx
+                                                    StudyTextRedUnderlineLocationStop(RowX, ColX).Refx = StudyWord.Refx
                                                     StudyTextRedUnderlineLocationStop(RowX, ColX).Wpos = StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wpos + StudyTextRedUnderlineEntrys(StudyTextRedUnderlineEntryx(RowX, ColX)).Locations(0).Wlen - 1
                                                 End If
                                             End If
@@ -800,27 +789,27 @@ Partial Module Rsc
                                         Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR
                                             ' At the JumpEnd word, the backslash is taken out of
                                             ' the prefix and printed in bold just before the word.
-                                            If ParameterLimit.Wpos = ModSt.TextData.Verses(ParameterLimit.Refx).JumpEnd Then
-                                                ParameterLimit.Prefix = ParameterLimit.Prefix.Replace("\", "")
+                                            If StudyWord.Wpos = ModSt.TextData.Verses(StudyWord.Refx).JumpEnd Then
+                                                StudyWord.Prefix = StudyWord.Prefix.Replace("\", "")
                                                 JumpEndPrefix = ModRtz.RtzFontx(EnumSettingsFonts.Standard, StudyTextFontsizeText, True, False, False) & "\"
                                             End If
                                             ' Underline by jumps
-                                            If ParameterLimit.Wpos < ModSt.TextData.Verses(ParameterLimit.Refx).JumpBeg Or ParameterLimit.Wpos >= ModSt.TextData.Verses(ParameterLimit.Refx).JumpEnd Then
+                                            If StudyWord.Wpos < ModSt.TextData.Verses(StudyWord.Refx).JumpBeg Or StudyWord.Wpos >= ModSt.TextData.Verses(StudyWord.Refx).JumpEnd Then
                                                 HoldFlag = True
-                                            ElseIf ParameterLimit.Wpos = ModSt.TextData.Verses(ParameterLimit.Refx).JumpBeg Then
+                                            ElseIf StudyWord.Wpos = ModSt.TextData.Verses(StudyWord.Refx).JumpBeg Then
                                                 ' Put the jump beginning marker on the word
-                                                ParameterLimit.Suffix = ParameterLimit.Suffix.Replace("/", "")
+                                                StudyWord.Suffix = StudyWord.Suffix.Replace("/", "")
                                                 JmpBlackUnderlineOn = "/"
                                             End If
 
                                         Case EnumOrgcodex.FM
                                             ' FM keeps the bar open until the verse's last word or
                                             ' the line's last word.
-                                            If J < StudyTextLines(IX).Words.Count - 1 And Not (ParameterLimit.Wpos = ModSt.TextData.Verses(ParameterLimit.Refx).Words) Then HoldFlag = True
+                                            If J < StudyTextLines(IX).Words.Count - 1 And Not (StudyWord.Wpos = ModSt.TextData.Verses(StudyWord.Refx).Words) Then HoldFlag = True
 
                                         Case EnumOrgcodex.CMA
                                             ' Check for end of sequence
-                                            If ParameterLimit.Refx = StudyTextBlackUnderlineLocationStop(RowX, ColX).Refx And ParameterLimit.Wpos = StudyTextBlackUnderlineLocationStop(RowX, ColX).Wpos Then
+                                            If StudyWord.Refx = StudyTextBlackUnderlineLocationStop(RowX, ColX).Refx And StudyWord.Wpos = StudyTextBlackUnderlineLocationStop(RowX, ColX).Wpos Then
                                                 StudyTextBlackUnderlineEntryx(RowX, ColX) += 1
                                             Else
                                                 HoldFlag = True
@@ -847,7 +836,7 @@ Partial Module Rsc
                                     Select Case ModCommon.ModInfo.Orgcodex
                                         Case EnumOrgcodex.AG, EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR, EnumOrgcodex.NAZ
                                             ' Check for end of sequence
-                                            If ParameterLimit.Refx = StudyTextRedUnderlineLocationStop(RowX, ColX).Refx And ParameterLimit.Wpos = StudyTextRedUnderlineLocationStop(RowX, ColX).Wpos Then
+                                            If StudyWord.Refx = StudyTextRedUnderlineLocationStop(RowX, ColX).Refx And StudyWord.Wpos = StudyTextRedUnderlineLocationStop(RowX, ColX).Wpos Then
                                                 StudyTextRedUnderlineEntryx(RowX, ColX) += 1 ' Prepare for the next entry
                                             Else
                                                 HoldRedFlag = True
@@ -862,32 +851,31 @@ Partial Module Rsc
                                     End If
                                 End If
 
-                                ParameterLimit.Endnotes = New List(Of StructWordNote)
-                                SuffixCut = ParameterLimit.Suffix.Trim
+                                StudyWord.Endnotes = New List(Of StructWordNote)
+                                SuffixCut = StudyWord.Suffix.Trim
 
                                 ' Each ╔letter╗ in the suffix becomes an endnote on this word and
                                 ' prints as [letter] in footnote size. Each letter is removed from
                                 ' the working copy, so the loop ends once none remain.
-                                If ParameterLimit.Suffix.Contains("╔") Then
+                                If StudyWord.Suffix.Contains("╔") Then
                                     ' Pull the endnote letters out of the suffix
-                                    SuffixWordnoteKeying = ParameterLimit.Suffix
+                                    WordRtz = StudyWord.Suffix
                                     While True
-                                        ParseCharAt = SuffixWordnoteKeying.IndexOf("╔")
-                                        If ParseCharAt >= 0 Then
-                                            VerseLoop = SuffixWordnoteKeying.IndexOf("╗", ParseCharAt + 1)
-                                            If VerseLoop = -1 Then
-                                                MessageBox.Show("Endnote error: " & ModSt.TextData.Verses(ParameterLimit.Refx).Ref)
+                                        NoteOpenAt = WordRtz.IndexOf("╔")
+                                        If NoteOpenAt >= 0 Then
+                                            NoteCloseAt = WordRtz.IndexOf("╗", NoteOpenAt + 1)
+                                            If NoteCloseAt = -1 Then
+                                                MessageBox.Show("Endnote error: " & ModSt.TextData.Verses(StudyWord.Refx).Ref)
                                                 Exit While
                                             End If
-                                            WordnoteLetter = SuffixWordnoteKeying.Substring(ParseCharAt, VerseLoop - ParseCharAt + 1)
-                                            NoteKey += 1
+                                            WordnoteLetter = WordRtz.Substring(NoteOpenAt, NoteCloseAt - NoteOpenAt + 1)
                                             WordNote = New StructWordNote
                                             WordNote.Letter = WordnoteLetter.Replace("╔", "").Replace("╗", "")
-                                            WordNote.Word = ParameterLimit.Text
-                                            ParameterLimit.Endnotes.Add(WordNote)
+                                            WordNote.Word = StudyWord.Text
+                                            StudyWord.Endnotes.Add(WordNote)
                                             WordnoteText = RtzFontx(EnumSettingsFonts.Standard, StudyTextFontsizeFootnote, 0, 0, 0) & "[" & WordNote.Letter & "]" & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontsizeText, 0, 0, 0)
                                             SuffixCut = SuffixCut.Replace(WordnoteLetter, WordnoteText)
-                                            SuffixWordnoteKeying = SuffixWordnoteKeying.Replace(WordnoteLetter, "")
+                                            WordRtz = WordRtz.Replace(WordnoteLetter, "")
                                         Else
                                             Exit While
                                         End If
@@ -897,11 +885,11 @@ Partial Module Rsc
                                 ' Create mode for hilite options
                                 Dim hilitewordmode As ModSt.StructHiliteMode = New ModSt.StructHiliteMode
                                 hilitewordmode = hilitemode
-                                hilitewordmode.BoldEverything = ParameterLimit.Bold
-                                hilitewordmode.ItalicEverything = ParameterLimit.Italic
+                                hilitewordmode.BoldEverything = StudyWord.Bold
+                                hilitewordmode.ItalicEverything = StudyWord.Italic
                                 hilitewordmode.UnderlineEverything = False
                                 hilitewordmode.Fitb = CalcTextFitb
-                                hilitewordmode.Refxs = New Integer() {ParameterLimit.Refx}
+                                hilitewordmode.Refxs = New Integer() {StudyWord.Refx}
                                 ' The underline-on codes go before the word. The off codes and the
                                 ' jump slash are passed to be placed after it.
                                 hilitewordmode.InsertFormatting = UnderlineBlackOnString & UnderlineRedOnString
@@ -909,58 +897,58 @@ Partial Module Rsc
                                 Dim HilitesOne() As ModSt.StructHilite = Nothing
                                 Dim HtagsOne() As ModSt.StructHtag = Nothing
                                 Dim Hlvltwo As Long = 0
-                                GoldPartsPart1 = HiliteFormat(ParameterLimit.Text, hilitewordmode, HilitesOne, False, HtagsOne, Hlvltwo, 0, StudyTextFontsizeText, UnderlineBlackOffString & UnderlineRedOffString & JmpBlackUnderlineOn)
-                                SuffixWordnoteKeying = JumpEndPrefix & ParameterLimit.Prefix & GoldPartsPart1 & SuffixCut & " "
+                                HilitedText = HiliteFormat(StudyWord.Text, hilitewordmode, HilitesOne, False, HtagsOne, Hlvltwo, 0, StudyTextFontsizeText, UnderlineBlackOffString & UnderlineRedOffString & JmpBlackUnderlineOn)
+                                WordRtz = JumpEndPrefix & StudyWord.Prefix & HilitedText & SuffixCut & " "
                                 ' The ☺ marker never prints.
-                                SuffixWordnoteKeying = SuffixWordnoteKeying.Replace("☺", "").Trim
+                                WordRtz = WordRtz.Replace("☺", "").Trim
                                 Select Case ModCommon.ModInfo.Orgcodex
                                     Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR
                                         Dim CommonFenvavoLocator As String
                                         ' Replace the reference marker with a small version of the locator
-                                        If SuffixWordnoteKeying.Contains(ProxyForRefx) Then
-                                            CommonFenvavoLocator = RtzFontx(EnumSettingsFonts.Standard, StudyTextFontsizeText * 0.6, 0, 0, 0) & ModSt.FenvavoLocatorGet(ParameterLimit.Refx, True)
-                                            SuffixWordnoteKeying = SuffixWordnoteKeying.Replace(ProxyForRefx, CommonFenvavoLocator)
+                                        If WordRtz.Contains(ProxyForRefx) Then
+                                            CommonFenvavoLocator = RtzFontx(EnumSettingsFonts.Standard, StudyTextFontsizeText * 0.6, 0, 0, 0) & ModSt.FenvavoLocatorGet(StudyWord.Refx, True)
+                                            WordRtz = WordRtz.Replace(ProxyForRefx, CommonFenvavoLocator)
                                             JmpBackKeylineFlag = True
                                         End If
 
                                         ' Replace the down arrow marker with a boxed arrow
-                                        If SuffixWordnoteKeying.Contains(ProxyForDownArrow) Then
-                                            UpJupcJmpVisual = RtzFontx(EnumSettingsFonts.Wingdings3, StudyTextFontsizeText, 0, 0, 0) & ModRtz.RtzBoxONx(EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Black, EnumSettingsColors.White, False) & "?" & "├BoxOFF┤" & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontsizeText, 0, 0, 0)
-                                            SuffixWordnoteKeying = SuffixWordnoteKeying.Replace(ProxyForDownArrow, UpJupcJmpVisual)
+                                        If WordRtz.Contains(ProxyForDownArrow) Then
+                                            DownArrowRtz = RtzFontx(EnumSettingsFonts.Wingdings3, StudyTextFontsizeText, 0, 0, 0) & ModRtz.RtzBoxONx(EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Black, EnumSettingsColors.White, False) & "?" & "├BoxOFF┤" & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontsizeText, 0, 0, 0)
+                                            WordRtz = WordRtz.Replace(ProxyForDownArrow, DownArrowRtz)
                                             JmpGoKeylineFlag = True
                                         End If
                                 End Select
 
                                 ' Formatted lines get one extra trailing space after each word.
-                                If StudyTextLines(IX).FormatType <> EnumStudyTextFormatType.None Then SuffixWordnoteKeying &= " "
+                                If StudyTextLines(IX).FormatType <> EnumStudyTextFormatType.None Then WordRtz &= " "
 
                                 If CalcTextFitb Then
                                     ' *********************************************************************************************************************************************************
                                     ' FITB WORDNOTING - put the fill-in-the-blank formatting on the keywords
-                                    Dim Wordx As Integer = WordWordx(ParameterLimit.Text.ToUpper)
+                                    Dim Wordx As Integer = WordWordx(StudyWord.Text.ToUpper)
                                     If Wordx > 0 Then
                                         ' This tells us if this word was a keyword or not.  We do not FITB the non-keyword commonwords
                                         Dim IsKeyword As Boolean = ModSt.TextData.Wordxs(Wordx).Keyword > 0 And ModSt.TextData.Wordxs(Wordx).Keyword <= KeywordOccursLimitForStudyTextHiliting
                                         ' Single characters and common words that are not keywords
                                         ' keep their normal look.
-                                        If ParameterLimit.Text.Length > 1 And (IsCommonWord(ParameterLimit.Text.ToUpper) = False Or IsKeyword) Then
+                                        If StudyWord.Text.Length > 1 And (IsCommonWord(StudyWord.Text.ToUpper) = False Or IsKeyword) Then
                                             ' We strip off the punctuation from the front of the word to place the first character in the white box
-                                            Dim HeadLen As Integer = ModSt.FitbGetPrefixLength(ParameterLimit.Text)
+                                            Dim HeadLen As Integer = ModSt.FitbGetPrefixLength(StudyWord.Text)
                                             Dim NewFitbImage As String = String.Empty
                                             If CalcTextRed Then
                                                 If HeadLen = 0 Then
-                                                    NewFitbImage = RtzColorx(EnumSettingsColors.White, True) & ParameterLimit.Text & RtzColorx(EnumSettingsColors.Black, False)
+                                                    NewFitbImage = RtzColorx(EnumSettingsColors.White, True) & StudyWord.Text & RtzColorx(EnumSettingsColors.Black, False)
                                                 Else
-                                                    NewFitbImage = ParameterLimit.Text.Substring(0, HeadLen) & RtzColorx(EnumSettingsColors.White, True) & ParameterLimit.Text.Substring(HeadLen) & RtzColorx(EnumSettingsColors.Black, False)
+                                                    NewFitbImage = StudyWord.Text.Substring(0, HeadLen) & RtzColorx(EnumSettingsColors.White, True) & StudyWord.Text.Substring(HeadLen) & RtzColorx(EnumSettingsColors.Black, False)
                                                 End If
                                                 ' In color mode, only words outside the keyword
                                                 ' levels get a dotted bar.
                                                 If ModSt.TextData.Wordxs(Wordx).Keyword = 0 Or ModSt.TextData.Wordxs(Wordx).Keyword > KeywordOccursLimitForStudyTextHiliting Then NewFitbImage = RtzBarHighONx(EnumBarStyle.Dots, EnumSettingsColors.Black, False) & NewFitbImage & "├BarHighOFF┤"
                                             Else
                                                 If HeadLen = 0 Then
-                                                    NewFitbImage = RtzColorx(EnumSettingsColors.White, True) & ParameterLimit.Text & RtzColorx(EnumSettingsColors.Black, False)
+                                                    NewFitbImage = RtzColorx(EnumSettingsColors.White, True) & StudyWord.Text & RtzColorx(EnumSettingsColors.Black, False)
                                                 Else
-                                                    NewFitbImage = ParameterLimit.Text.Substring(0, HeadLen) & RtzColorx(EnumSettingsColors.White, True) & ParameterLimit.Text.Substring(HeadLen) & RtzColorx(EnumSettingsColors.Black, False)
+                                                    NewFitbImage = StudyWord.Text.Substring(0, HeadLen) & RtzColorx(EnumSettingsColors.White, True) & StudyWord.Text.Substring(HeadLen) & RtzColorx(EnumSettingsColors.Black, False)
                                                 End If
                                                 Dim BarStyle As ModRtz.EnumBarStyle = ModRtz.EnumBarStyle.Dots
                                                 ' Keyword levels 1, 2 and 3 get thick, double and
@@ -979,28 +967,28 @@ Partial Module Rsc
                                             End If
                                             ' The highlight tags are swapped out to ₪ while the
                                             ' marked word is replaced, then restored.
-                                            SuffixWordnoteKeying = SuffixWordnoteKeying.Replace("├Highlight", "₪")
-                                            SuffixWordnoteKeying = SuffixWordnoteKeying.Replace("▐→" & ParameterLimit.Text & "←▌", "▐→" & NewFitbImage & "←▌")
-                                            SuffixWordnoteKeying = SuffixWordnoteKeying.Replace("₪", "├Highlight")
+                                            WordRtz = WordRtz.Replace("├Highlight", "₪")
+                                            WordRtz = WordRtz.Replace("▐→" & StudyWord.Text & "←▌", "▐→" & NewFitbImage & "←▌")
+                                            WordRtz = WordRtz.Replace("₪", "├Highlight")
                                         End If
                                         ' These markers only serve to identify the keyword for the Fitb code - so we strip them out
-                                        SuffixWordnoteKeying = SuffixWordnoteKeying.Replace("▐→", "")
-                                        SuffixWordnoteKeying = SuffixWordnoteKeying.Replace("←▌", "")
+                                        WordRtz = WordRtz.Replace("▐→", "")
+                                        WordRtz = WordRtz.Replace("←▌", "")
                                     End If
                                 End If
 
                                 ' Pass the values to the verse/word line
-                                ImageOffSetSpaces = ImageOffSetSpaces & VerseNbrCalc & SuffixWordnoteKeying & SpaceSub
+                                LineRtz = LineRtz & VerseNbrCalc & WordRtz & SpaceSub
 
                                 ' Notes are placed only when notes mode is on and the page is not
                                 ' fill-in-the-blank. Tops are kept per column in SaveLineTops.
-                                If StudyTextNotesMode And Not CalcTextFitb Then StudyText_PrintPage_Notes_Pop(StudyTextConfig, ParameterLimit, PrintY, VrsePrtr, NotesGrid, NoteXFilled, SaveLineTops(ColX))
+                                If StudyTextNotesMode And Not CalcTextFitb Then StudyText_PrintPage_Notes_Pop(StudyTextConfig, StudyWord, PrintY, TextLineHeight, NotesGrid, NoteXFilled, SaveLineTops(ColX))
 
                             Next
 
                             ' Print the line
-                            ImageOffSetSpaces = "├X" & (LayoutOffsetX + BookEndSecHead + TextStartIndentx).ToString & "┤" & ImageOffSetSpaces
-                            StringA = ImageOffSetSpaces
+                            LineRtz = "├X" & (LayoutOffsetX + TextLeftOffset + TextStartIndentx).ToString & "┤" & LineRtz
+                            StringA = LineRtz
                             PrintLines(e.Graphics, {StringA}, 0)
 
                             PrintY += spaceheight
@@ -1015,10 +1003,10 @@ Partial Module Rsc
 
                             ' Print the afterline message
                             If StudyTextLines(IX).MessageAfterLines.Count > 0 Then
-                                PrintY += VrsePrtr * 0.5
+                                PrintY += TextLineHeight * 0.5
 
                                 Dim MessageLine As String
-                                MessageLine = "├X" & (LayoutOffsetX + BookEndSecHead + TextStartIndentx).ToString & "┤" & RtzColorx(EnumSettingsColors.Black, CalcTextRed) & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontMessage.Size, StudyTextFontMessage.Bold, StudyTextFontMessage.Italic, StudyTextFontMessage.Underline)
+                                MessageLine = "├X" & (LayoutOffsetX + TextLeftOffset + TextStartIndentx).ToString & "┤" & RtzColorx(EnumSettingsColors.Black, CalcTextRed) & RtzFontx(EnumSettingsFonts.Standard, StudyTextFontMessage.Size, StudyTextFontMessage.Bold, StudyTextFontMessage.Italic, StudyTextFontMessage.Underline)
                                 For Each str As String In StudyTextLines(IX).MessageAfterLines
                                     StringA = MessageLine & str
                                     PrintLines(e.Graphics, {StringA}, 0)
@@ -1034,7 +1022,7 @@ Partial Module Rsc
 
                             ' The half-line gap is never added after the final line.
                             If IX < StudyTextLines.GetUpperBound(0) Then
-                                If StudyTextLines(IX).SkipHalfLine Then PrintY += VrsePrtr / 2
+                                If StudyTextLines(IX).SkipHalfLine Then PrintY += TextLineHeight / 2
                             End If
 
                             If PageFullFlag Then Exit For
@@ -1043,14 +1031,14 @@ Partial Module Rsc
                         If NoteXFilled > 0 Then
                             StudyText_PrintPage_Notes_Consolidate(NotesGrid, NoteXFilled)
 
-                            Dim spacegap As Single = 3
-                            Dim HourglassLimiter As Single = StudyText_PrintPage_Notes_Process(e, PrintBounds, spacegap, LayoutOffsetX + TextLeftOffset2, ChapterBookHead, CalcTextRed, NotesGrid, NoteXFilled)
+                            Dim NotesTopY As Single = 3
+                            Dim NotesFontsize As Single = StudyText_PrintPage_Notes_Process(e, PrintBounds, NotesTopY, LayoutOffsetX + NotesLeftOffset, NotesWidth, CalcTextRed, NotesGrid, NoteXFilled)
 
-                            StudyText_PrintPage_Notes_Print(e, PrintBounds, spacegap, NotesGrid, NoteXFilled, HourglassLimiter)
+                            StudyText_PrintPage_Notes_Print(e, PrintBounds, NotesTopY, NotesGrid, NoteXFilled, NotesFontsize)
                         End If
 
                         ' The next page begins where this one stopped.
-                        IStart = HourglassLastSeen
+                        IStart = NextIStart
 
                         Dim TextPrintMasterHeader As String = String.Empty
                         ' Only these organisations get a master header. UPCJR/UPCSR breakdown
@@ -1064,25 +1052,25 @@ Partial Module Rsc
                                     Select Case ModCommon.ModInfo.Orgcodex
                                         Case EnumOrgcodex.UPCJR, EnumOrgcodex.UPCSR
                                             If ForceBreakdownMode Then
-                                                Dim BIBLOOR = String.Empty
-                                                If CurrentConfig = EnumStudyTextConfig.VERSE_NBR Then BIBLOOR = "Bible Order" Else BIBLOOR = "Learning Order"
-                                                TextPrintMasterHeader = BIBLOOR & " " & TextPrintMasterHeader
+                                                Dim OrderLabel = String.Empty
+                                                If CurrentConfig = EnumStudyTextConfig.VERSE_NBR Then OrderLabel = "Bible Order" Else OrderLabel = "Learning Order"
+                                                TextPrintMasterHeader = OrderLabel & " " & TextPrintMasterHeader
                                             End If
                                     End Select
                                 End If
                         End Select
 
                         ' Just under the limit line for the header
-                        Dim Yhead2 = (PrintY + 10)
-                        PrintHeaderAlternating(e.Graphics, TextPrintMasterHeader, ResourceLogLine, PrintedPageCount, PrintBounds.Width, HeaderTopOfPageY, True, RowTopY, FillerPageFlag, True, False)
+                        Dim MarginInfoY = (PrintY + 10)
+                        PrintHeaderAlternating(e.Graphics, TextPrintMasterHeader, ResourceLogLine, PrintedPageCount, PrintBounds.Width, 0, True, RowTopY, FillerPageFlag, True, False)
 
                         If AccumlatingTopPageMarginInfo.Count > 0 Then
-                            Dim EndnoteKset As String = Join(AccumlatingTopPageMarginInfo.ToArray, ", ")
-                            EndnoteKset = EndnoteKset.Replace("╔", "[").Replace("╗", "]")
+                            Dim MarginInfoText As String = Join(AccumlatingTopPageMarginInfo.ToArray, ", ")
+                            MarginInfoText = MarginInfoText.Replace("╔", "[").Replace("╗", "]")
                             ' The joined margin info shrinks from 8 pt until it fits the page
                             ' width.
-                            Dim strSize = ShrinkToFitFontsize(e.Graphics, PrintBounds.Width, 8, EndnoteKset)
-                            Lines = {RtzFontx(EnumSettingsFonts.Standard, strSize, 0, 0, 0) & "├Y" & (Yhead2).ToString & "┤" & "├X" & (LayoutOffsetX).ToString & "┤" & EndnoteKset}
+                            Dim strSize = ShrinkToFitFontsize(e.Graphics, PrintBounds.Width, 8, MarginInfoText)
+                            Lines = {RtzFontx(EnumSettingsFonts.Standard, strSize, 0, 0, 0) & "├Y" & (MarginInfoY).ToString & "┤" & "├X" & (LayoutOffsetX).ToString & "┤" & MarginInfoText}
                             ' We always want it to start at the left margin of the page
                             PrintLines(e.Graphics, Lines, 0)
                         End If
@@ -1099,14 +1087,14 @@ Partial Module Rsc
 
         ' In layout-in mode, the page breaks are fixed. More pages follow whenever this page ended
         ' before the last line.
-        If StudyTextLayoutModeIn And HourglassLastSeen < IMax Then e.HasMorePages = True
+        If StudyTextLayoutModeIn And NextIStart < IMax Then e.HasMorePages = True
         ' Add a blank page to this resource to make it even if the choice is set to this
         If IStart > IMax And InResourceParams.MakePageCountEvenFlag And IsOdd(PageCount) And (PackageFlag = False Or PackageCount = PackageResources.Count - 1) Then
             e.HasMorePages = True
         End If
 
         ' See if the Insert page ended with an even insert page
-        If ResurfaceLayorderFlag Then
+        If InsertEndedFlag Then
             StudyTextInserting = False
             StudyTextInsertsIndex += 1
             PrintedPageCount -= 1

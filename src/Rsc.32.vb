@@ -76,10 +76,6 @@ Partial Module Rsc
                End If
             End If
          Case EnumOrgcodex.FM
-            Dim Range As New ModSt.StructRange
-            Range.Type = ModSt.EnumRangeType.Custom
-            Range.CustomRefxLow = Word.Refx
-            Range.CustomRefxHigh = Word.Refx
             Dim Pairs() As ModSt.StructEntry = ModSt.EntryFilter(StudyTextPairs, Word.Refx, Word.Wpos, -1, "")
             If Pairs IsNot Nothing Then
                ' For each entry at this word, every entry with the same text in another verse
@@ -320,7 +316,7 @@ Partial Module Rsc
                      End If
                      'Grey out refs to verses not included in subset/podium
                      If Not SubsetDivisionRefs.Contains(ModSt.TextData.Verses(Notes(I).RefxOther).Ref) Then
-                        RefNbr = ModRtz.RtzBoxONx(EnumBoxStyle.Square, -1, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) & RefNbr & "├BoxOFF┤"
+                        RefNbr = ModRtz.RtzBoxONx(EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) & RefNbr & "├BoxOFF┤"
                      End If
                End Select
                NoteTemp = NoteTemp & RefNbr & "  "

@@ -26,7 +26,7 @@ Partial Module Rsc
         Dim K As Integer
         Dim PtSz As Single
         Dim HiliteMode As ModSt.StructHiliteMode
-        Dim GotFlag As Boolean
+        Dim BarcodeFlag As Boolean
         Dim XTab As Integer
         Dim YTab As Single
         Dim XPos As Single
@@ -37,11 +37,11 @@ Partial Module Rsc
         Dim BookRef As String
         Dim PgNbr As String
         Dim ColorBg As ModSettings.EnumSettingsColors
-        Dim OkFlag As Boolean
-        Dim AddedFlag As Boolean
+        Dim HeaderFlag As Boolean
+        Dim FooterFlag As Boolean
         Dim NewBookFlag As Boolean
-        Dim NbrOfColumns As Integer
-        Dim NbrRows As Integer
+        Dim NbrCellRows As Integer
+        Dim NbrCellCols As Integer
         Dim XX As Single
         Dim YY As Single
         Dim Y As Single
@@ -50,10 +50,9 @@ Partial Module Rsc
         Dim LinesPixels As Single
         Dim PageOfst As Integer
         Dim BarcodeOfst As Integer
-        Dim BoxImageWidthRefx As Single
+        Dim CellTopY As Single
         Dim H As Single
         Dim H2 As Single
-        Dim RefCurrentIndex As Integer
         Dim IMaxX As Integer
         Dim OuterRuleHeight As Single
         Dim SinglesTitleText As String
@@ -67,17 +66,17 @@ Partial Module Rsc
         Dim VerseRef As String
         Dim VerseRtz As String
         Dim WithRtz As Boolean
-        Dim WithAddendumRtz As String
+        Dim EndMarkerRtz As String
         Dim LastChar As String
-        Dim DiSpacerRtz As String
+        Dim LocatorRtz As String
         Dim Adjx As Integer
         Dim AttribLines As Integer
         Dim NbrLines As Integer
-        Dim BookName As String
+        Dim TrailingRefRtz As String
         Dim Lines2 As List(Of String)
         Dim HeadingLines As List(Of String)
         Dim HeadingLineHt As Single
-        Dim OrphanRtz As String
+        Dim HeadingRtz As String
         Dim VerseBegin As String
         Dim Lines3() As String
         Dim YStart As Single
@@ -136,28 +135,28 @@ Partial Module Rsc
             Case EnumFenvavoColorCodedPagesConfig.FullSizeRegular, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo_B,
              EnumFenvavoColorCodedPagesConfig.CrossVerses, EnumFenvavoColorCodedPagesConfig.UniqueBeginnings,
              EnumFenvavoColorCodedPagesConfig.AlphaFullSizeRegular, EnumFenvavoColorCodedPagesConfig.AlphaFullSizeJumbo
-                OkFlag = True
-                AddedFlag = True
-                ' The condition is compared with AddedFlag, which is True at this point. So the
+                HeaderFlag = True
+                FooterFlag = True
+                ' The condition is compared with FooterFlag, which is True at this point. So the
                 ' footer is dropped only when all four terms hold, and only for that one page.
-                If (ModCommon.ModInfo.Season = 2019 And InResourceParams.Division = EnumDivision.UPCJR_Junior And FenvavoColorCodedPagesConfig = EnumFenvavoColorCodedPagesConfig.AlphaFullSizeRegular And PageCount = 6) = AddedFlag Then
-                    AddedFlag = False
+                If (ModCommon.ModInfo.Season = 2019 And InResourceParams.Division = EnumDivision.UPCJR_Junior And FenvavoColorCodedPagesConfig = EnumFenvavoColorCodedPagesConfig.AlphaFullSizeRegular And PageCount = 6) = FooterFlag Then
+                    FooterFlag = False
                 End If
 
             Case EnumFenvavoColorCodedPagesConfig.Pocket, EnumFenvavoColorCodedPagesConfig.Pocket_B, EnumFenvavoColorCodedPagesConfig.AlphaPocket
                 ' Pocket layouts put headers only on page 1 and footers only on even pages. Both
                 ' flags are locals and start False, so other pages get neither.
-                If PageCount = 1 Then OkFlag = True
-                If IsEven(PageCount) Then AddedFlag = True
+                If PageCount = 1 Then HeaderFlag = True
+                If IsEven(PageCount) Then FooterFlag = True
         End Select
 
 
-        NbrOfColumns = 1
-        NbrRows = 1
+        NbrCellRows = 1
+        NbrCellCols = 1
         XX = MarginBounds.Width
         YY = MarginBounds.Height
         SinglesWidth = MarginBounds.Width
-        SinglesHeight = MarginBounds.Height / NbrOfColumns 'PageHeight
+        SinglesHeight = MarginBounds.Height / NbrCellRows 'PageHeight
         H2 = 1100
         Fontx = ShrinkFontx
         PtSz = ShrinkFontsize
@@ -175,18 +174,18 @@ Partial Module Rsc
                 SinglesPtsz = PtSz * 0.75
                 NbrSinglesLines = 1 : NbrSinglesCols = 2 : BarcodeOfst = 20
 
-            ' On pocket pages the names are crossed: J walks NbrOfColumns downward in steps of YY
-            ' (850 / 2 = 425), and K walks NbrRows across in steps of XX (1100 / 3 ≈ 366.7). That
+            ' On pocket pages, J walks NbrCellRows downward in steps of YY
+            ' (850 / 2 = 425), and K walks NbrCellCols across in steps of XX (1100 / 3 ≈ 366.7). That
             ' gives six 330 x 365 cells, and H2 matches the 425 cell height.
             Case EnumFenvavoColorCodedPagesConfig.Pocket, EnumFenvavoColorCodedPagesConfig.Pocket_B
                 SinglesPtsz = PtSz * 0.75
-                NbrOfColumns = 2 : NbrRows = 3
+                NbrCellRows = 2 : NbrCellCols = 3
                 NbrSinglesLines = 2 : NbrSinglesCols = 1
                 BarcodeOfst = 10
                 SinglesWidth = 330
-                XX = 1100 / NbrRows
+                XX = 1100 / NbrCellCols
                 SinglesHeight = 365
-                YY = 850 / NbrOfColumns
+                YY = 850 / NbrCellRows
                 H2 = 425
 
             Case EnumFenvavoColorCodedPagesConfig.UniqueBeginnings
@@ -210,13 +209,13 @@ Partial Module Rsc
 
             Case EnumFenvavoColorCodedPagesConfig.AlphaPocket
                 SinglesPtsz = PtSz * 0.75
-                NbrOfColumns = 2 : NbrRows = 3
+                NbrCellRows = 2 : NbrCellCols = 3
                 NbrSinglesLines = 2 : NbrSinglesCols = 1
                 BarcodeOfst = 10
                 SinglesWidth = 330
-                XX = 1100 / NbrRows
+                XX = 1100 / NbrCellCols
                 SinglesHeight = 365
-                YY = 850 / NbrOfColumns
+                YY = 850 / NbrCellRows
                 H2 = 425
         End Select
 
@@ -243,10 +242,8 @@ Partial Module Rsc
         End Using
 
         Dim RtzHt As Single
-        Dim SpacerWidth As Single
         Using MeasureFont As New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, PtSz)
             RtzHt = ModCommon.MeasureHeight("X", MeasureFont)
-            SpacerWidth = -1 * ModCommon.MeasureTextWidth(e.Graphics, " ", MeasureFont)
         End Using
 
 
@@ -264,12 +261,11 @@ Partial Module Rsc
         End Select
         ' Pages with a footer lose its height from the verse area. The fit checks below rely on
         ' this.
-        If AddedFlag Then
+        If FooterFlag Then
             SinglesHeight -= ModRtz.PrintFooterHeight
         End If
 
 
-        If IStart > 0 Then RefCurrentIndex = FenvavoColorCodedItems(IStart - 1).Nbr
 
         ' The default means every remaining verse fits. It drops to the first verse that does not
         ' fit, and it becomes the next IStart.
@@ -278,13 +274,13 @@ Partial Module Rsc
         ' A filler page repeats each cell's header, barcode and pocket footer but prints no
         ' verses. IStart is not advanced.
         If FillerPageFlag Then
-            For J = 0 To NbrOfColumns - 1
-                For K = 0 To NbrRows - 1
+            For J = 0 To NbrCellRows - 1
+                For K = 0 To NbrCellCols - 1
 
                     XTab = CInt(K * XX)
                     Y1 = CInt(J * YY)
 
-                    If OkFlag Then
+                    If HeaderFlag Then
                         Lines = FenvavoColorCodedPages_PrintPageHeaders(e, IMaxX, ColorBg, XTab, Y1, SinglesWidth, HeaderFontHt, NbrSinglesLines, Fontx, H1)
                         ModRtz.PrintLines(e.Graphics, Lines.ToArray, 0)
                     End If
@@ -295,7 +291,7 @@ Partial Module Rsc
 
                     Select Case FenvavoColorCodedPagesConfig
                         Case EnumFenvavoColorCodedPagesConfig.Pocket, EnumFenvavoColorCodedPagesConfig.Pocket_B, EnumFenvavoColorCodedPagesConfig.AlphaPocket
-                            If AddedFlag Then
+                            If FooterFlag Then
                                 ' The footer is placed at the cell's top plus the cell height,
                                 ' less the margins and footer height, plus the barcode offset. On
                                 ' an even pocket page with a footer height of 36: 0 + 425 - 40 -
@@ -312,9 +308,9 @@ Partial Module Rsc
 
         Else
 
-            For J = 0 To NbrOfColumns - 1
+            For J = 0 To NbrCellRows - 1
                 YTab = J * YY
-                For K = 0 To NbrRows - 1
+                For K = 0 To NbrCellCols - 1
 
                     XPos = K * XX
 
@@ -329,13 +325,13 @@ Partial Module Rsc
                          EnumFenvavoColorCodedPagesConfig.CrossVerses, EnumFenvavoColorCodedPagesConfig.UniqueBeginnings,
                          EnumFenvavoColorCodedPagesConfig.AlphaFullSizeRegular, EnumFenvavoColorCodedPagesConfig.AlphaFullSizeJumbo
                             ' The cell's top is passed to the header routine through
-                            ' BoxImageWidthRefx.
-                            BoxImageWidthRefx = YTab
+                            ' CellTopY.
+                            CellTopY = YTab
                             HStart = YTab + HeaderFontHt
 
                         Case EnumFenvavoColorCodedPagesConfig.Pocket, EnumFenvavoColorCodedPagesConfig.Pocket_B, EnumFenvavoColorCodedPagesConfig.AlphaPocket
-                            If OkFlag Then
-                                BoxImageWidthRefx = YTab
+                            If HeaderFlag Then
+                                CellTopY = YTab
                                 HStart = YTab + HeaderFontHt
                             Else
                                 HStart = YTab
@@ -345,7 +341,7 @@ Partial Module Rsc
 
                     ' OuterRuleHeight is the running vertical offset inside the cell. A header
                     ' reserves NbrSinglesLines - 1 lines: one on pocket pages, none on full size.
-                    If OkFlag Then OuterRuleHeight += RtzHt * (NbrSinglesLines - 1)
+                    If HeaderFlag Then OuterRuleHeight += RtzHt * (NbrSinglesLines - 1)
 
                     ' Everything for the cell collects here and is drawn in a single PrintLines
                     ' call.
@@ -375,7 +371,7 @@ Partial Module Rsc
                         End Select
 
                         If NewBookFlag Then
-                            Text += RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.Black, EnumSettingsColors.White, False) + BookRef + "├BoxOFF┤ " + ModSt.RefxFormat(FenvavoColorCodedItems(I).Key, 0, EnumRefStyle.ChapterNbrVerseNbr)
+                            Text += RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Black, EnumSettingsColors.White, False) + BookRef + "├BoxOFF┤ " + ModSt.RefxFormat(FenvavoColorCodedItems(I).Key, 0, EnumRefStyle.ChapterNbrVerseNbr)
                         Else
                             PgNbr = String.Empty
                             If ModSt.TextData.Books.GetUpperBound(0) = 1 Then
@@ -387,7 +383,7 @@ Partial Module Rsc
                             ' Repeated references are boxed in red here and again around the
                             ' locator.
                             If FenvavoColorCodedItems(I)._RepeatedRefx Then
-                                Text += RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.Red, EnumSettingsColors.Black, False) + PgNbr + "├BoxOFF┤"
+                                Text += RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Red, EnumSettingsColors.Black, False) + PgNbr + "├BoxOFF┤"
                             Else
                                 Text += PgNbr
                             End If
@@ -421,7 +417,7 @@ Partial Module Rsc
                         VerseRtz = StringReplaceAll(VerseRtz, " {", "{")
                         VerseRtz = StringReplaceAll(VerseRtz, "} ", "}")
 
-                        WithAddendumRtz = String.Empty
+                        EndMarkerRtz = String.Empty
                         ' WithRtz is only ever set True, so the locator is added for every layout
                         ' except UniqueBeginnings without ForceBreakdownMode.
                         Select Case FenvavoColorCodedPagesConfig
@@ -430,19 +426,19 @@ Partial Module Rsc
                             Case Else : WithRtz = True
                         End Select
 
-                        DiSpacerRtz = String.Empty
+                        LocatorRtz = String.Empty
                         If WithRtz Then
                             Dim Locator = FenvavoLocatorGet(FenvavoColorCodedItems(I).Key, True)
 
-                            DiSpacerRtz = RtzFontx(Fontx, PtSz * 0.9, 0, 0, 0)
+                            LocatorRtz = RtzFontx(Fontx, PtSz * 0.9, 0, 0, 0)
 
                             If FenvavoColorCodedItems(I)._RepeatedRefx Then
-                                DiSpacerRtz += RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.Red, EnumSettingsColors.Black, False) + Locator + "├BoxOFF┤"
+                                LocatorRtz += RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Red, EnumSettingsColors.Black, False) + Locator + "├BoxOFF┤"
                             Else
                                 If SubsetDivisionRefs.Contains(FenvavoColorCodedItems(I).Ref) = False Then
-                                    DiSpacerRtz += " " + RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) + Locator.Trim + "├BoxOFF┤"
+                                    LocatorRtz += " " + RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) + Locator.Trim + "├BoxOFF┤"
                                 Else
-                                    DiSpacerRtz += Locator
+                                    LocatorRtz += Locator
                                 End If
                             End If
 
@@ -462,7 +458,7 @@ Partial Module Rsc
 
                                         Case Else
                                             'Verse text that does not end a sentence gets a marker appended
-                                            WithAddendumRtz = RtzFontx(EnumSettingsFonts.Wingdings3, PtSz, 0, 0, 0) + RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.Black, EnumSettingsColors.White, False) + "?" + "├BoxOFF┤"
+                                            EndMarkerRtz = RtzFontx(EnumSettingsFonts.Wingdings3, PtSz, 0, 0, 0) + RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Black, EnumSettingsColors.White, False) + "?" + "├BoxOFF┤"
                                     End Select
                             End Select
                         End If
@@ -539,8 +535,8 @@ Partial Module Rsc
 
 
                                 For Each LineX In Lines9
-                                    OrphanRtz = RtzColorx(EnumSettingsColors.Black, True) + RtzFontx(Fontx, HRef, -1, 0, 0) + RtzJustify(e.Graphics, HorizontalAlignment.Center, LineX, XPos, SinglesWidth, RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.Black, EnumSettingsColors.White, False)) + "├BoxOFF┤"
-                                    HeadingLines.Add(OrphanRtz)
+                                    HeadingRtz = RtzColorx(EnumSettingsColors.Black, True) + RtzFontx(Fontx, HRef, -1, 0, 0) + RtzJustify(e.Graphics, HorizontalAlignment.Center, LineX, XPos, SinglesWidth, RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Black, EnumSettingsColors.White, False)) + "├BoxOFF┤"
+                                    HeadingLines.Add(HeadingRtz)
                                 Next
                             Next
                             ' Adjx is the heading height reserved in the fit check, at the full
@@ -551,15 +547,15 @@ Partial Module Rsc
 
 
                         VerseBegin = String.Empty
-                        BookName = String.Empty
+                        TrailingRefRtz = String.Empty
 
                         Select Case FenvavoColorCodedPagesConfig
                             Case EnumFenvavoColorCodedPagesConfig.UniqueBeginnings
-                                BookName = " " + RtzColorx(EnumSettingsColors.Black, True) + Text
+                                TrailingRefRtz = " " + RtzColorx(EnumSettingsColors.Black, True) + Text
                                 If SubsetDivisionRefs.Contains(FenvavoColorCodedItems(I).Ref) = False Then
-                                    BookName = " " + RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) + Text + "├BoxOFF┤"
+                                    TrailingRefRtz = " " + RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) + Text + "├BoxOFF┤"
                                 End If
-                                BookName += "├\b0┤"
+                                TrailingRefRtz += "├\b0┤"
                             Case Else
                                 VerseBegin = RtzColorx(EnumSettingsColors.TextVerse, True) + Text + " "
                         End Select
@@ -569,7 +565,7 @@ Partial Module Rsc
 
                         ' Composite order: position tag, reference, verse text, the
                         ' UniqueBeginnings trailing reference, locator, then the end marker.
-                        Lines3 = ModRtz.RtzParse(e.Graphics, True, "├X" & Y1.ToString & "┤" + VerseBegin + VerseRtz + BookName + DiSpacerRtz + WithAddendumRtz, SinglesWidth, 0, 0, False, False)
+                        Lines3 = ModRtz.RtzParse(e.Graphics, True, "├X" & Y1.ToString & "┤" + VerseBegin + VerseRtz + TrailingRefRtz + LocatorRtz + EndMarkerRtz, SinglesWidth, 0, 0, False, False)
 
                         'Append the end of material message where one applies
                         Select Case FenvavoColorCodedPagesConfig
@@ -654,7 +650,7 @@ Partial Module Rsc
                         ' The closing barcode is attempted only when the last verse lands on an
                         ' even page.
                         If I = IMax And IsEven(PageCount) Then
-                            GotFlag = True
+                            BarcodeFlag = True
                         End If
 
                         ' The range end letter follows the last verse placed, so it marks the
@@ -664,7 +660,7 @@ Partial Module Rsc
                     Next
 
                     'Filler barcode
-                    If GotFlag Then
+                    If BarcodeFlag Then
                         FenvavoColorCodedPages_PrintPageBarcodeFilename(FenvavoProductNbr, BarcodeHeight, BarcodeGap, BarcodeWidth)
                         ' For example, 900 - 700 - 35 = 165 is free. A 100-high barcode with a 20
                         ' gap fits, and its Y is HStart + 700 + 17.5 + 82.5 - 50 = HStart + 750.
@@ -684,12 +680,12 @@ Partial Module Rsc
 
                     ' Headers are built after the verse loop because they take IMaxX, which is
                     ' final only once the fit checks have run.
-                    If OkFlag Then
-                        Lines2 = FenvavoColorCodedPages_PrintPageHeaders(e, IMaxX, ColorBg, XPos, BoxImageWidthRefx, SinglesWidth, HeaderFontHt, NbrSinglesLines, Fontx, H1)
+                    If HeaderFlag Then
+                        Lines2 = FenvavoColorCodedPages_PrintPageHeaders(e, IMaxX, ColorBg, XPos, CellTopY, SinglesWidth, HeaderFontHt, NbrSinglesLines, Fontx, H1)
                         Lines.AddRange(Lines2)
                     End If
 
-                    If AddedFlag Then
+                    If FooterFlag Then
                         YOffset = YTab + H2 - ModRtz.PrintMarginTop - PageOfst - ModRtz.PrintFooterHeight + BarcodeOfst
                         Lines2 = FenvavoColorCodedPages_PrintPageFooters(e, InResourceParams.Division, ColorBg, XPos, YOffset, SinglesWidth, Fontx, HRng)
 

@@ -19,8 +19,6 @@ Partial Module Rsc
 
         Select Case Resource
             Case EnumResource.FenvavoColorCodedPages
-                Dim TempConfigx As EnumFenvavoColorCodedPagesConfig
-                TempConfigx = CType(TempConfig, EnumFenvavoColorCodedPagesConfig)
                 Select Case FenvavoColorCodedPagesConfig
                     Case EnumFenvavoColorCodedPagesConfig.FullSizeRegular, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo_B, EnumFenvavoColorCodedPagesConfig.AlphaFullSizeRegular, EnumFenvavoColorCodedPagesConfig.AlphaFullSizeJumbo
                         RetVal = "Color Coded Pages"
@@ -152,8 +150,8 @@ Partial Module Rsc
     End Function
 
     Private Function FenvavoColorCodedPages_PrintPageFooters(e As System.Drawing.Printing.PrintPageEventArgs, Division As ModCommon.EnumDivision, DivisionBackcolorx As Integer, Xstart As Integer, YstartFooter As Integer, WidthText As Integer, Fontx As ModSettings.EnumSettingsFonts, FontsizeFooter As Single) As List(Of String)
-        Dim XstartPageCount As Integer
-        Dim Xstarty As Integer
+        Dim XstartLegend As Integer
+        Dim XstartNotice As Integer
         Dim SlotsCount As Integer = 2
         Select Case FenvavoColorCodedPagesConfig
             Case EnumFenvavoColorCodedPagesConfig.FullSizeRegular, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo_B, EnumFenvavoColorCodedPagesConfig.CrossVerses, EnumFenvavoColorCodedPagesConfig.AlphaFullSizeRegular, EnumFenvavoColorCodedPagesConfig.AlphaFullSizeJumbo
@@ -161,23 +159,23 @@ Partial Module Rsc
                 ' legends carry more entries. A division not listed leaves both offsets at 0.
                 Select Case Division
                     Case EnumDivision.UPCSR_Experienced, EnumDivision.UPCSR_Intermediate
-                        XstartPageCount = 5
-                        Xstarty = 35
+                        XstartLegend = 5
+                        XstartNotice = 35
                     Case EnumDivision.UPCJR_Junior
-                        XstartPageCount = 65
-                        Xstarty = 12
+                        XstartLegend = 65
+                        XstartNotice = 12
                     Case EnumDivision.UPCJR_Beginner
-                        XstartPageCount = 180
-                        Xstarty = 12
+                        XstartLegend = 180
+                        XstartNotice = 12
                 End Select
             Case EnumFenvavoColorCodedPagesConfig.Pocket, EnumFenvavoColorCodedPagesConfig.Pocket_B, EnumFenvavoColorCodedPagesConfig.AlphaPocket
                 ' Pocket footers are a single boxed line starting at the text margin.
-                ' XstartPageCount stays 0 because this branch never reads it.
+                ' XstartLegend stays 0 because this branch never reads it.
                 SlotsCount = 1
-                Xstarty = Xstart
+                XstartNotice = Xstart
             Case EnumFenvavoColorCodedPagesConfig.UniqueBeginnings
-                XstartPageCount = 230
-                Xstarty = 35
+                XstartLegend = 230
+                XstartNotice = 35
         End Select
 
         Dim FontsizeFooterx As Single = FontsizeFooter
@@ -188,7 +186,7 @@ Partial Module Rsc
 
             Select Case FenvavoColorCodedPagesConfig
                 Case EnumFenvavoColorCodedPagesConfig.FullSizeRegular, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo, EnumFenvavoColorCodedPagesConfig.FullSizeJumbo_B, EnumFenvavoColorCodedPagesConfig.CrossVerses, EnumFenvavoColorCodedPagesConfig.UniqueBeginnings, EnumFenvavoColorCodedPagesConfig.AlphaFullSizeRegular, EnumFenvavoColorCodedPagesConfig.AlphaFullSizeJumbo
-                    FootersFooterx = RtzColorx(EnumSettingsColors.Black, True) & "├X" & XstartPageCount.ToString & "┤├Y" & YstartFooter.ToString() & "┤" & RtzFontx(Fontx, FontsizeFooterx) & RtzBarHighONx(EnumBarStyle.Thick, EnumSettingsColors.Black) & "Unique Beg. (QC)/├BarHighOFF┤ " & RtzBoxONx(EnumBoxStyle.Square, , EnumSettingsColors.White, EnumSettingsColors.Used1) & "1X├BoxOFF┤ "
+                    FootersFooterx = RtzColorx(EnumSettingsColors.Black, True) & "├X" & XstartLegend.ToString & "┤├Y" & YstartFooter.ToString() & "┤" & RtzFontx(Fontx, FontsizeFooterx) & RtzBarHighONx(EnumBarStyle.Thick, EnumSettingsColors.Black) & "Unique Beg. (QC)/├BarHighOFF┤ " & RtzBoxONx(EnumBoxStyle.Square, , EnumSettingsColors.White, EnumSettingsColors.Used1) & "1X├BoxOFF┤ "
                     ' Only junior and beginner divisions get the 2X and 3X keys, the "<prior
                     ' following>" note, body parts, and the question and exclamation bars.
                     Select Case Division
@@ -227,14 +225,14 @@ Partial Module Rsc
                             End Select
                     End Select
                     FootersFooterx &= "├\b0┤"
-                    Dim PageNbrFooterx As String = "├X" & Xstarty.ToString & "┤" & RtzFontx(Fontx, FontsizeFooterx) & "©" & (ModInfo.Season - 1).ToString & " IxlaVex –" & RtzColorx(EnumSettingsColors.Red, True) & " DUPLICATION or SCANNING PROHIBITED " & RtzColorx(EnumSettingsColors.Black, True) & "– Additional copies available at " & RtzBarHighONx(EnumBarStyle.Thin, EnumSettingsColors.FENVAVO_KeyBlue) & RtzColorx(EnumSettingsColors.FENVAVO_KeyBlue, True) & "www.ixlavex.example├BarHighOFF┤" & RtzColorx(EnumSettingsColors.Black, True) & " " & InResourceParams.FenvavoMastersVersionNbr.TrimEnd
+                    Dim NoticeFooterx As String = "├X" & XstartNotice.ToString & "┤" & RtzFontx(Fontx, FontsizeFooterx) & "©" & (ModInfo.Season - 1).ToString & " IxlaVex –" & RtzColorx(EnumSettingsColors.Red, True) & " DUPLICATION or SCANNING PROHIBITED " & RtzColorx(EnumSettingsColors.Black, True) & "– Additional copies available at " & RtzBarHighONx(EnumBarStyle.Thin, EnumSettingsColors.FENVAVO_KeyBlue) & RtzColorx(EnumSettingsColors.FENVAVO_KeyBlue, True) & "www.ixlavex.example├BarHighOFF┤" & RtzColorx(EnumSettingsColors.Black, True) & " " & InResourceParams.FenvavoMastersVersionNbr.TrimEnd
                     ' The vbNewLine forces the second footer line. This is why full-size footers
                     ' must parse to exactly two lines.
-                    FootersFooterx &= vbNewLine & PageNbrFooterx
+                    FootersFooterx &= vbNewLine & NoticeFooterx
                 Case EnumFenvavoColorCodedPagesConfig.Pocket, EnumFenvavoColorCodedPagesConfig.Pocket_B, EnumFenvavoColorCodedPagesConfig.AlphaPocket
                     ' The page tag is the first letter of the division description plus a
                     ' two-digit page count. For example, page 7 gives "07".
-                    FootersFooterx = "├X" & Xstarty.ToString & "┤├Y" & YstartFooter.ToString() & "┤" & RtzFontx(Fontx, FontsizeFooterx) & RtzBoxONx(EnumBoxStyle.Square, , DivisionBackcolorx, EnumSettingsColors.Black) & "©" & (ModInfo.Season - 1).ToString & " IxlaVex Materials - 555-555-0100 - Do Not Copy " & DivisionDescrip(Division, False, (Division = EnumDivision.UPCSR_Experienced)).Substring(0, 1) & PageCount.ToString("00") & (" " & InResourceParams.FenvavoMastersVersionNbr).TrimEnd & "├BoxOFF┤"
+                    FootersFooterx = "├X" & XstartNotice.ToString & "┤├Y" & YstartFooter.ToString() & "┤" & RtzFontx(Fontx, FontsizeFooterx) & RtzBoxONx(EnumBoxStyle.Square, , DivisionBackcolorx, EnumSettingsColors.Black) & "©" & (ModInfo.Season - 1).ToString & " IxlaVex Materials - 555-555-0100 - Do Not Copy " & DivisionDescrip(Division, False, (Division = EnumDivision.UPCSR_Experienced)).Substring(0, 1) & PageCount.ToString("00") & (" " & InResourceParams.FenvavoMastersVersionNbr).TrimEnd & "├BoxOFF┤"
             End Select
             LinesFooterx = RtzParse(e.Graphics, True, FootersFooterx, WidthText)
             ' The loop requires an exact match, not a maximum. It keeps shrinking by 0.5 until the
@@ -333,7 +331,7 @@ Partial Module Rsc
         Dim WidthX As Single = MeasureWidth("X", FontVertical)
         Dim HeightX As Single = MeasureHeight("X", FontVertical)
         Dim BackShim As Integer = 2
-        Dim SideShim As Integer = 2
+        Dim VertShim As Integer = 2
         Xstartx = ModRtz.PrintMarginLeft - 35
         Dim BackBrush As New SolidBrush(ModSettings.SettingsColors(EnumSettingsTypes.Divisions, DivisionBackcolorx).Color)
         For lVertical As Integer = 0 To VerticalPages.Length - 1
@@ -342,10 +340,10 @@ Partial Module Rsc
                 ' An underscore leaves a blank gap of one letter height. The Y position still
                 ' advances.
                 If Letterx <> "_" Then
-                    ' The patch starts BackShim left of the letter and extends SideShim above and
+                    ' The patch starts BackShim left of the letter and extends VertShim above and
                     ' below it. This gives the letter a margin inside the coloured block.
-                    e.Graphics.FillRectangle(BackBrush, CType(Xstartx - BackShim, Single), CType(Ystartx(lVertical) - SideShim, Single), CType(WidthX, Single), CType(HeightX + SideShim * 2, Single))
-                    e.Graphics.DrawString(Letterx, FontVertical, Brushes.Black, CType(Xstartx, Single), CType(Ystartx(lVertical), Single), StringFormat.GenericTypographic)
+                    e.Graphics.FillRectangle(BackBrush, Xstartx - BackShim, Ystartx(lVertical) - VertShim, WidthX, HeightX + VertShim * 2)
+                    e.Graphics.DrawString(Letterx, FontVertical, Brushes.Black, Xstartx, Ystartx(lVertical), StringFormat.GenericTypographic)
                 End If
                 Ystartx(lVertical) += HeightX
             Next
@@ -358,8 +356,8 @@ Partial Module Rsc
         FontVertical = New Font("Arial", 15, FontStyle.Bold)
         ' The page-number patch reuses WidthX and HeightX measured from the 18pt font, so it lines
         ' up with the letters above it.
-        e.Graphics.FillRectangle(BackBrush, CType(Xstartx - BackShim, Single), CType(Ystart - SideShim, Single), CType(WidthX, Single), CType(HeightX + SideShim * 2, Single))
-        e.Graphics.DrawString(PageCount.ToString, FontVertical, Brushes.Black, CType(Xstartx, Single), CType(Ystart, Single), StringFormat.GenericTypographic)
+        e.Graphics.FillRectangle(BackBrush, Xstartx - BackShim, Ystart - VertShim, WidthX, HeightX + VertShim * 2)
+        e.Graphics.DrawString(PageCount.ToString, FontVertical, Brushes.Black, Xstartx, Ystart, StringFormat.GenericTypographic)
         FontVertical.Dispose()
         BackBrush.Dispose()
     End Sub
@@ -441,7 +439,7 @@ Partial Module Rsc
                 Dim BarcodeImagex As String = FenvavoColorCodedPages_PrintPageBarcodeFilename(FenvavoProductNbr, BarcodeHeight, BarcodeSpacer, BarcodeSizeFactor)
                 ' The price font and all box sizes scale with BarcodeSizeFactor. At a factor of 1,
                 ' the font is 25pt and the barcode is 250 wide and 80 high.
-                Dim PriceFont As New Font("Tahoma", CType(25 * BarcodeSizeFactor, Single), FontStyle.Bold)
+                Dim PriceFont As New Font("Tahoma", 25 * BarcodeSizeFactor, FontStyle.Bold)
                 Dim rectImage As New Rectangle
                 rectImage.Width = CType(250 * BarcodeSizeFactor, Integer)
                 rectImage.Height = CType(BarcodeHeight * BarcodeSizeFactor, Integer)
@@ -464,14 +462,10 @@ Partial Module Rsc
                 imageAttributes.SetColorMatrix(colorMatrix)
 
                 Dim img1 As Image = Image.FromFile(BarcodeImagex)
-                Dim resizedimg1 As New Bitmap(rectImage.Width, rectImage.Height)
-                Dim resizedimg1Gfx As Graphics = Graphics.FromImage(resizedimg1)
                 e.Graphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
                 ' The whole source image is scaled into rectImage, whatever its pixel size, and
                 ' the grey matrix is applied while drawing.
                 e.Graphics.DrawImage(img1, rectImage, 0, 0, img1.Width, img1.Height, GraphicsUnit.Pixel, imageAttributes)
-                resizedimg1Gfx.Dispose()
-                resizedimg1.Dispose()
                 img1.Dispose()
 
                 ' The price box starts BarcodeSpacer right of the barcode, which is exactly at the
@@ -483,11 +477,11 @@ Partial Module Rsc
                 ' prints as "$0.50".
                 Dim Price As String = "$" & FenvavoPrice.ToString("#0.00")
                 e.Graphics.DrawString(Price, PriceFont, Brushes.Black, BoxImage, StringFormatx)
-                Dim DescripFont As New Font("Tahoma", CType(12 * BarcodeSizeFactor, Single), FontStyle.Bold)
+                Dim DescripFont As New Font("Tahoma", 12 * BarcodeSizeFactor, FontStyle.Bold)
                 ' The description line starts 3 below the barcode and is centred across the full
                 ' text width.
                 Y += rectImage.Height + 3
-                Dim BoxImageMessage As New Rectangle(CType(ModRtz.PrintMarginLeft + X, Integer), CType(Y, Integer), CType(WidthText, Integer), CType(DescripFont.Height, Integer))
+                Dim BoxImageMessage As New Rectangle(CType(ModRtz.PrintMarginLeft + X, Integer), CType(Y, Integer), CType(WidthText, Integer), DescripFont.Height)
                 e.Graphics.DrawString(Message, DescripFont, Brushes.Black, BoxImageMessage, StringFormatx)
         End Select
     End Sub

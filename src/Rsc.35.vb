@@ -187,7 +187,7 @@ Partial Module Rsc
           Case Pcode.IndexOf("<") >= 0
             Select Case Ptype
               Case 0
-                Pcode = Pcode.Replace("╚0","├FHold┤├RtzXOffset" & "0".ToString & "┤├RtzYOffset0┤" & RtzFont)
+                Pcode = Pcode.Replace("╚0","├FHold┤├RtzXOffset" & "0" & "┤├RtzYOffset0┤" & RtzFont)
               Case 1
                 Pcode = Pcode.Replace("╚1","├XReturn┤├RtzYOffset6┤" & RtzFont)
             End Select
@@ -322,7 +322,6 @@ Partial Module Rsc
   Private Sub FenvavoConcordance_Init(TempConfig As EnumConcordanceConfig)
 
     Dim Ifx As Integer
-    Dim PrintFont As Font
     Dim Occurs As Integer
     Dim Listid As ModSt.EnumListid
     Dim ConcordanceItems As List(Of StructConcordance)
@@ -349,7 +348,6 @@ Partial Module Rsc
     ConcordanceFontsizeRef = ConcordanceFontsizeVerse
     ' Reference lists use 90% of the verse size, so 8.5 gives 7.65.
     ConcordanceFontsizeRefList = CSng(ConcordanceFontsizeVerse * 0.9)
-    PrintFont = New Font(ModSettings.SettingsFonts(ModSettings.EnumSettingsFonts.Standard, 0).Font.Name, ConcordanceFontsizeRefList)
     ConcordanceItems = Concordance_GetConcordances(0, 0, True)
 
     'Mark list items for the starting concordance of a list
@@ -383,14 +381,10 @@ Partial Module Rsc
     Concordances = ConcordanceItems
     ' An empty concordance gives IMax -1.
     IMax = Concordances.Count - 1
-    PrintFont.Dispose()
 
   End Sub
 
   Private Sub FenvavoConcordance_PrintPage(e As Printing.PrintPageEventArgs)
-
-    Dim CurrentReportString As String
-    Dim CurrentReportVerseString As String              'Current verse inside book
 
     'Print up to LayoutColMax columns across the page
     '------------------------------------------------
@@ -398,7 +392,6 @@ Partial Module Rsc
     Dim ColumnIndex As Integer                          'Column across page: 0, 1, 2
     Dim PrintY As Single                                'Offset within a column
     Dim HeaderHeight As Integer
-    Dim PrintYTop As Integer
 
     Dim Scale As Single
 
@@ -444,10 +437,6 @@ Partial Module Rsc
       '-----------------
       HeaderHeight = CInt(PrintHeaderAlternatingHeight())
       ModRtz.PrintY += HeaderHeight
-      PrintYTop = CInt(ModRtz.PrintY)
-
-      CurrentReportString = String.Empty
-      CurrentReportVerseString = String.Empty
 
       'Write the concordance column body
       '---------------------------------
@@ -610,11 +599,6 @@ Partial Module Rsc
             Dim ParentChar As String = Concordances(Concordances(Ifx).Parentx).Text.Substring(0, 1)
             Debug.Print(ParentChar)
             If Val(ParentChar) > 0 Then ParentChar = "#"
-            If ParentChar <> CurrentReportVerseString Then
-              ModCommon.StringAddDelim(CurrentReportString, ", ")
-              CurrentReportString &= ParentChar
-              CurrentReportVerseString = ParentChar
-            End If
 
             If Concordances(Ifx).Concord.Location.Refx > 0 Then
               ' A verse whose reference is not in SubsetDivisionRefs gets a shaded band, starting

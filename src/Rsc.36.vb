@@ -21,19 +21,19 @@ Partial Module Rsc
 
         '===> Load Lists
 
-        Dim MyArrayList As New List(Of ModSt.StructTextData.StructVerse)
+        Dim VerseList As New List(Of ModSt.StructTextData.StructVerse)
 
         ' Breakdown mode cards only its own unique verse subset, not the whole text.
         If ModSt.ForceBreakdownMode Then
-            MyArrayList.AddRange(ModSt.ForceBreakdownModeUniqueVerses)
+            VerseList.AddRange(ModSt.ForceBreakdownModeUniqueVerses)
         Else
-            MyArrayList.AddRange(ModSt.TextData.Verses)
+            VerseList.AddRange(ModSt.TextData.Verses)
         End If
 
         ' FenvavoColorCodedItems must already hold a list here, because Clear is called on it without
         ' a check. With SingleFlag on, later runs clear the reordered list that replaced it below.
         FenvavoColorCodedItems.Clear()
-        For Each MyVerse In MyArrayList
+        For Each MyVerse In VerseList
             ' Entries with a Key of 0 or less get no card.
             If MyVerse.Key > 0 Then
                 FenvavoColorCodedItems.Add(MyVerse)
@@ -209,7 +209,7 @@ Partial Module Rsc
         '===> 1st Set Default Settings
         Dim TitleFontNameCode As ModSettings.EnumSettingsFonts
         Dim BodyFontNameCode As ModSettings.EnumSettingsFonts
-        Dim BodySmallCaps As Boolean
+        Dim BodyBold As Boolean
         Dim BodyFontSizeSingle As Single
         Dim BodyFontSizeSmall As Single
 
@@ -218,13 +218,13 @@ Partial Module Rsc
             Case EnumOrgcodex.UPCJR
                 TitleFontNameCode = ModSettings.EnumSettingsFonts.TimesNewRoman
                 BodyFontNameCode = ModSettings.EnumSettingsFonts.TimesNewRoman
-                BodySmallCaps = False
+                BodyBold = False
                 BodyFontSizeSingle = 12
                 BodyFontSizeSmall = 9
             Case EnumOrgcodex.UPCSR
                 TitleFontNameCode = ModSettings.EnumSettingsFonts.Tahoma
                 BodyFontNameCode = ModSettings.EnumSettingsFonts.Tahoma
-                BodySmallCaps = False
+                BodyBold = False
                 BodyFontSizeSingle = 12
                 BodyFontSizeSmall = 9
         End Select
@@ -252,7 +252,6 @@ Partial Module Rsc
         Dim VerseKey As Integer = FenvavoColorCodedItems(Seq).Key
 
         Dim ResultsRtz As String()
-        Dim Yval(0) As Integer
 
 
         MyFont = New Font(SettingsFonts(0, BodyFontNameCode).Font.Name, BodyFontSizeSingle)
@@ -262,15 +261,13 @@ Partial Module Rsc
 
             Dim TitleFontSize As Single = BodyFontSizeSingle
             Dim TitleFontSizeSmall As Single = BodyFontSizeSmall
-            Dim StartY = 25
-            Yval(0) = StartY
 
             '===> Page #2, 4, ... Show Foreign Language Text and Flags
 next_paragraph_size:
 
             ' In BW, only Experienced appends plain text to this font code. The Muscovite cases
             ' replace it with the highlighted form.
-            Dim RtzBodyFontCode As String = RtzFontx(BodyFontNameCode, BodyFontSizeSingle, BodySmallCaps, 0, 0) + RtzColorx(ModSettings.EnumSettingsColors.Black, False)
+            Dim RtzBodyFontCode As String = RtzFontx(BodyFontNameCode, BodyFontSizeSingle, BodyBold, 0, 0) + RtzColorx(ModSettings.EnumSettingsColors.Black, False)
             Dim RtzBodyFontSmall As String = RtzFontx(BodyFontNameCode, BodyFontSizeSmall, 0, 0, 0)
 
 
@@ -357,20 +354,20 @@ next_paragraph_size:
             '===> Check RtzBodyFontCode
             MyFont.Dispose()
             MyFont = New Font(SettingsFonts(0, BodyFontNameCode).Font.Name, TitleFontSize)
-            Dim Irng3Lns = MyFont.GetHeight(e.Graphics)
+            Dim LineHeight = MyFont.GetHeight(e.Graphics)
             '===> Raw Text
             Dim RtzLines1 = RtzParse(e.Graphics, True, RtzBodyFontCode, 375, 0, 0, False, False)
             ' Height is line height times line count with 15% extra per line. Example: 19 units
             ' times 6 lines gives 131.1.
-            Dim Irng4Lns As Single = Irng3Lns * RtzLines1.Length * 1.15F
+            Dim BodyHeight As Single = LineHeight * RtzLines1.Length * 1.15F
 
             Dim MyFontSmall As New Font(SettingsFonts(0, BodyFontNameCode).Font.Name, TitleFontSizeSmall)
-            Dim Irng3LnsSmall = MyFontSmall.GetHeight(e.Graphics)
+            Dim LineHeightSmall = MyFontSmall.GetHeight(e.Graphics)
             MyFontSmall.Dispose()
             Dim RtzLines2 = RtzParse(e.Graphics, True, RtzBodyFontSmall, 375, 0, 0, False, False)
-            Dim Irng4LnsSmall As Single = Irng3LnsSmall * RtzLines2.Length * 1.15F
+            Dim BottomHeight As Single = LineHeightSmall * RtzLines2.Length * 1.15F
 
-            If True Or Irng4Lns + Irng4LnsSmall <= 170 Then
+            If True Or BodyHeight + BottomHeight <= 170 Then
                 '===> OK
             Else
                 TitleFontSizeSmall -= 0.5
@@ -378,10 +375,10 @@ next_paragraph_size:
             End If
 
             '===> Load ResultsRtz
-            Dim MyArrayList As New List(Of String)
-            MyArrayList.AddRange(RtzLines1)
-            MyArrayList.AddRange(RtzLines2)
-            ResultsRtz = MyArrayList.ToArray
+            Dim ResultsList As New List(Of String)
+            ResultsList.AddRange(RtzLines1)
+            ResultsList.AddRange(RtzLines2)
+            ResultsRtz = ResultsList.ToArray
             FenvavoColorCodedPages_SuperscriptConvertCodes(ResultsRtz, BodyFontNameCode, 5)
 
         End If
@@ -417,14 +414,14 @@ next_paragraph_size:
 
                     '===> Version to Great Commentary; Make the scriptures
                     Dim I1 As Integer = YvalAdd10
-                    Dim VersionToMakeScriptures As String = String.Empty
+                    Dim SeasonText As String = String.Empty
                     Select Case ModInfo.Orgcodex
                         Case EnumOrgcodex.UPCJR
-                            VersionToMakeScriptures = ModInfo.Season.ToString
+                            SeasonText = ModInfo.Season.ToString
                         Case EnumOrgcodex.UPCSR
                             ' Drops the first two characters of the season text and prefixes "BQ".
                             ' The season text needs at least two characters.
-                            VersionToMakeScriptures = "BQ" & ModInfo.Season.ToString.Substring(2)
+                            SeasonText = "BQ" & ModInfo.Season.ToString.Substring(2)
                     End Select
 
                     '===> Division
@@ -440,9 +437,9 @@ next_paragraph_size:
                     End Select
 
                     ' The title goes 110 below the cell top, under the reference printed at 35.
-                    Dim ResultsFont1 As String = $"├Y{(YvalAdd10 + 100).ToString}┤{RtzColorx(ModSettings.EnumSettingsColors.Black, True)}{RtzFontx(TitleFontNameCode, 14, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Center, $"{VersionToMakeScriptures} - {Division} - {InTheme}", StartX, 375, "")}"
+                    Dim ResultsLine As String = $"├Y{(YvalAdd10 + 100).ToString}┤{RtzColorx(ModSettings.EnumSettingsColors.Black, True)}{RtzFontx(TitleFontNameCode, 14, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Center, $"{SeasonText} - {Division} - {InTheme}", StartX, 375, "")}"
 
-                    ModRtz.PrintLines(e.Graphics, {ResultsFont1}, 0)
+                    ModRtz.PrintLines(e.Graphics, {ResultsLine}, 0)
 
                     I1 = YvalAdd10 + 25
 
@@ -484,22 +481,22 @@ next_paragraph_size:
                     Select Case FenvavoFlashcardsConfig
                         Case EnumFenvavoFlashcardsConfig.BW
                             '===> Verse #
-                            ResultsFont1 = $"├Y{ITop.ToString}┤{RtzFontx(TitleFontNameCode, 10, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Right, $"#{(Seq + 1).ToString}{VerseSections}", StartX, 375, "")}"
-                            ModRtz.PrintLines(e.Graphics, {ResultsFont1}, 0)
+                            ResultsLine = $"├Y{ITop.ToString}┤{RtzFontx(TitleFontNameCode, 10, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Right, $"#{(Seq + 1).ToString}{VerseSections}", StartX, 375, "")}"
+                            ModRtz.PrintLines(e.Graphics, {ResultsLine}, 0)
 
                             '===> Division Code
-                            ResultsFont1 = $"├Y{YvalAdd15.ToString}┤{RtzFontx(TitleFontNameCode, 10, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Right, DivisionCode, StartX, 375, "")}"
-                            ModRtz.PrintLines(e.Graphics, {ResultsFont1}, 0)
+                            ResultsLine = $"├Y{YvalAdd15.ToString}┤{RtzFontx(TitleFontNameCode, 10, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Right, DivisionCode, StartX, 375, "")}"
+                            ModRtz.PrintLines(e.Graphics, {ResultsLine}, 0)
                         Case EnumFenvavoFlashcardsConfig.Color
                             ' The code is the division code plus a three-digit CardNbr. CardNbr
                             ' starts at 0 on every page, e.g. JR000 to JR009.
-                            ResultsFont1 = $"├Y{YvalAdd15.ToString}┤{RtzFontx(TitleFontNameCode, 10, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Right, DivisionCode.ToUpper & CardNbr.ToString("000"), StartX, 375, "")}"
-                            ModRtz.PrintLines(e.Graphics, {ResultsFont1}, 0)
+                            ResultsLine = $"├Y{YvalAdd15.ToString}┤{RtzFontx(TitleFontNameCode, 10, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Right, DivisionCode.ToUpper & CardNbr.ToString("000"), StartX, 375, "")}"
+                            ModRtz.PrintLines(e.Graphics, {ResultsLine}, 0)
                             CardNbr += 1
 
                             '===> Verse #
-                            ResultsFont1 = $"├Y{ITop.ToString}┤{RtzFontx(TitleFontNameCode, 10, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Right, $"#{(Seq + 1).ToString}{VerseSections}", StartX, 375, "")}"
-                            ModRtz.PrintLines(e.Graphics, {ResultsFont1}, 0)
+                            ResultsLine = $"├Y{ITop.ToString}┤{RtzFontx(TitleFontNameCode, 10, -1, 0, 0)}{ModRtz.RtzJustify(e.Graphics, HorizontalAlignment.Right, $"#{(Seq + 1).ToString}{VerseSections}", StartX, 375, "")}"
+                            ModRtz.PrintLines(e.Graphics, {ResultsLine}, 0)
                     End Select
                 Else
 

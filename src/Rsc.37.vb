@@ -17,7 +17,7 @@ Partial Module Rsc
         '****************************************************************************************************
         'Set local variables
         '****************************************************************************************************
-        Dim HoldPageNbr As Integer = 0 'holds the local page number across multiple lay passthroughs
+        Dim TextColumn As Integer = 0 'the text column the entries go into: 0 left, 1 right
         Dim IstartForSave As Integer
         '****************************************************************************************************
         'Set the page boundaries
@@ -60,15 +60,8 @@ Partial Module Rsc
         '****************************************************************************************************
         Dim ShowPubs As Boolean = False
         '****************************************************************************************************
-        'Set the quiz break in the verses ***********************************************
-        '****************************************************************************************************
-        Dim VerseBreakQuiz As Integer
-        VerseBreakQuiz = FenvavoStudyScriptures_QuizVerseBreak()
-        '****************************************************************************************************
         'Calculate some common sizes 
         '****************************************************************************************************
-        Dim Factor As Single = CalcFactor()
-        Dim Scale As Single = CalcScale(InResourceParams.PaperSize)
         Dim ScreenFont As EnumSettingsFonts
         Dim VerseHeadFontSize As Single
         Dim VerseFontSize As Single
@@ -87,16 +80,15 @@ Partial Module Rsc
                 VerseFontSize = 11.5
                 OutlineFontSize = 11.5
         End Select
-        Dim OutlineIndent = OutlineFontSize / 2
-        Dim RtfVerseHeadFont = RtzFontx(ScreenFont, VerseFontSize, -1, 0, -1)
-        Dim RtfVerseFont = RtzFontx(ScreenFont, VerseFontSize, 0, 0, 0)
+        Dim RtzVerseHeadFont = RtzFontx(ScreenFont, VerseFontSize, -1, 0, -1)
+        Dim RtzVerseFont = RtzFontx(ScreenFont, VerseFontSize, 0, 0, 0)
         '****************************************************************************************************
         'Set the column dimensions
         '****************************************************************************************************
         Dim ColumnWidth As Single = PageBounds.Width / 2
         Dim ColumnGutter As Single = 15
         Dim ColumnStart = LayoutOffsetX + ColumnWidth + ColumnGutter
-        ' Index 0 is the left text column and index 1 the right one. HoldPageNbr selects between
+        ' Index 0 is the left text column and index 1 the right one. TextColumn selects between
         ' them.
         Dim LayoutX As Single() = {0, ColumnStart + ColumnGutter}
         ' Option Strict Off lets this Single narrow to Integer with rounding.
@@ -119,7 +111,7 @@ Partial Module Rsc
             ' Each layout column starts again from the same entry, so every layout column on the
             ' sheet carries the same run of verses.
             IStart = HoldIStart
-            HoldPageNbr = 0
+            TextColumn = 0
             '****************************************************************************************************
             'Set the left margin start point for the current layout column
             '****************************************************************************************************
@@ -140,10 +132,6 @@ Partial Module Rsc
             ' One height is measured from "X" at the verse size and used for every line, including
             ' heading lines.
             Dim LineHeight = MeasureTextHeight(e.Graphics, "X", New System.Drawing.Font(SettingsFonts(0, 0).Font.Name, VerseFontSize))
-            'Set the starting postions for the progress bar
-            Dim IOld = IStart + 1
-            Dim IPriorOld As Integer
-            If IStart <> 0 Then IPriorOld = IStart - 1 + 1
             For I = IStart To IMax
                 '****************************************************************************************************
                 'Update the progress display here to show that active work is occuring
@@ -170,14 +158,14 @@ Partial Module Rsc
                 HiliteMode.JumpFlag = True
                 HiliteMode.Refxs = {RefV}
                 Dim TextRef As String
-                TextRef = RtfVerseHeadFont
+                TextRef = RtzVerseHeadFont
                 TextRef &= ModSt.RefxFormat(RefV, 0, EnumRefStyle.Full)
                 ' A reference outside the chosen division is boxed in gray. The verse text itself
                 ' is unchanged.
                 If SubsetDivisionRefs.Contains(TextData.Verses(RefV).Ref) = False Then TextRef = RtzBoxONx(EnumBoxStyle.Square, EnumSettingsColors.NotSet, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) & TextRef & "├BoxOFF┤"
                 Dim TextVerse As String
                 TextVerse = ""
-                TextVerse &= RtfVerseFont
+                TextVerse &= RtzVerseFont
                 TextVerse &= ModSt.HiliteFormat(TextData.Verses(RefV).Text, HiliteMode, Nothing, False, Nothing, 0, 0, VerseFontSize, "")
                 TextVerse &= ModSt.FenvavoLocatorGet(RefV, True)
                 ' Closing parentheses are trimmed before the last character is read. That way a
@@ -281,8 +269,8 @@ Partial Module Rsc
                     ' The first overflow moves to the right-hand text column (LayoutX(1)) and
                     ' restarts at the top of the verses. A second overflow ends the sheet. IStart
                     ' is left on the entry that did not fit, so that entry opens the next page.
-                    If HoldPageNbr = 0 Then
-                        HoldPageNbr += 1
+                    If TextColumn = 0 Then
+                        TextColumn += 1
                         ModRtz.PrintY = VersesStartPrintY
                     Else
                         'If the entry will not fit on the page then try to break it after the prompt if partway through
@@ -299,7 +287,7 @@ Partial Module Rsc
                     Dim Lines2 As New List(Of String)
                     For Each Entry In SectionHeadings
                         Dim TempText = RtzBoxONx(EnumBoxStyle.Round, EnumSettingsColors.NotSet, EnumSettingsColors.Black, EnumSettingsColors.White, False) & Entry & "├BoxOFF┤"
-                        Lines2.Add(RtzFontx(EnumSettingsFonts.Standard, VerseHeadFontSize, -1, 0, 0) & RtzJustify(e.Graphics, HorizontalAlignment.Center, TempText, LayoutOffsetX + LayoutX(HoldPageNbr), TextWidth, ""))
+                        Lines2.Add(RtzFontx(EnumSettingsFonts.Standard, VerseHeadFontSize, -1, 0, 0) & RtzJustify(e.Graphics, HorizontalAlignment.Center, TempText, LayoutOffsetX + LayoutX(TextColumn), TextWidth, ""))
                     Next
                     Lines2.AddRange(Lines)
                     Lines = Lines2.ToArray
@@ -310,7 +298,7 @@ Partial Module Rsc
                     ' are printed.
                     If Lines(TempLineNbr) <> "" Then Lines(TempLineNbr) = Lines(TempLineNbr).Replace(ProxyForDownArrow, TxtEndMarker)
                 Next
-                RtzLinesX(Lines, LayoutOffsetX + LayoutX(HoldPageNbr))
+                RtzLinesX(Lines, LayoutOffsetX + LayoutX(TextColumn))
                 ' This pins the first line of the entry at the current PrintY. The remaining lines
                 ' follow from there.
                 Lines(0) = "├Y" & ModRtz.PrintY.ToString & "┤" & Lines(0)
@@ -441,7 +429,6 @@ Partial Module Rsc
         '****************************************************************************************************
         'Set the column dimensions
         '****************************************************************************************************
-        Dim LineThick = VerseFontSize / 2
         Dim IndentWidth = 3 * Scale
         ' "Xxx 99:99" is measured as the widest mini reference. The verse text gets what is left,
         ' so at width 700, RefWidth 70 and Scale 1, TextWidth is 700 - 70 - 6 = 624.
@@ -501,18 +488,12 @@ Partial Module Rsc
                     Fenvavo_Header(e, PageBounds.Width, InResourceParams.Resource, EnumResource.FenvavoUniqueVerses, PageTitle, PartTitle, "", "", PrintedPageCount, LayoutOffsetX)
             End Select
             PrintY -= 11
-            Dim VerseRowBeg = PrintY
             If FillerPageFlag = True Then Continue For
             '****************************************************************************************************
             'Loop through all the verses until all the space on the page is used up
             '****************************************************************************************************
-            Dim LineThick0 As Single = 15
             Dim LineIndent As Single = 0
             Dim LineHeight = MeasureTextHeight(e.Graphics, "X", New System.Drawing.Font(SettingsFonts(0, 0).Font.Name, MiniRefFontSize))
-            'Set the starting positions for the progress bar
-            Dim IOld = IStart + 1
-            Dim IPriorOld As Integer
-            If IStart <> 0 Then IPriorOld = IStart - 1 + 1
             ' Local to the page and column, so the first entry of every page or column repeats its
             ' section box.
             Dim SectionIdLast As String = String.Empty
@@ -526,7 +507,6 @@ Partial Module Rsc
                 '****************************************************************************************************
                 'Standard stuff
                 Dim RefV = HoldEntrys(I).Locations(0).Refx
-                Dim RefC = TextData.Verses(RefV).ChapterKey
                 'Fill the array
                 Dim TextRef As String
                 TextRef = RtzFontx(ScreenFont, MiniRefFontSize, 0, 0, 0) & ModSt.RefxFormat(RefV, 0, EnumRefStyle.Mini)

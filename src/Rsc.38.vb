@@ -95,7 +95,7 @@ Partial Module Rsc
 RestartForJrContinuation:
 
             Dim PositionFont As New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FenvavoWorkbook_StudyQuizzes_FormatSettings.FontSize)
-            Dim Position As Integer = CInt(MeasureHeight("X", PositionFont))
+            Dim LineHeight As Integer = CInt(MeasureHeight("X", PositionFont))
             PositionFont.Dispose()
 
             Dim HeighCount As Integer = 0, HalflineLineCount As Integer = 0
@@ -107,7 +107,7 @@ RestartForJrContinuation:
             For Nbr As Integer = 0 To Qds2.Length - 1
 
                 Dim QuesHeading As String = String.Empty
-                Dim PointsCurrent As Integer = CInt(ModQues.QuesPointsFromNbr(ModSt.FileDriver("", False), Qds2(Nbr).Nbr))
+                Dim PointsCurrent As Integer = ModQues.QuesPointsFromNbr(ModSt.FileDriver("", False), Qds2(Nbr).Nbr)
                 If PointsCurrent <> PointsPrior Then
                     ' Points are zero-based: a value of 1 gives "20 POINT QUESTIONS".
                     QuesHeading = "├\b1┤" & ((PointsCurrent + 1) * 10).ToString & " POINT QUESTIONS " & StringCreate("—", 20) & "├\b0┤"
@@ -145,12 +145,12 @@ RestartForJrContinuation:
 
             Next
 
-            ' Half lines count half a line. With Position 14, 30 lines and 12 half lines this
+            ' Half lines count half a line. With LineHeight 14, 30 lines and 12 half lines this
             ' gives 30 × 14 + 12 × 7 = 504.
-            Dim PrintHeightEstimated As Single = HeighCount * Position + (HalflineLineCount * (Position / 2))
+            Dim PrintHeightEstimated As Single = HeighCount * LineHeight + (HalflineLineCount * (LineHeight / 2))
 
             ' Nothing is printed until the whole set fits. Each retry drops 0.5 pt and rebuilds
-            ' the preview and Position at the smaller size, so one Junior set always takes exactly
+            ' the preview and LineHeight at the smaller size, so one Junior set always takes exactly
             ' one page.
             If PrintHeightEstimated > PrintHeightLeft Then
                 FenvavoWorkbook_StudyQuizzes_FormatSettings.FontSize -= 0.5!
@@ -169,7 +169,7 @@ RestartForJrContinuation:
 
         Else
 
-            Dim Position As Integer = CInt(MeasureHeight("X", New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FenvavoWorkbook_StudyQuizzes_FormatSettings.FontSize)))
+            Dim LineHeight As Integer = CInt(MeasureHeight("X", New Font(ModSettings.SettingsFonts(0, 0).Font.Name, FenvavoWorkbook_StudyQuizzes_FormatSettings.FontSize)))
 
             Dim PointsPrior As Integer = -1
             ' Seeded from the question before IStart, so a page that continues a points group does
@@ -186,7 +186,7 @@ RestartForJrContinuation:
                 Dim HeighCount As Integer = 0, HalflineLineCount As Integer = 0
 
                 Dim QuesHeading As String = String.Empty
-                Dim PointsCurrent As Integer = CInt(ModQues.QuesPointsFromNbr(ModSt.FileDriver("", False), FenvavoWorkbook_StudyQuizzes_Qds(Nbr).Nbr))
+                Dim PointsCurrent As Integer = ModQues.QuesPointsFromNbr(ModSt.FileDriver("", False), FenvavoWorkbook_StudyQuizzes_Qds(Nbr).Nbr)
                 If PointsCurrent <> PointsPrior Then
                     QuesHeading = "├\b1┤" & ((PointsCurrent + 1) * 10).ToString & " POINT QUESTIONS " & StringCreate("—", 20) & "├\b0┤"
                 End If
@@ -221,7 +221,7 @@ RestartForJrContinuation:
                 ' branch instead counts one per question.
                 HalflineLineCount += IndexOfCount(Right, "├Halfline┤")
 
-                Dim PrintHeightEstimated As Single = HeighCount * Position + (HalflineLineCount * (Position / 2))
+                Dim PrintHeightEstimated As Single = HeighCount * LineHeight + (HalflineLineCount * (LineHeight / 2))
 
                 ' A question that doesn't fit opens the next page. IStart points at it, and the
                 ' points heading is rebuilt there from the question before it.
@@ -233,7 +233,7 @@ RestartForJrContinuation:
                     PrintLinesPreview.Add("├Halfline┤")
                     PrintLines(e.Graphics, PrintLinesPreview.ToArray, 0.0!)
                     ' The half-line gap added after the question is charged too.
-                    PrintHeightUsed += PrintHeightEstimated + (Position / 2)
+                    PrintHeightUsed += PrintHeightEstimated + (LineHeight / 2)
                 End If
 
                 If Nbr < FenvavoWorkbook_StudyQuizzes_Qds.Length - 1 Then
@@ -294,7 +294,7 @@ RestartForJrContinuation:
 
         PrintGutterLeft = CalcGutter(PageCount)
 
-        Const FontSizeHeader As Integer = 40
+        Const MiniWidth As Integer = 40
 
         Const ExampleWidth As Integer = 15
 
@@ -329,7 +329,7 @@ RestartForJrContinuation:
                         ' Beginnings put the form at the left: FormXStart 40, FormxEnd 55,
                         ' ExampleXEnd 110.
                         ExampleXStart = 0
-                        FormXStart = FontSizeHeader
+                        FormXStart = MiniWidth
                         FormxEnd = FormXStart + ExampleWidth
                         ExampleXEnd = FormxEnd + NumberWidth
 
@@ -338,7 +338,7 @@ RestartForJrContinuation:
                         ' ExampleXStart 590 and ExampleXEnd 580.
                         FormxEnd = TextSize.Width - NumberWidth
                         FormXStart = FormxEnd - ExampleWidth
-                        ExampleXStart = FormXStart - FontSizeHeader
+                        ExampleXStart = FormXStart - MiniWidth
                         ExampleXEnd = ExampleXStart - 10
 
                 End Select
@@ -361,12 +361,12 @@ RestartForJrContinuation:
         ' Lines are spaced at 90% of the "X" height: a height of 20 gives 18.
         Dim PositionTextHeight As Integer = CInt(MeasureTextHeight(e.Graphics, "X", FontFenvavo) * 0.9)
 
-        Dim LayoutOffsetXChapters As Integer(), LayoutY As Single = FenvavoWorkbook_HeaderHeight, StartRef As Integer = IStart
+        Dim LastHeadingKeys As Integer(), LayoutY As Single = FenvavoWorkbook_HeaderHeight, StartRef As Integer = IStart
         ' Holds, per column, the chapter key or section index last printed, so a heading prints
         ' only when it changes.
-        ReDim LayoutOffsetXChapters(LayoutColMax)
+        ReDim LastHeadingKeys(LayoutColMax)
         For Cx As Integer = 0 To LayoutColMax
-            LayoutOffsetXChapters(Cx) = -1
+            LastHeadingKeys(Cx) = -1
         Next Cx
 
         For Col As Integer = 0 To LayoutColMax - 1
@@ -402,7 +402,7 @@ RestartForJrContinuation:
 
             Fenvavo_Header(e, TextSize.Width, InResourceParams.Resource, EnumResource.FENVAVOWorkbook, InTheme, FenvavoWorkbookHeader, FenvavoWorkbookDescription, "", PrintedPageCount, LayoutOffsetX)
 
-            Dim PrintY2 As Integer = CInt(LayoutY), SetxBookmarked As Integer
+            Dim PrintY2 As Integer = CInt(LayoutY), LastNdx As Integer
 
             ' Every column restarts from StartRef, so each column prints the same run of entries,
             ' shifted across the page by LayoutOffsetX.
@@ -434,26 +434,26 @@ RestartForJrContinuation:
                         MiniSection = TextData.Chapters(ChapterKey).Full
                     End If
 
-                    If Ndx <> IStart And Beg <> LayoutOffsetXChapters(Col) Then
+                    If Ndx <> IStart And Beg <> LastHeadingKeys(Col) Then
                         ChaptersToCover = 1 + Verses
                     End If
 
                     Dim ChapterHeight As Single = ChaptersToCover * PositionTextHeight
-                    Dim ChapterHeightHalf As Single = (LayoutMarginBounds.Height - PrintFooterHeight - PrintFooterGap) - PrintY
-                    Dim ChapterHeightFull As Single = 10 * PositionTextHeight
+                    Dim HeightLeft As Single = (LayoutMarginBounds.Height - PrintFooterHeight - PrintFooterGap) - PrintY
+                    Dim HeightTenLines As Single = 10 * PositionTextHeight
 
                     ' A chapter shorter than 10 lines that won't fit in the room left moves whole
                     ' to the next page. A chapter of 10 lines or more may split. With
                     ' PositionTextHeight 18, a 6-verse chapter needs 7 × 18 = 126, which is under
                     ' 180, so it breaks if less than 126 remains.
-                    If ChapterHeight < ChapterHeightFull And ChapterHeight > ChapterHeightHalf Then
+                    If ChapterHeight < HeightTenLines And ChapterHeight > HeightLeft Then
                         e.HasMorePages = True
                         Exit For
                     End If
 
                     PrintLines(e.Graphics, New String() {RtzColorx(ModSettings.EnumSettingsColors.TextVerse, False) & RtzFontx(PrintFontx, FontSizeFenvavo, 0, 0, 0)}, 0.0!)
 
-                    If Beg <> LayoutOffsetXChapters(Col) Then
+                    If Beg <> LastHeadingKeys(Col) Then
 
                         Dim ChapterLine As String = "├Y" & PrintY2.ToString & "┤" & RtzBoxONx(EnumBoxStyle.Round, ModSettings.EnumSettingsColors.Null, ModSettings.EnumSettingsColors.Black, ModSettings.EnumSettingsColors.White, False) & MiniSection & "├BoxOFF┤"
 
@@ -483,9 +483,9 @@ RestartForJrContinuation:
 
                         Dim XFromLocationFormLine As Single = LayoutOffsetX + ExampleXStart + PrintGutterLeft
                         Dim YFromParagraphAboveFormLine As Single = CSng(PositionTextHeight * 0.6)
-                        ' The box width is FontSizeHeader + ExampleWidth + FormAdd = 40 + 15 + 5 =
+                        ' The box width is MiniWidth + ExampleWidth + FormAdd = 40 + 15 + 5 =
                         ' 60. It sits 4 below the text line.
-                        Dim LineFomPattern As String = "├Y" & (PrintY2 + 4).ToString & "┤" & "├X" & XFromLocationFormLine.ToString & "┤" & "├ZDrawRectangle§" & (FontSizeHeader + ExampleWidth + FormAdd).ToString & "~" & YFromParagraphAboveFormLine.ToString & "~" & 27 & "~" & 17 & Line & "┤"
+                        Dim LineFomPattern As String = "├Y" & (PrintY2 + 4).ToString & "┤" & "├X" & XFromLocationFormLine.ToString & "┤" & "├ZDrawRectangle§" & (MiniWidth + ExampleWidth + FormAdd).ToString & "~" & YFromParagraphAboveFormLine.ToString & "~" & 27 & "~" & 17 & Line & "┤"
 
                         PrintLines(e.Graphics, New String() {LineFomPattern}, 0.0!)
 
@@ -547,13 +547,13 @@ RestartForJrContinuation:
 
                     PrintY2 += PositionTextHeight
 
-                    LayoutOffsetXChapters(Col) = Beg
+                    LastHeadingKeys(Col) = Beg
 
-                    SetxBookmarked = Ndx
+                    LastNdx = Ndx
                 Next Ndx
 
                 ' The next page resumes after the last entry printed in the column.
-                IStart = SetxBookmarked + 1
+                IStart = LastNdx + 1
             End If
 
             If InResourceParams.FooterFlag Then

@@ -125,16 +125,13 @@ Partial Module Rsc
                     'Get Vars from holding array
 
                     Dim Vx As Integer = HoldVerses(IBody).Key
-                    Dim VerseStart As Integer = 1
+                    Dim LinesNeeded As Integer = 1
 
                     'Derive all Drawing and Header Material
 
                     'Verse & Segment & Section
-                    Dim Bx As Integer = ST.TextData.Chapters(HoldVerses(IBody).ChapterKey).BookKey
-                    Dim Chapter As String = ST.TextData.Chapters(HoldVerses(IBody).ChapterKey).Nbr.ToString
-                    Dim BookMini As String = ST.TextData.Books(Bx).Mini
                     Dim Sx As Integer = 0
-                    Dim WordCount As Integer = 0
+                    Dim VerseCount As Integer = 0
                     Dim SectionInfo As String = String.Empty
 
                     If ST.ForceBreakdownMode = True Then
@@ -142,11 +139,11 @@ Partial Module Rsc
                         ' _Sectionx on the verse counts from 1, while ForceBreakdownModeSections
                         ' is indexed from 0.
                         Dim Span As Integer = (ST.TextData.Verses(ST.ForceBreakdownModeSections(Sx).RefxHigh)._Locator - ST.TextData.Verses(ST.ForceBreakdownModeSections(Sx).RefxLow)._Locator) + 1
-                        WordCount = Span
+                        VerseCount = Span
                         SectionInfo = ST.ForceBreakdownModeSections(Sx)._SectionId
                     Else
                         Sx = HoldVerses(IBody).ChapterKey
-                        WordCount = ST.TextData.Chapters(HoldVerses(IBody).ChapterKey).VerseCount
+                        VerseCount = ST.TextData.Chapters(HoldVerses(IBody).ChapterKey).VerseCount
                         SectionInfo = ST.TextData.Chapters(HoldVerses(IBody).ChapterKey).Full
                     End If
 
@@ -156,19 +153,19 @@ Partial Module Rsc
                         ' Height of a new group is its heading line plus one line per verse. In
                         ' breakdown mode the count is the locator span: locators 41 and 55 give
                         ' 15.
-                        VerseStart = 1 + WordCount
+                        LinesNeeded = 1 + VerseCount
                     End If
 
                     '-----------------------------------------
 
-                    Dim Vdiv As Single = VerseStart * HeightLine 'pixels height needed to complete task
-                    Dim Vdif As Single = LayoutMarginBounds.Height - PrintFooterHeight - PrintFooterGap - PrintY 'pixels height available before footer separator line
-                    Dim Vnext As Single = 10 * HeightLine 'arbitrary 10 line worth of space
+                    Dim HeightNeeded As Single = LinesNeeded * HeightLine 'pixels height needed to complete task
+                    Dim HeightLeft As Single = LayoutMarginBounds.Height - PrintFooterHeight - PrintFooterGap - PrintY 'pixels height available before footer separator line
+                    Dim HeightTenLines As Single = 10 * HeightLine 'arbitrary 10 line worth of space
                     ' The group moves to the next page only when it is shorter than ten lines and
                     ' taller than the space left. A group of ten lines or more is started anyway
-                    ' and runs on down the column. Example: HeightLine 18 gives Vnext 180; a group
+                    ' and runs on down the column. Example: HeightLine 18 gives HeightTenLines 180; a group
                     ' of 8 lines needs 144, so with 100 left the page ends here.
-                    If Vdiv < Vnext And Vdiv > Vdif Then
+                    If HeightNeeded < HeightTenLines And HeightNeeded > HeightLeft Then
                         'Leave blank to foot of small margin unless unaccommodatable scenario
                         e.HasMorePages = True
                         Exit For
@@ -185,7 +182,7 @@ Partial Module Rsc
 
                     If Sx <> Chapterx(ColX) Then
                         Dim Line1 As String = "├Y" & Y.ToString & "┤" _
-                                            & RtzBoxONx(EnumBoxStyle.Round, -1, CSS.EnumSettingsColors.Black, CSS.EnumSettingsColors.White, False) _
+                                            & RtzBoxONx(EnumBoxStyle.Round, CSS.EnumSettingsColors.None, CSS.EnumSettingsColors.Black, CSS.EnumSettingsColors.White, False) _
                                             & SectionInfo _
                                             & "├BoxOFF┤" _
                                             & "├X" & XLfRemark.ToString & "┤First three words of verse"
@@ -223,8 +220,8 @@ Partial Module Rsc
                                              & "├ZDrawRectangle§" _
                                              & (XRtTarget2).ToString _
                                              & "~" & VSpacer.ToString _
-                                             & "~" & CInt(27).ToString _
-                                             & "~" & CInt(17).ToString _
+                                             & "~" & (27).ToString _
+                                             & "~" & (17).ToString _
                                              & Size1 _
                                              & "┤"
                         PrintLines(e.Graphics, {Text3}, 0.0!)
@@ -380,9 +377,9 @@ Partial Module Rsc
         If IStart > IMax Then
             FillerPageFlag = True
         End If
-        Dim Line As Font = New Font(CSS.SettingsFonts(0, FontFamily).Font.Name, FontSize)
+        Dim LineFont As Font = New Font(CSS.SettingsFonts(0, FontFamily).Font.Name, FontSize)
         ' The row height is 90% of the measured height of "X", stored as a whole number.
-        Dim HeightLine As Integer = ModCommon.MeasureTextHeight(e.Graphics, "X", Line) * 0.9
+        Dim HeightLine As Integer = ModCommon.MeasureTextHeight(e.Graphics, "X", LineFont) * 0.9
         Dim Chapterx(LayoutColMax) As Integer
         For Cx As Integer = 0 To LayoutColMax
             Chapterx(Cx) = -1
@@ -435,7 +432,7 @@ Partial Module Rsc
 
                     'Get Vars from holding array
 
-                    Dim VerseStart As Integer = 1
+                    Dim LinesNeeded As Integer = 1
 
                     'Derive all Drawing and Header Material
 
@@ -445,7 +442,6 @@ Partial Module Rsc
                     Dim Chapter As String = ST.TextData.Chapters(Vx).Nbr.ToString
                     Dim BookMini As String = ST.TextData.Books(Bx).Mini
                     Dim Sx As Integer = 0
-                    Dim WordCount As Integer = 0
                     Dim SectionInfo As String = String.Empty
 
                     If ST.ForceBreakdownMode = True Then
@@ -453,12 +449,9 @@ Partial Module Rsc
                         ' word has several locations.
                         Sx = ST.TextData.Verses(HoldEntrys(IBody).Locations(0).Refx)._Sectionx - 1
 
-                        Dim Span As Integer = (ST.TextData.Verses(ST.ForceBreakdownModeSections(Sx).RefxHigh)._Locator - ST.TextData.Verses(ST.ForceBreakdownModeSections(Sx).RefxLow)._Locator) + 1
-                        WordCount = Span
                         SectionInfo = ST.ForceBreakdownModeSections(Sx)._SectionId
                     Else
                         Sx = Vx
-                        WordCount = ST.TextData.Chapters(Vx).VerseCount
                         SectionInfo = ST.TextData.Chapters(Vx).Full
                     End If
 
@@ -481,18 +474,18 @@ Partial Module Rsc
                         Next xEntry
 
                         ' Height of the group is its heading line plus one line per counted entry.
-                        VerseStart = 1 + WordCountRest
+                        LinesNeeded = 1 + WordCountRest
                     End If
 
                     '----------------------------------------
 
                     'Eval space by counting height 
-                    Dim Vdiv As Single = VerseStart * HeightLine 'pixels height needed to complete task
-                    Dim Vdif As Single = LayoutMarginBounds.Height - PrintFooterHeight - PrintFooterGap - PrintY 'pixels height available before footer separator line
-                    Dim Vnext As Single = 10 * HeightLine 'arbitrary 10 line worth of space
+                    Dim HeightNeeded As Single = LinesNeeded * HeightLine 'pixels height needed to complete task
+                    Dim HeightLeft As Single = LayoutMarginBounds.Height - PrintFooterHeight - PrintFooterGap - PrintY 'pixels height available before footer separator line
+                    Dim HeightTenLines As Single = 10 * HeightLine 'arbitrary 10 line worth of space
                     ' Same rule as the other workbook: only groups shorter than ten lines are
                     ' pushed to the next page when they do not fit.
-                    If Vdiv < Vnext And Vdiv > Vdif Then
+                    If HeightNeeded < HeightTenLines And HeightNeeded > HeightLeft Then
                         'Leave blank to foot of small margin unless unaccomodatable scenario
                         e.HasMorePages = True
                         Exit For
@@ -511,7 +504,7 @@ Partial Module Rsc
 
 
                         Dim LineOne As String = "├Y" & Y.ToString & "┤" _
-                                             & RtzBoxONx(EnumBoxStyle.Round, -1, CSS.EnumSettingsColors.Black, CSS.EnumSettingsColors.White, False) _
+                                             & RtzBoxONx(EnumBoxStyle.Round, CSS.EnumSettingsColors.None, CSS.EnumSettingsColors.Black, CSS.EnumSettingsColors.White, False) _
                                              & SectionInfo & "├BoxOFF┤"
 
 
@@ -545,8 +538,8 @@ Partial Module Rsc
                                              & "├ZDrawRectangle§" _
                                              & (WidthHi + XHi + 5).ToString _
                                              & "~" & VSpacer.ToString _
-                                             & "~" & CInt(27).ToString _
-                                             & "~" & CInt(17).ToString _
+                                             & "~" & (27).ToString _
+                                             & "~" & (17).ToString _
                                              & Size1 _
                                              & "┤"
                         PrintLines(e.Graphics, {BoxText}, 0.0!)
@@ -583,7 +576,7 @@ Partial Module Rsc
                     Dim Text6 As String = "├X" & (LayoutOffsetX + XHiliteContext).ToString & "┤" _
                                             & ConcordanceGetHilitedContext(HoldEntrys(IBody).Locations(0), _
                                                                     EnumHiliteStyle.BoldItalicUnderline, False, _
-                                                                    XTargetMeasurex, Line)
+                                                                    XTargetMeasurex, LineFont)
                     '==========================================
 
                     Dim Text As String = "├Y" & Y.ToString & "┤" _
@@ -641,15 +634,15 @@ Partial Module Rsc
 
         '-----------------------------------------------------------------
 
-        Dim VerticalHomerOffset As Integer
+        Dim PrintGutterY As Integer
         Select Case InResourceParams.PaperSize
             Case NorvoVex.ModPrint.EnumPaperSize.A4P3Pg2Cols, NorvoVex.ModPrint.EnumPaperSize.A4P3Pg3Cols
-                VerticalHomerOffset = 15
+                PrintGutterY = 15
         End Select
 
         ' A4 layouts gain 15 px of usable height; Letter keeps the margin height less the
         ' top-of-page offset.
-        Dim SizeA4 As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height + VerticalHomerOffset - TopOfPageY)
+        Dim PrintArea As New Size(LayoutMarginBounds.Width, LayoutMarginBounds.Height + PrintGutterY - TopOfPageY)
         PrintGutterLeft = CalcGutter(PageCount)
 
         If IStart > IMax Then
@@ -670,7 +663,7 @@ Partial Module Rsc
             If FillerPageFlag = True Then
                 ' Filler pages still get a header with every text field empty, so the page frame
                 ' matches the others.
-                Fenvavo_Header(e, SizeA4.Width, InResourceParams.Resource, EnumResource.FENVAVOWorkbook, InTheme, "", "", "", PrintedPageCount, LayoutOffsetX)
+                Fenvavo_Header(e, PrintArea.Width, InResourceParams.Resource, EnumResource.FENVAVOWorkbook, InTheme, "", "", "", PrintedPageCount, LayoutOffsetX)
             Else
 
                 '----------------------------------------------------------
@@ -678,23 +671,20 @@ Partial Module Rsc
                 Dim Title As String = "Unique Word " & Quotes("Fill in the Blank") & " Exercise"
                 Dim Subtitle As String = "Fill in the Blanks for these Unique Words by chapter & verse"
 
-                Fenvavo_Header(e, SizeA4.Width, InResourceParams.Resource, EnumResource.FENVAVOWorkbook, InTheme, Title, Subtitle, "", PrintedPageCount, LayoutOffsetX)
+                Fenvavo_Header(e, PrintArea.Width, InResourceParams.Resource, EnumResource.FENVAVOWorkbook, InTheme, Title, Subtitle, "", PrintedPageCount, LayoutOffsetX)
 
                 'END OF HEADER CODE 
 
                 'BODY '------------------------------------------------
-
-                Dim WidthFactor As Single = CalcFactor()
-                Dim WidthScale As Single = CalcScale(InResourceParams.PaperSize)
 
                 Dim FontSize As Single = 14.5!
                 Dim FontFamily As ModSettings.EnumSettingsFonts = ModSettings.EnumSettingsFonts.BookAntiqua
 
                 Dim FontHeight As Single = MeasureTextHeight(e.Graphics, "X", New Font(CSS.SettingsFonts(0, FontFamily).Font.Name, FontSize))
 
-                Dim MeasureX As Integer = SizeA4.Width
+                Dim MeasureX As Integer = PrintArea.Width
 
-                Dim HolderVx As Integer
+                Dim HolderIBody As Integer
 
                 For IBody As Integer = IStart To IMax
 
@@ -704,9 +694,6 @@ Partial Module Rsc
 
                     Dim HolderTxLn As New List(Of String)
 
-                    Dim Bx As Integer = ST.TextData.Chapters(HoldVerses(IBody).ChapterKey).BookKey
-                    Dim Chapter As String = ST.TextData.Chapters(HoldVerses(IBody).ChapterKey).Nbr.ToString
-                    Dim BookMini As String = ST.TextData.Books(Bx).Mini
                     Dim Sx As Integer = 0
                     Dim LowX As Integer = 0
                     Dim HighX As Integer = 0
@@ -732,7 +719,7 @@ Partial Module Rsc
                             HeadingLines.Add(ST.TextData.Chapters(HoldVerses(IBody).ChapterKey).Full.ToUpper)
                         End If
                         For Each HeadingLine As String In HeadingLines
-                            Dim TextX As String = RtzBoxONx(EnumBoxStyle.Round, -1, CSS.EnumSettingsColors.Black, CSS.EnumSettingsColors.White, False) & " " & HeadingLine
+                            Dim TextX As String = RtzBoxONx(EnumBoxStyle.Round, CSS.EnumSettingsColors.None, CSS.EnumSettingsColors.Black, CSS.EnumSettingsColors.White, False) & " " & HeadingLine
                             If ST.ForceBreakdownMode = False Then
                                 ' In chapter mode the heading carries the verse range, e.g. "...:
                                 ' 1 - 25".
@@ -758,7 +745,7 @@ Partial Module Rsc
                     ' Verses whose Ref is not in SubsetDivisionRefs get their reference boxed in
                     ' gray.
                     If SubsetDivisionRefs.Contains(HoldVerses(IBody).Ref) = False Then
-                        Ref = RtzBoxONx(EnumBoxStyle.Round, -1,
+                        Ref = RtzBoxONx(EnumBoxStyle.Round, CSS.EnumSettingsColors.None,
                                         CSS.EnumSettingsColors.FENVAVO_OutOfRangeGray, CSS.EnumSettingsColors.Black, False) _
                                         & Ref & "├BoxOFF┤"
                     End If
@@ -788,19 +775,19 @@ Partial Module Rsc
                     ' lines and the divider lines. Example: 6 lines at FontHeight 22 need 132.
                     ' Otherwise the page ends and this verse opens the next page.
                     Dim TestLength As Single = HolderTxLn.Count * FontHeight
-                    Dim TestRemainder As Single = SizeA4.Height - PrintY
+                    Dim TestRemainder As Single = PrintArea.Height - PrintY
                     If TestLength > TestRemainder Then
-                        ' IBody is not recorded in HolderVx, so IStart after the loop points back
+                        ' IBody is not recorded in HolderIBody, so IStart after the loop points back
                         ' at this verse.
                         e.HasMorePages = True
                         Exit For
                     Else
                         PrintLines(e.Graphics, HolderTxLn.ToArray, 0.0!)
-                        HolderVx = IBody
+                        HolderIBody = IBody
                     End If
                 Next IBody 'hold
 
-                IStart = HolderVx + 1
+                IStart = HolderIBody + 1
 
             End If 'FillerPage test
 

@@ -16,16 +16,14 @@ Partial Module Rsc
         Dim ColPlacer(1) As Single
         Dim ColEnd(1) As Single
         Dim ColWidthGap As Single = 140
-        Dim ColWidthYear As Single = 30
+        Dim ColWidthPad As Single = 30
 
-        Dim ColWidthTextWord As Single = 15
         ' Uses the header height of 40 as the width of the part column.
         Dim ColWidthTextPart As Single = FenvavoWorkbook_HeaderHeight
         Dim ColWidthTextSpace As Single = 15
 
         Dim ColWidthChapt As Single = 55
 
-        Dim ColWidthRowspace As Single = 400
         'SO INIT FONTS:
         Dim Fontx As ModSettings.EnumSettingsFonts
         Dim FontVerseSizeMajor As Single
@@ -58,13 +56,13 @@ Partial Module Rsc
                     Dim XOffset As Integer
                     Select Case ColIndex
                         Case 0
-                            XOffset = ColWidth + ColWidthYear
+                            XOffset = ColWidth + ColWidthPad
                         Case 1
                             ' Column 1 depends on ColEnd(0) from the previous pass, so the loop order
                             ' must stay 0 then 1.
                             XOffset = ColEnd(0)
                     End Select
-                    ColWord(ColIndex) = XOffset + ColWidthYear                'SO WORD
+                    ColWord(ColIndex) = XOffset + ColWidthPad                'SO WORD
                     ColPart(ColIndex) = ColWord(ColIndex) + ColWidthTextPart     'SO PART
                     ColSpace(ColIndex) = ColPart(ColIndex) + ColWidthTextSpace     'SO SPACE
                     ColPlacer(ColIndex) = ColSpace(ColIndex) + 3                 'SO PLACER:
@@ -79,8 +77,8 @@ Partial Module Rsc
         ' One row step is 90% of the height of an X in the exponent font.
         FontVerseTextHeight = ModCommon.MeasureTextHeight(e.Graphics, "X", FontVerseExp) * 0.9
 
-        '**CODE 668 FOR REFX LEFT THAT HAS TEXT(s) INSERTED VIA OBJECT
-        '**CODE 669 FOR REFX LEFT THAT HAS NO TEXT INSERTED VIA OBJECT
+        '**FOR REFX LEFT THAT HAS TEXT(s) INSERTED VIA OBJECT
+        '**FOR REFX LEFT THAT HAS NO TEXT INSERTED VIA OBJECT
 
         'SO SETTINGS:
         Dim CurrentChapt(LayoutColMax) As Integer
@@ -120,12 +118,10 @@ Partial Module Rsc
                     '29SEP2022, TUE:
                     ModCommon.UpdateProgress(True, I, IMax, "")
 
-                    'codetest 668, 669
                     'Calc entries heights:
                     Dim LinesCount As Integer = 1
                     ' The last location of an entry decides its chapter or section, both for
                     ' grouping and for the height count.
-                    Dim LastVersex = HoldEntrys(I).Locations(HoldEntrys(I).Locations.Length - 1).Refx
                     Dim ChapterKey = ModSt.TextData.Verses(HoldEntrys(I).Locations(HoldEntrys(I).Locations.Length - 1).Refx).ChapterKey
                     Dim BreakdownIndex = 0
                     Dim BreakdownSectionId As String = String.Empty
@@ -133,9 +129,6 @@ Partial Module Rsc
                         ' _Sectionx is one-based while ForceBreakdownModeSections is indexed from
                         ' zero.
                         BreakdownIndex = ModSt.TextData.Verses(HoldEntrys(I).Locations(HoldEntrys(I).Locations.Length - 1).Refx)._Sectionx - 1
-                        'SO USE "LOCATOR" PLACE FOR ACTUAL MOVES VS. VERSE INDEX TO GET RIGHT VERSE COUNT:
-                        Dim VerseCount As Integer
-                        VerseCount = ModSt.TextData.Verses(ModSt.ForceBreakdownModeSections(BreakdownIndex).RefxHigh)._Locator - ModSt.TextData.Verses(ModSt.ForceBreakdownModeSections(BreakdownIndex).RefxLow)._Locator + 1
                         BreakdownSectionId = ModSt.ForceBreakdownModeSections(BreakdownIndex)._SectionId
                     Else
                         BreakdownIndex = ChapterKey
@@ -265,13 +258,13 @@ Partial Module Rsc
                 IStart = ILast + 1
             End If
             If InResourceParams.FooterFlag Then
-                Dim PermittedFooter As ModListViewExReport.EnumReportsFooter
+                Dim FooterMode As ModListViewExReport.EnumReportsFooter
                 If ModCommon.ProgInfo.Id = EnumProgId.NorvoVex Then
-                    PermittedFooter = ModListViewExReport.EnumReportsFooter.Permitted
+                    FooterMode = ModListViewExReport.EnumReportsFooter.Permitted
                 Else
-                    PermittedFooter = ModListViewExReport.EnumReportsFooter.Prohibited
+                    FooterMode = ModListViewExReport.EnumReportsFooter.Prohibited
                 End If
-                PrintFooter(e, PermittedFooter, "", Fontx, PrintArea.Width, e.MarginBounds.Height, True, FillerPageFlag)
+                PrintFooter(e, FooterMode, "", Fontx, PrintArea.Width, e.MarginBounds.Height, True, FillerPageFlag)
             End If
         Next
 
@@ -394,7 +387,7 @@ Partial Module Rsc
     Private Function FenvavoEndOfMaterialMessage(ByVal Ref As String) As String
         Dim Message As String = String.Empty
         Dim LastSubsetRef As String = SubsetDivisionRefs(SubsetDivisionRefs.Count - 1)
-        Select Case CBool(Ref = LastSubsetRef)
+        Select Case Ref = LastSubsetRef
             Case True
                 Select Case ModCommon.ModInfo.Orgcodex
                     Case EnumOrgcodex.UPCJR
@@ -451,7 +444,7 @@ Partial Module Rsc
         Dim WorkbookFlag = PackageResource = EnumResource.PackageFenvavoWorkBook Or Resource.ToString.ToUpper.Contains("WORKBOOK")
         Select Case Resource
             Case EnumResource.FenvavoStudyScriptures
-                '**CODE 639 FOR STUDY SCRIPTURES PERMISSION INSERT
+                '**FOR STUDY SCRIPTURES PERMISSION INSERT
                 'SO OVERRIDE FOR STUDY SCRIPTURES DENOTED IN A GENERIC FENVAVO PACKAGE
                 If PackageResource = EnumResource.PackageFenvavoWorkBook Then
                     WorkbookFlag = True
@@ -462,7 +455,6 @@ Partial Module Rsc
             Case True
                 Select Case Resource
                     Case EnumResource.FenvavoStudyScriptures
-                        'SO CODE 801:
                         Copyright2 = RtzFontx(EnumSettingsFonts.Standard, FontSizeText, True) & "Permission granted to copy this " & ModCommon.Quotes("Study Scriptures") & " section for others. This ONLY applies to this section"
                     Case Else
                         Copyright2 = RtzFontx(EnumSettingsFonts.Standard, FontSizeText, True) & "©" & (ModCommon.ModInfo.Season - 1).ToString & " IxlaVex" & RtzFontx(EnumSettingsFonts.Standard, FontSizeText, False) & " – You may copy for the quizzer that this guide was purchased for. – " & RtzFontx(EnumSettingsFonts.Standard, FontSizeText, True) & "Copying for others is PROHIBITED"

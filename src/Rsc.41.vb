@@ -64,10 +64,10 @@ Partial Module Rsc
           Dim OutRtfx As New List(Of String)
           Select Case CustomConfig
             Case EnumCustomConfig.AlphabeticalQuotesForSituations
-              Dim TempColor As String = ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, FontSize, 0, 0, 0)
-              Dim TempColorXRef As String = ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, FontSize, 0, -1, 0)
-              Dim OutRtf() As String = ModRtz.RtzParse(e.Graphics, True, TempColor & HoldEntrys(I).Text, LineLength - LeftPosMargin, 0, 0, False, False)
-              Dim OutRtfXref() As String = ModRtz.RtzParse(e.Graphics, True, TempColorXRef & HoldEntrys(I).DisplayAlt, LineLength - LeftPosTextXref, 0, 0, False, False)
+              Dim TextFont As String = ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, FontSize, 0, 0, 0)
+              Dim XrefFont As String = ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, FontSize, 0, -1, 0)
+              Dim OutRtf() As String = ModRtz.RtzParse(e.Graphics, True, TextFont & HoldEntrys(I).Text, LineLength - LeftPosMargin, 0, 0, False, False)
+              Dim OutRtfXref() As String = ModRtz.RtzParse(e.Graphics, True, XrefFont & HoldEntrys(I).DisplayAlt, LineLength - LeftPosTextXref, 0, 0, False, False)
               ModRtz.RtzLinesX(OutRtf, LayoutOffsetX + LeftPosMargin)
               ModRtz.RtzLinesX(OutRtfXref, LayoutOffsetX + LeftPosTextXref)
               OutRtfx.AddRange(OutRtf)
@@ -99,11 +99,11 @@ Partial Module Rsc
 
       If InResourceParams.FooterFlag Then
         ' The footer is permitted only when running as NorvoVex and prohibited otherwise.
-        Dim EnumReportsFooter As ModListViewExReport.EnumReportsFooter = ModListViewExReport.EnumReportsFooter.Prohibited
+        Dim FooterMode As ModListViewExReport.EnumReportsFooter = ModListViewExReport.EnumReportsFooter.Prohibited
         If ModCommon.ProgInfo.Id = ModCommon.EnumProgId.NorvoVex Then
-          EnumReportsFooter = ModListViewExReport.EnumReportsFooter.Permitted
+          FooterMode = ModListViewExReport.EnumReportsFooter.Permitted
         End If
-        PrintFooter(e, EnumReportsFooter, "", ModSettings.EnumSettingsFonts.Standard, BlockSize.Width, e.MarginBounds.Height, True, FillerPageFlag)
+        PrintFooter(e, FooterMode, "", ModSettings.EnumSettingsFonts.Standard, BlockSize.Width, e.MarginBounds.Height, True, FillerPageFlag)
       End If
 
     Next
@@ -244,10 +244,10 @@ Partial Module Rsc
     End If
 
     Dim LineLengthNew As Single = LineLength - LeftPosTextRef
-    Dim DoIncrementListFlag As Boolean
+    Dim PeoplePlacesFlag As Boolean
     Select Case ModCommon.ModInfo.Orgcodex
       Case ModCommon.EnumOrgcodex.ASV, ModCommon.EnumOrgcodex.NASA, ModCommon.EnumOrgcodex.AACS
-        DoIncrementListFlag = True
+        PeoplePlacesFlag = True
     End Select
 
     Dim Height As Integer = CInt(ModCommon.MeasureTextHeight(e.Graphics, "X", New Font(ModSettings.SettingsFonts(ModSettings.EnumSettingsFonts.Standard, 0).Font.Name, FontSizeText)))
@@ -274,7 +274,7 @@ Partial Module Rsc
 
           Dim TempHilite As New ModSt.StructHiliteMode
           TempHilite.Mode = ModRtz.EnumHiliteMode.Keywords
-          TempHilite.PeoplePlacesFlag = DoIncrementListFlag
+          TempHilite.PeoplePlacesFlag = PeoplePlacesFlag
 
           TempHilite.Refxs = ModSt.RefxsInit(HoldEntrys(I).Locations(0).Refx, 0)
 
@@ -307,14 +307,14 @@ Partial Module Rsc
           Dim OutRtfIndentFirst As Single = 0
           ' Dot leader tag ending 2 units left of the text. With offset 0 and LeftPosTextRef 110,
           ' it is at 108.
-          Dim OutRtfIndentSubsequent As String = "├RtzDots" & (LayoutOffsetX + LeftPosTextRef - 2).ToString & "┤"
+          Dim DotLeader As String = "├RtzDots" & (LayoutOffsetX + LeftPosTextRef - 2).ToString & "┤"
           Select Case VersesFullConfig
             Case EnumVersesFullConfig.AlphabeticalBw
               Select Case ModCommon.ModInfo.Orgcodex
                 Case ModCommon.EnumOrgcodex.MACSA
                   InText = InText & " (" & ModSt.TextData.Verses(HoldEntrys(I).Locations(0).Refx).Ref & ")"
                   OutRtfIndentFirst = 50
-                  OutRtfIndentSubsequent = String.Empty
+                  DotLeader = String.Empty
               End Select
             Case Else
               Select Case ModCommon.ModInfo.Orgcodex
@@ -339,7 +339,7 @@ Partial Module Rsc
           ModRtz.RtzLinesX(OutRtf, LayoutOffsetX + LeftPosTextRef)
           ' The icon and reference are joined to the first line so they print on the same row as
           ' the start of the verse.
-          OutRtf(0) = OutRtfPre & OutRtfPost & OutRtfIndentSubsequent & OutRtf(0)
+          OutRtf(0) = OutRtfPre & OutRtfPost & DotLeader & OutRtf(0)
           PrintLines(e.Graphics, OutRtf, 0)
           PrintY += MarginGut
 
@@ -350,11 +350,11 @@ Partial Module Rsc
       End If
 
       If InResourceParams.FooterFlag Then
-        Dim EnumReportsFooter As ModListViewExReport.EnumReportsFooter = ModListViewExReport.EnumReportsFooter.Prohibited
+        Dim FooterMode As ModListViewExReport.EnumReportsFooter = ModListViewExReport.EnumReportsFooter.Prohibited
         If ModCommon.ProgInfo.Id = ModCommon.EnumProgId.NorvoVex Then
-          EnumReportsFooter = ModListViewExReport.EnumReportsFooter.Permitted
+          FooterMode = ModListViewExReport.EnumReportsFooter.Permitted
         End If
-        PrintFooter(e, EnumReportsFooter, "", ModSettings.EnumSettingsFonts.Standard, BlockSize.Width, e.MarginBounds.Height, True, FillerPageFlag)
+        PrintFooter(e, FooterMode, "", ModSettings.EnumSettingsFonts.Standard, BlockSize.Width, e.MarginBounds.Height, True, FillerPageFlag)
       End If
 
     Next
@@ -414,30 +414,28 @@ Partial Module Rsc
     End Select
 
     Dim FontSizeXref As Single
-    Dim LineLength As Single
-    Dim MarginGut2 As Single
+    Dim FontSizeText As Single
+    Dim EntryGap As Single
     Select Case InResourceParams.PaperSize
       Case ModPrint.EnumPaperSize.Letter
         FontSizeXref = 9
-        ' In this method LineLength holds the text font size (used at the font and RtzFontx
-        ' calls), not a width.
-        LineLength = 11
-        MarginGut2 = 7
+        FontSizeText = 11
+        EntryGap = 7
       Case ModPrint.EnumPaperSize.Executive, ModPrint.EnumPaperSize.HalfLetter
         FontSizeXref = 8
-        LineLength = 9
-        MarginGut2 = 5
+        FontSizeText = 9
+        EntryGap = 5
     End Select
 
     Dim MarginLeft As Integer = 10
-    Dim Height As Single = ModCommon.MeasureTextHeight(e.Graphics, "X", New Font(ModSettings.SettingsFonts(ModSettings.EnumSettingsFonts.Standard, 0).Font.Name, LineLength))
+    Dim Height As Single = ModCommon.MeasureTextHeight(e.Graphics, "X", New Font(ModSettings.SettingsFonts(ModSettings.EnumSettingsFonts.Standard, 0).Font.Name, FontSizeText))
     Dim TextWidthRef As Single = ModCommon.MeasureTextWidth(e.Graphics, "Xxx 99:99", New Font(ModSettings.SettingsFonts(ModSettings.EnumSettingsFonts.Standard, 0).Font.Name, FontSizeXref))
     ' Text wraps inside half the block, leaving room for the reference. With a block width of 700
     ' and a reference width of 60, 350 - 60 - 10 = 280, and XrefLeft is 283.
-    Dim XrefRightMargin As Single = (BlockSize.Width / 2) - TextWidthRef - MarginLeft
+    Dim TextWidth As Single = (BlockSize.Width / 2) - TextWidthRef - MarginLeft
     Dim MarginGutNew As Single = 25
     Dim LeftPosTextRtz As Single = 0
-    Dim XrefLeft As Single = XrefRightMargin + 3
+    Dim XrefLeft As Single = TextWidth + 3
 
     Dim HeaderYBuffer As Single = PrintHeaderAlternatingHeight()
 
@@ -464,8 +462,8 @@ Partial Module Rsc
 
           ModCommon.UpdateProgress(True, I, IMax, "")
 
-          Dim LineFormatted As String = ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, LineLength, 0, 0, 0) & HoldEntrys(I).Text
-          Dim OutRtf() As String = ModRtz.RtzParse(e.Graphics, True, LineFormatted, XrefRightMargin, 0, MarginGutNew, False, False)
+          Dim LineFormatted As String = ModRtz.RtzFontx(ModSettings.EnumSettingsFonts.Standard, FontSizeText, 0, 0, 0) & HoldEntrys(I).Text
+          Dim OutRtf() As String = ModRtz.RtzParse(e.Graphics, True, LineFormatted, TextWidth, 0, MarginGutNew, False, False)
           Dim ColumnLine As String = String.Empty
 
           ' Each page has two halves. The first overflow moves to the right half and adds a
@@ -512,7 +510,7 @@ Partial Module Rsc
 
           PrintLines(e.Graphics, OutRtf, 0)
 
-          PrintY += MarginGut2
+          PrintY += EntryGap
 
         Next
 
@@ -542,10 +540,8 @@ Partial Module Rsc
 
       GridUsedWords = "~"
       ' Bounds 34 and 24 give a grid of 35 columns by 25 rows, the 875 cells counted below.
-      ReDim WordSearchGrid(34, 24)
+      ReDim WordSearchGrid(GridXMax, GridYMax)
       WordSearchPt = Nothing
-
-      Dim ChCntMax As Integer = ModSt.RangeChaptersMax(Range)
 
       ' Each outer pass places at most one answer. The loop stops once BlanksMax answers are
       ' placed, or when no unused answer fits anywhere.

@@ -18,12 +18,12 @@ Partial Module Rsc
       Dim CompassArrowChar As Char
       ' Even IStart values are puzzle pages with random filler letters. Odd values are answer
       ' pages that reuse the grid built for the page before.
-      Dim Face As Boolean = IsOdd(IStart)
+      Dim AnswerKey As Boolean = IsOdd(IStart)
       Dim StringX As String = String.Empty
       With ProgInfo
          Select Case .Id
             Case EnumProgId.Georg
-               If Not Face Then
+               If Not AnswerKey Then
                   ' IStart is even here, so the division is exact: IStart 4 gives range index 2.
                   Dim Pagex As Integer = CInt(IStart / 2) 'Pagex is array pointer (0 through n)
                   StringX = RangeDescrip(BlanksRange(Pagex), EnumRefStyle.Full, False, False)
@@ -34,8 +34,8 @@ Partial Module Rsc
                StringX = RangeDescrip(InResourceParams.Range, EnumRefStyle.Full, False, False) & vbLf & InResourceParams.Subtitle.Trim
          End Select
       End With
-      PrintHeader(e, ResourceDescrip(EnumResource.WordSearch), StringX, "", -1, e.MarginBounds.Width, 0, True, Face, False)
-      Dim PrintFontHead As New Font(SettingsFonts(0, EnumSettingsFonts.Forms).Font.Name, 9.0F, FontStyle.Bold)
+      PrintHeader(e, ResourceDescrip(EnumResource.WordSearch), StringX, "", -1, e.MarginBounds.Width, 0, True, AnswerKey, False)
+      Dim PrintFontLetter As New Font(SettingsFonts(0, EnumSettingsFonts.Forms).Font.Name, 9.0F, FontStyle.Bold)
       Dim PrintFontCellx As New Font(SettingsFonts(0, EnumSettingsFonts.Forms).Font.Name, 5.0F)
       Dim GridPen As New Pen(Color.Black, 0.5)
       Dim PrintY As Integer = CInt(ModRtz.PrintY)
@@ -52,7 +52,7 @@ Partial Module Rsc
                ' Numbers are stored in row-major order while drawing, and the clue text below
                ' quotes them, so the grid loop must run before the clues are built.
                WordSearchGrid(GridX, GridY).Cellx = Cellx
-               If Face Then
+               If AnswerKey Then
                   e.Graphics.DrawString(Cellx.ToString, PrintFontCellx, Brushes.Black, Xposition, Yposition)
                End If
             End If
@@ -62,19 +62,19 @@ Partial Module Rsc
             Else
                ' Empty cells stay blank on the answer page and get a random filler on the puzzle
                ' page. An offset of 64 maps 1 to A and 26 to Z.
-               If Not Face Then LetterPrint = Chr(64 + RandomGet(1, 26))
+               If Not AnswerKey Then LetterPrint = Chr(64 + RandomGet(1, 26))
             End If
             If LetterPrint <> " " Then
-               Dim LetterWidth As Integer = CInt(MeasureTextWidth(e.Graphics, LetterPrint, PrintFontHead))
+               Dim LetterWidth As Integer = CInt(MeasureTextWidth(e.Graphics, LetterPrint, PrintFontLetter))
                ' Centres the letter in the 20-unit cell, so a letter 8 wide is offset 6.
                Dim LetterXOffset As Integer = CInt(10 - LetterWidth / 2)
-               Dim LetterHeight As Integer = CInt(MeasureTextHeight(e.Graphics, LetterPrint, PrintFontHead))
+               Dim LetterHeight As Integer = CInt(MeasureTextHeight(e.Graphics, LetterPrint, PrintFontLetter))
                Dim LetterYOffset As Integer = CInt(10 - LetterHeight / 2)
-               e.Graphics.DrawString(LetterPrint, PrintFontHead, Brushes.Black, Xposition + LetterXOffset, Yposition + LetterYOffset)
+               e.Graphics.DrawString(LetterPrint, PrintFontLetter, Brushes.Black, Xposition + LetterXOffset, Yposition + LetterYOffset)
             End If
          Next
       Next
-      PrintFontHead.Dispose()
+      PrintFontLetter.Dispose()
       PrintFontCellx.Dispose()
       GridPen.Dispose()
       Yposition += 5
@@ -93,7 +93,7 @@ Partial Module Rsc
                Dim ItemX As Integer = (Column * PtsPerColumn) + ItemPerColumn
                If ItemX <= Items - 1 Then
                   Dim Clue As String = String.Empty
-                  If Face Then
+                  If AnswerKey Then
                      Select Case WordSearchGrid(WordSearchPt(ItemX).X, WordSearchPt(ItemX).Y).Compass
                         Case EnumCompass.East
                            CompassArrowChar = "à"

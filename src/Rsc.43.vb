@@ -51,7 +51,7 @@ Partial Friend Module Rsc
         Arg = Arg.Replace("#trademark#", "™")
 
         'TABLAS AND PROGRAM DATA
-        Arg = Arg.ToString.Replace("#ORGCODE#", ModInfo.Orgcodex.ToString)
+        Arg = Arg.Replace("#ORGCODE#", ModInfo.Orgcodex.ToString)
 
         'NEXT SEASON DATA
         Dim NewYear As Integer = ModInfo.Season
@@ -73,7 +73,7 @@ Partial Friend Module Rsc
                 NewSeason = (ModInfo.Season - 1).ToString & "-" & ModInfo.Season.ToString.Substring(2, 2)
         End Select
         Arg = Arg.Replace("#YYYY#", NewYear.ToString)
-        Arg = Arg.ToString.Replace("#SEASON#", NewSeason)
+        Arg = Arg.Replace("#SEASON#", NewSeason)
 
         Return Arg
 
@@ -87,10 +87,10 @@ Partial Friend Module Rsc
         For Indexx = 0 To Verbiages.Count - 1
 
             'Y POSITION
-            Dim EndNotePseudo As Single = VerbiageY(InResourceParams.PaperSize, Verbiages(Indexx), 0) + Ystart
+            Dim VerbiageYPos As Single = VerbiageY(InResourceParams.PaperSize, Verbiages(Indexx), 0) + Ystart
             ' Ystart is added even when the verbiage has no preset Y, so any nonzero Ystart emits
             ' a Y code. For example, YstartVert 100, Ystart 20 and LayoutOffsetY 5 give "├Y125┤".
-            If EndNotePseudo <> 0 Then FormattedLines.Add("├Y" & (LayoutOffsetY + EndNotePseudo).ToString & "┤")
+            If VerbiageYPos <> 0 Then FormattedLines.Add("├Y" & (LayoutOffsetY + VerbiageYPos).ToString & "┤")
 
             ' A heading ignores Texts, Align and the bold and italic flags. The font code is
             ' emitted before the skip lines so they take the heading size.
@@ -110,7 +110,7 @@ Partial Friend Module Rsc
                 If Verbiages(Indexx).FontBold Then FontStylex = FontStyle.Bold
                 If Verbiages(Indexx).FontItalic Then FontStylex = FontStylex Or FontStyle.Italic
                 Dim Fontx As New Font(ModSettings.SettingsFonts(0, Verbiages(Indexx).Fontx).Font.Name,
-                                      CSng(Verbiages(Indexx).FontSize), FontStylex)
+                                      Verbiages(Indexx).FontSize, FontStylex)
                 ' This is measured in the verbiage font. Bullet, Enumeration and Indent all narrow
                 ' the wrap width by it.
                 Dim BulletWidth As Integer = CInt(MeasureTextWidth(g, "•", Fontx))
@@ -394,20 +394,20 @@ Partial Friend Module Rsc
     Private Function Sqs_Filter(Sqs() As ModSt.StructSq, RefxLow As Integer, RefxHigh As Integer) As List(Of ModSt.StructSq)
 
         Dim Retval As New List(Of ModSt.StructSq)
-        Dim HoldRefxs As New List(Of Integer)
+        Dim FoundRefxs As New List(Of Integer)
 
         For Each Sq In Sqs
             ' The range is inclusive, and all SQs for a Refx are kept in input order.
             If Sq.Refx >= RefxLow And Sq.Refx <= RefxHigh Then
                 Retval.Add(Sq)
-                If Not HoldRefxs.Contains(Sq.Refx) Then HoldRefxs.Add(Sq.Refx)
+                If Not FoundRefxs.Contains(Sq.Refx) Then FoundRefxs.Add(Sq.Refx)
             End If
         Next
 
         'DETERMINE IF THERE ARE ANY MISSING SQS
         For Refx = RefxLow To RefxHigh
             ' Each verse in the range that has no SQ is reported once.
-            If Not HoldRefxs.Contains(Refx) Then
+            If Not FoundRefxs.Contains(Refx) Then
                 PrivateMessages.Add("No SQ for: " & ModSt.TextData.Verses(Refx).Ref)
             End If
         Next

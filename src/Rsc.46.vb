@@ -31,9 +31,9 @@ Partial Module Rsc
 
     Private Sub EndPrint(sender As Object, e As PrintEventArgs)
         ' Puts back the colors BeginPrint swapped for the basic layout.
-        SettingsColors(0, 10).Color = ColorHold(0)
-        SettingsColors(0, 1).Color = ColorHold(1)
-        SettingsColors(0, 2).Color = ColorHold(2)
+        SettingsColors(0, EnumSettingsColors.Used3).Color = ColorHold(0)
+        SettingsColors(0, EnumSettingsColors.Used1).Color = ColorHold(1)
+        SettingsColors(0, EnumSettingsColors.Used2).Color = ColorHold(2)
     End Sub
 #End Region
 

@@ -34,8 +34,8 @@ Partial Module Rsc
         Dim lineheight0 As Single = LineHeight
         Dim lineheight1 As Single = LineHeight
         Dim lineheight2 As Single = LineHeight
-        Dim lineheight4o2 As Single = LineHeight * 0.25
-        Dim lineheight3o2 As Single = LineHeight * 0.75
+        Dim QuarterLineHeight As Single = LineHeight * 0.25
+        Dim ThreeQuarterLineHeight As Single = LineHeight * 0.75
         Dim HeaderHeight As Single = PrintHeaderAlternatingHeight()
         ' The reserve above and the advance after the list header both use HeaderHeight, so they
         ' change together.
@@ -51,7 +51,7 @@ Partial Module Rsc
                     If Not TopOfPage And NewMain Then HeaderFooterHeight += lineheight0
                     HeaderFooterHeight += HeaderHeight + lineheight2
                 Else
-                    HeaderFooterHeight += lineheight3o2
+                    HeaderFooterHeight += ThreeQuarterLineHeight
                 End If
             Case EnumOfficialListsConfig.Lists
                 If (TopOfPage Or NewMain) And Entrys(IStart).Title <> "" Then
@@ -158,17 +158,17 @@ Partial Module Rsc
                     PrintHeaderAlternating(g, title, ModSt.TextData.Chapters(ModSt.TextData.Verses(Entrys(IStart).Locations(0).Refx).ChapterKey).Full, PrintedPageCount, DocSize.Width, XShift, TopOfPage, TopOfPageY, FillerPageFlag, True, False)
                     PrintY += lineheight2
                 Else
-                    PrintY += lineheight3o2
+                    PrintY += ThreeQuarterLineHeight
                 End If
                 ' The text between ├ and ┤ is markup for ModRtz.PrintLines. The ├X…┤ token carries
                 ' the horizontal position.
                 text = "├X" & L.ToString & "┤" _
-                & ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.Black, EnumSettingsColors.White, False) _
+                & ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Black, EnumSettingsColors.White, False) _
                 & ModRtz.RtzFontx(EnumSettingsFonts.Standard, Params.Fontsize, -1, 0, 0) _
                 & ModSt.ListidTitle(Entrys(IStart).Listid, True) _
                 & "├BoxOFF┤" _
                 & displaysubtitle _
-                & "├RtzYOffset" & lineheight4o2.ToString & "┤"
+                & "├RtzYOffset" & QuarterLineHeight.ToString & "┤"
                 ModRtz.PrintLines(g, {text}, 0)
             Case EnumOfficialListsConfig.Lists
                 If (TopOfPage Or NewMain) And Entrys(IStart).Title <> "" Then
@@ -184,7 +184,7 @@ Partial Module Rsc
                     text = _
                     "├X" & L.ToString & "┤" _
                     & ModRtz.RtzFontx(EnumSettingsFonts.Standard, Params.Fontsize, -1, 0, 0) _
-                    & ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.Black, EnumSettingsColors.White, False) _
+                    & ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.Black, EnumSettingsColors.White, False) _
                     & Heading _
                     & "├BoxOFF┤" _
                     & ModRtz.RtzFontx(EnumSettingsFonts.Standard, Params.Fontsize, 0, 0, 0) _
@@ -214,9 +214,9 @@ Partial Module Rsc
                 Dim index As Integer = c * RowMax + i + IStart
                 If index <= IEnd Then
                     formatfontandcolor &= "├X" & colx.ToString & "┤"
-                    Dim summary As String = String.Empty
+                    Dim SectionPrefix As String = String.Empty
                     ' In breakdown mode, each reference is prefixed with its section id.
-                    If ForceBreakdownMode Then summary = ModSt.TextData.Verses(Entrys(index).Locations(0).Refx)._SectionId & " "
+                    If ForceBreakdownMode Then SectionPrefix = ModSt.TextData.Verses(Entrys(index).Locations(0).Refx)._SectionId & " "
                     Select Case OfficiallistsConfig
                         Case EnumOfficialListsConfig.ChapterLists
                             Select Case Entrys(IStart).Listid
@@ -320,7 +320,6 @@ Partial Module Rsc
                                             wordxlocations.Add(locationx.Refx)
                                         Next
                                     End If
-                                    Dim refx_w As Integer = colx + Params.EntryWidth + Params.RefGap
                                     Dim refx As String = String.Empty
                                     For Each refxx In wordxlocations
                                         ' TORTARIA separates references with "," alone, and every
@@ -333,18 +332,18 @@ Partial Module Rsc
                                                     refx &= " "
                                             End Select
                                         End If
-                                        Dim weight As String = ModSt.RefEdit(ModSt.TextData.Verses(refxx).Ref)
+                                        Dim RefText As String = ModSt.RefEdit(ModSt.TextData.Verses(refxx).Ref)
                                         Select Case ModCommon.ModInfo.Orgcodex
                                             Case ModCommon.EnumOrgcodex.FENVAVO, ModCommon.EnumOrgcodex.TORTARIA
                                                 ' For FENVAVO and TORTARIA, a reference outside
                                                 ' SubsetDivisionRefs is drawn in a gray box.
                                                 If Not SubsetDivisionRefs.Contains(ModSt.TextData.Verses(refxx).Ref) Then
-                                                    weight = ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) _
-                                                    & weight _
+                                                    RefText = ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) _
+                                                    & RefText _
                                                     & "├BoxOFF┤"
                                                 End If
                                         End Select
-                                        refx &= ModRtz.RtzFontx(EnumSettingsFonts.Standard, Params.FontsizeRef, 0, 0, 0) & weight
+                                        refx &= ModRtz.RtzFontx(EnumSettingsFonts.Standard, Params.FontsizeRef, 0, 0, 0) & RefText
                                     Next
                                     formatfontandcolor &= OfficialLists_PrintPage_Format_Shrink(g, Entrys(index).Text, "", colx, Params.EntryWidth, Params.RefGap, True, True, refx, Params.Fontsize, Params.FontsizeRef)
                                 Case ModSt.EnumListid.Keywords1Heading, ModSt.EnumListid.KeywordsChapter, ModSt.EnumListid.WordPhrase2, ModSt.EnumListid.WordPhrase3
@@ -382,7 +381,7 @@ Partial Module Rsc
                                         Select Case ModCommon.ModInfo.Orgcodex
                                             Case ModCommon.EnumOrgcodex.FENVAVO, ModCommon.EnumOrgcodex.TORTARIA
                                                 If Not SubsetDivisionRefs.Contains(ModSt.TextData.Verses(Entrys(index).Locations(0).Refx).Ref) Then
-                                                    s = ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) _
+                                                    s = ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) _
                                                     & s _
                                                     & "├BoxOFF┤"
                                                 End If
@@ -390,7 +389,7 @@ Partial Module Rsc
                                     Else
                                         s = ModSt.RefxFormat(Entrys(index).Locations(0).Refx, Entrys(index).Locations(0).RefxTo, ModSt.EnumRefStyle.Mini)
                                     End If
-                                    formatfontandcolor &= OfficialLists_PrintPage_Format_Shrink(g, Entrys(index).Text, "", colx, Params.EntryWidth, Params.RefGap, True, True, summary & s, Params.Fontsize, Params.FontsizeRef)
+                                    formatfontandcolor &= OfficialLists_PrintPage_Format_Shrink(g, Entrys(index).Text, "", colx, Params.EntryWidth, Params.RefGap, True, True, SectionPrefix & s, Params.Fontsize, Params.FontsizeRef)
                                 Case ModSt.EnumListid.MemoryDots
                                     ' Only Random 2 prints anything. Value 5 breaks into an
                                     ' attached debugger.
@@ -477,11 +476,11 @@ Partial Module Rsc
                                     ElseIf Entrys(index).DisplayRefs <> "" Then
                                         Refx = Entrys(index).DisplayRefs
                                     Else
-                                        Refx = summary & ModSt.TextData.Verses(Entrys(index).Locations(0).Refx).Ref
+                                        Refx = SectionPrefix & ModSt.TextData.Verses(Entrys(index).Locations(0).Refx).Ref
                                         Select Case ModCommon.ModInfo.Orgcodex
                                             Case ModCommon.EnumOrgcodex.FENVAVO, ModCommon.EnumOrgcodex.TORTARIA
                                                 If Not SubsetDivisionRefs.Contains(ModSt.TextData.Verses(Entrys(index).Locations(0).Refx).Ref) Then
-                                                    Refx = ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) _
+                                                    Refx = ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) _
                                                     & Refx _
                                                     & "├BoxOFF┤"
                                                 End If
@@ -530,11 +529,11 @@ Partial Module Rsc
                                 Case ModSt.EnumListid.Parentheticals, ModSt.EnumListid.Exclamations, ModSt.EnumListid.Questions, ModSt.EnumListid.OldTestaments
                                     Dim refx As String = String.Empty
                                     If Entrys(index).FenvavoSeriesStart = "*" Then
-                                        refx = summary & ModSt.RefEdit(ModSt.RefxFormat(Entrys(index).Locations(0).Refx, Entrys(index).Locations(0).RefxTo, ModSt.EnumRefStyle.Mini))
+                                        refx = SectionPrefix & ModSt.RefEdit(ModSt.RefxFormat(Entrys(index).Locations(0).Refx, Entrys(index).Locations(0).RefxTo, ModSt.EnumRefStyle.Mini))
                                         Select Case ModCommon.ModInfo.Orgcodex
                                             Case ModCommon.EnumOrgcodex.FENVAVO, ModCommon.EnumOrgcodex.TORTARIA
                                                 If Not SubsetDivisionRefs.Contains(ModSt.TextData.Verses(Entrys(index).Locations(0).Refx).Ref) Then
-                                                    refx = ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, -1, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) _
+                                                    refx = ModRtz.RtzBoxONx(ModRtz.EnumBoxStyle.Square, EnumSettingsColors.None, EnumSettingsColors.FENVAVO_OutOfRangeGray, EnumSettingsColors.Black, False) _
                                                     & refx _
                                                     & "├BoxOFF┤"
                                                 End If
