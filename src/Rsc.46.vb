@@ -10,10 +10,11 @@ Partial Module Rsc
     Private ReclassifyKeywordsFlag As Boolean
     Private SqTestSqs As List(Of ModSt.StructSq)
 
+    ''' <summary>Leader guide configs, numbered as the config list hands them in (EnumLeaderGuideConfig).</summary>
     Private Enum EnumConfig
         Intros
-        Relays
         Units
+        Relays
     End Enum
     Private Enum EnumRscColors
         HeadingBkgdX = ModSettings.EnumSettingsColors.LeaderGuideBackground
