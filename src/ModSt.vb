@@ -77,7 +77,7 @@ Partial Public Module ModSt
         WordsOneLetterDifferent
         WordWithinWord
         MemoryDots
-        ' Word pattern filters (CntOptions rows 0-2; Rsc.11/12 match 51 begin, 52 end, 53 contain)
+        ' Word pattern filters (CntOptions rows 0-2; the blanks match a word's start, end or inside)
         WordsStartWith = 51
         WordsEndWith = 52
         WordsContain = 53
