@@ -263,21 +263,8 @@ Partial Public Class ListViewEx
             If Not Blocked Then
                 Blocked = True
                 Dim TestColor As Color = ListViewSelColor
-                Dim InColor As Color
+                Dim InColor As Color = ListViewExItemOwnColor(e.Item)
                 Dim ColorX As Integer = e.Item.SubItems.IndexOfKey("Backcolor")
-
-                ' The "Backcolor" subitem holds the row's own color as ARGB integer text, for
-                ' example "-1" for opaque white. Empty or missing means white, and non-numeric
-                ' text throws.
-                If ColorX >= 0 Then
-                    If e.Item.SubItems.Item("Backcolor").Text <> "" Then
-                        InColor = Color.FromArgb(e.Item.SubItems.Item("Backcolor").Text)
-                    Else
-                        InColor = Color.White
-                    End If
-                Else
-                    InColor = Color.White
-                End If
 
                 Select Case HoldCheckboxStyle
 
@@ -354,9 +341,7 @@ Partial Public Class ListViewEx
                                     LsvCheckboxClear(Me, 0)
                                 Else
                                     Items.Item(0).Checked = False
-                                    InColor = Color.White
-                                    If Items(0).SubItems.IndexOfKey("Backcolor") >= 0 AndAlso Items(0).SubItems.Item("Backcolor").Text <> "" Then InColor = Color.FromArgb(Items(0).SubItems.Item("Backcolor").Text)
-                                    ListViewExItemBackcolor(Items(0), TestColor, InColor)
+                                    ListViewExItemBackcolor(Items(0), TestColor, ListViewExItemOwnColor(Items(0)))
                                 End If
                             End If
                         Else
@@ -450,6 +435,14 @@ Partial Public Class ListViewEx
             SelectedIndexLast = SelectedItems(0).Index
         End If
     End Sub
+    ''' <summary>
+    ''' The row's own color: its "Backcolor" subitem holds it as ARGB integer text, for example
+    ''' "-1" for opaque white. Empty or missing means white, and non-numeric text throws.
+    ''' </summary>
+    Private Function ListViewExItemOwnColor(ByVal Item As ListViewItem) As Color
+        If Item.SubItems.IndexOfKey("Backcolor") >= 0 AndAlso Item.SubItems.Item("Backcolor").Text <> "" Then Return Color.FromArgb(Item.SubItems.Item("Backcolor").Text)
+        Return Color.White
+    End Function
     Private Sub ListViewExItemBackcolor(ByVal Item As ListViewItem, ByVal TestColor As Color, ByVal InColor As Color)
         ' With item style shared, the whole row takes InColor unconditionally. Otherwise only
         ' cells currently showing TestColor change, so cells with their own color are kept.
