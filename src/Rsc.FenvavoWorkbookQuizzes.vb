@@ -364,10 +364,7 @@ RestartForJrContinuation:
         Dim LastHeadingKeys As Integer(), LayoutY As Single = FenvavoWorkbook_HeaderHeight, StartRef As Integer = IStart
         ' Holds, per column, the chapter key or section index last printed, so a heading prints
         ' only when it changes.
-        ReDim LastHeadingKeys(LayoutColMax)
-        For Cx As Integer = 0 To LayoutColMax
-            LastHeadingKeys(Cx) = -1
-        Next Cx
+        LastHeadingKeys = Enumerable.Repeat(-1, LayoutColMax + 1).ToArray
 
         For Col As Integer = 0 To LayoutColMax - 1
 

@@ -81,10 +81,7 @@ Partial Module Rsc
         '**FOR REFX LEFT THAT HAS NO TEXT INSERTED VIA OBJECT
 
         'SO SETTINGS:
-        Dim CurrentChapt(LayoutColMax) As Integer
-        For Cx As Integer = 0 To LayoutColMax
-            CurrentChapt(Cx) = -1
-        Next Cx
+        Dim CurrentChapt() As Integer = Enumerable.Repeat(-1, LayoutColMax + 1).ToArray
         Dim YPOS As Single = FenvavoWorkbook_HeaderHeight
 
         ' Every layout column restarts at the same IStart, so the columns of one sheet repeat the

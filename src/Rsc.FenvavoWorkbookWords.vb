@@ -61,13 +61,9 @@ Partial Module Rsc
         ' The row height is 90% of the measured height of "X". The Integer conversion rounds, so
         ' 20.4 becomes 18.
         Dim HeightLine As Integer = ModCommon.MeasureTextHeight(e.Graphics, "X", Font) * 0.9
-        ' VB arrays are sized by upper bound, so there is one entry per column plus one. Each
-        ' column tracks the last section drawn in it, starting at -1 so the first group gets its
-        ' heading.
-        Dim Chapterx(LayoutColMax) As Integer
-        For Cx As Integer = 0 To LayoutColMax
-            Chapterx(Cx) = -1
-        Next Cx
+        ' One entry per column plus one. Each column tracks the last section drawn in it, starting
+        ' at -1 so the first group gets its heading.
+        Dim Chapterx() As Integer = Enumerable.Repeat(-1, LayoutColMax + 1).ToArray
         Dim Ht As Single = FenvavoWorkbook_HeaderHeight
         Dim KeepIStart As Integer = IStart
 
@@ -380,10 +376,7 @@ Partial Module Rsc
         Dim LineFont As Font = New Font(CSS.SettingsFonts(0, FontFamily).Font.Name, FontSize)
         ' The row height is 90% of the measured height of "X", stored as a whole number.
         Dim HeightLine As Integer = ModCommon.MeasureTextHeight(e.Graphics, "X", LineFont) * 0.9
-        Dim Chapterx(LayoutColMax) As Integer
-        For Cx As Integer = 0 To LayoutColMax
-            Chapterx(Cx) = -1
-        Next Cx
+        Dim Chapterx() As Integer = Enumerable.Repeat(-1, LayoutColMax + 1).ToArray
         Dim Ht As Single = FenvavoWorkbook_HeaderHeight
         Dim KeepIStart As Integer = IStart
 
