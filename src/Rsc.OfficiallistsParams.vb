@@ -56,6 +56,8 @@ Partial Module Rsc
       'Adjust as necessary; set to most common values, set defaults for all;
       Dim EntryWidth1 As Single
       EntryMax = 1
+      ' A list or paper size that no case below names keeps one column.
+      RefMax = 1
       ExtraRefMax = 0
       ' Both gaps are reset to 0 below when their matching width stays 0.
       NbrGap = 5.0!
