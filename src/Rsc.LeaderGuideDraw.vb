@@ -496,9 +496,7 @@ Partial Module Rsc
                         Dim CopyrightY As Integer = FmvY - CopyrightHeight - (10 * Scale)
 
                         CopyrightLines(0) = "├Y" & CopyrightY.ToString & "┤" & CopyrightLines(0)
-                        If DoNotScan Then
-                            ModRtz.PrintLines(e.Graphics, CopyrightLines.ToArray, 0)
-                        End If
+                        ModRtz.PrintLines(e.Graphics, CopyrightLines.ToArray, 0)
 
                         Select Case TitlesNextResource
                             ' The sampler gets neither the box nor the notice lines.
@@ -524,9 +522,11 @@ Partial Module Rsc
                                 CopyrightBorder = "├Y" & FmvY.ToString & "┤├X" & (LayoutOffsetX + ModRtz.PrintGutterLeft).ToString & "┤├ZDrawRounded§" &
                                                                     DocSize.Width.ToString & "~" & MarginAbove.ToString & "~" & CInt(BoxBackgroundColorx) & "~" & CInt(BoxBorderColorx) & x & "┤"
                                 ' The box is printed before the notice lines so they are drawn on
-                                ' top of it.
-                                ModRtz.PrintLines(e.Graphics, {CopyrightBorder}, 0)
-                                ModRtz.PrintLines(e.Graphics, FmvLines, 0)
+                                ' top of it. Without DoNotScan only the mission notice is drawn.
+                                If DoNotScan Or InResourceParams.MissionFlag Then
+                                    ModRtz.PrintLines(e.Graphics, {CopyrightBorder}, 0)
+                                    ModRtz.PrintLines(e.Graphics, FmvLines, 0)
+                                End If
                         End Select
 
                     Next J
