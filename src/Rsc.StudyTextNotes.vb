@@ -273,6 +273,8 @@ Partial Module Rsc
                Case Else
                   FontSize = 8.5
             End Select
+         Case Else
+            FontSize = 9.5
       End Select
 
       'Format strings, spacing and print
