@@ -46,32 +46,32 @@ Partial Module Rsc
                         FontVerseSizeMajor = 14.5
                         FontVerseSizeSub = 16.5
                 End Select
-                ColStart = 0
-                ColWidth = ColWidthGap
-
-                ' Legal worked example: column 0 starts at 140 + 30 = 170, giving word 200, part
-                ' 240, space 255, placer 258 and column end 338. Column 1 then starts at 338,
-                ' giving 368, 408, 423, 426 and 506.
-                For ColIndex As Integer = 0 To 1
-                    Dim XOffset As Integer
-                    Select Case ColIndex
-                        Case 0
-                            XOffset = ColWidth + ColWidthPad
-                        Case 1
-                            ' Column 1 depends on ColEnd(0) from the previous pass, so the loop order
-                            ' must stay 0 then 1.
-                            XOffset = ColEnd(0)
-                    End Select
-                    ColWord(ColIndex) = XOffset + ColWidthPad                'SO WORD
-                    ColPart(ColIndex) = ColWord(ColIndex) + ColWidthTextPart     'SO PART
-                    ColSpace(ColIndex) = ColPart(ColIndex) + ColWidthTextSpace     'SO SPACE
-                    ColPlacer(ColIndex) = ColSpace(ColIndex) + 3                 'SO PLACER:
-                    ColEnd(ColIndex) = ColPlacer(ColIndex) + ColWidthChapt + 25  'SO COL END
-                Next
             Case ModPrint.EnumPaperSize._8x11inch, ModPrint.EnumPaperSize._11x8inch
                 FontVerseSizeMajor = 8       'SO RUNNING TEXT (TEXT, EXPONENTS)
                 FontVerseSizeSub = 9        'SO RUNNING TEXT (EXPONENTS)
         End Select
+        ColStart = 0
+        ColWidth = ColWidthGap
+
+        ' Every paper size gets the same columns. Worked example: column 0 starts at 140 + 30 =
+        ' 170, giving word 200, part 240, space 255, placer 258 and column end 338. Column 1 then
+        ' starts at 338, giving 368, 408, 423, 426 and 506.
+        For ColIndex As Integer = 0 To 1
+            Dim XOffset As Integer
+            Select Case ColIndex
+                Case 0
+                    XOffset = ColWidth + ColWidthPad
+                Case 1
+                    ' Column 1 depends on ColEnd(0) from the previous pass, so the loop order
+                    ' must stay 0 then 1.
+                    XOffset = ColEnd(0)
+            End Select
+            ColWord(ColIndex) = XOffset + ColWidthPad                'SO WORD
+            ColPart(ColIndex) = ColWord(ColIndex) + ColWidthTextPart     'SO PART
+            ColSpace(ColIndex) = ColPart(ColIndex) + ColWidthTextSpace     'SO SPACE
+            ColPlacer(ColIndex) = ColSpace(ColIndex) + 3                 'SO PLACER:
+            ColEnd(ColIndex) = ColPlacer(ColIndex) + ColWidthChapt + 25  'SO COL END
+        Next
         FontVerseText = New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, FontVerseSizeMajor)
         FontVerseExp = New Font(ModSettings.SettingsFonts(0, Fontx).Font.Name, FontVerseSizeSub)
         ' One row step is 90% of the height of an X in the exponent font.
