@@ -307,8 +307,8 @@ RestartForJrContinuation:
         Dim FormXStart As Integer
         Dim FormxEnd As Integer
 
-        ' Only Lg sets the column positions and PrintFontx. On Sm and Xs the positions stay 0 and
-        ' PrintFontx keeps its default.
+        ' Only Lg sets PrintFontx; on Sm and Xs it keeps its default. The column positions after
+        ' this Select hold for every size.
         Select Case InResourceParams.PaperSize
             Case EnumPaperSize.Lg
                 Select Case ModInfo.Orgcodex
@@ -324,28 +324,27 @@ RestartForJrContinuation:
 
                 End Select
 
-                Select Case FenvavoWorkbookConfig
-                    Case EnumFenvavoWorkbookConfig.LocateThisVerseBeginnings
-                        ' Beginnings put the form at the left: FormXStart 40, FormxEnd 55,
-                        ' ExampleXEnd 110.
-                        ExampleXStart = 0
-                        FormXStart = MiniWidth
-                        FormxEnd = FormXStart + ExampleWidth
-                        ExampleXEnd = FormxEnd + NumberWidth
-
-                    Case EnumFenvavoWorkbookConfig.LocateThisVerseEndings
-                        ' With a width of 700 this gives FormxEnd 645, FormXStart 630,
-                        ' ExampleXStart 590 and ExampleXEnd 580.
-                        FormxEnd = TextSize.Width - NumberWidth
-                        FormXStart = FormxEnd - ExampleWidth
-                        ExampleXStart = FormXStart - MiniWidth
-                        ExampleXEnd = ExampleXStart - 10
-
-                End Select
-
             Case EnumPaperSize.Sm, EnumPaperSize.Xs
                 FontSizeOther = 8.0!
                 FontSizeFenvavo = 9.0!
+        End Select
+
+        Select Case FenvavoWorkbookConfig
+            Case EnumFenvavoWorkbookConfig.LocateThisVerseBeginnings
+                ' Beginnings put the form at the left: FormXStart 40, FormxEnd 55,
+                ' ExampleXEnd 110.
+                ExampleXStart = 0
+                FormXStart = MiniWidth
+                FormxEnd = FormXStart + ExampleWidth
+                ExampleXEnd = FormxEnd + NumberWidth
+
+            Case EnumFenvavoWorkbookConfig.LocateThisVerseEndings
+                ' With a width of 700 this gives FormxEnd 645, FormXStart 630,
+                ' ExampleXStart 590 and ExampleXEnd 580.
+                FormxEnd = TextSize.Width - NumberWidth
+                FormXStart = FormxEnd - ExampleWidth
+                ExampleXStart = FormXStart - MiniWidth
+                ExampleXEnd = ExampleXStart - 10
 
         End Select
 
