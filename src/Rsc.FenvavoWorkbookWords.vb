@@ -36,19 +36,19 @@ Partial Module Rsc
                 FontFamily = CSS.EnumSettingsFonts.Tahoma
                 FontSize = 11.5!
                 FontSizeRtzContext = 13.0!
-                XRef = 0
-                XHyphen = XMarginRefIndent
-                ' Letter offsets chain from the indent. XHyphen 40, XRtTarget1 55, XRtStart 58,
-                ' XRtTarget2 83.
-                XRtTarget1 = XHyphen + XSpacerWideForHyphen
-                XRtStart = XRtTarget1 + 3
-                XRtTarget2 = XRtStart + XMarginRtTarget
-                XLfRemark = 120
-                X2ndTarget = 450
             Case NorvoVex.ModPrint.EnumPaperSize.A4P3Pg2Cols, NorvoVex.ModPrint.EnumPaperSize.A4P3Pg3Cols
                 FontSize = 8.0!
                 FontSizeRtzContext = 9.0!
         End Select 'By Paper Size
+        XRef = 0
+        XHyphen = XMarginRefIndent
+        ' The offsets, the same on every paper size, chain from the indent. XHyphen 40,
+        ' XRtTarget1 55, XRtStart 58, XRtTarget2 83.
+        XRtTarget1 = XHyphen + XSpacerWideForHyphen
+        XRtStart = XRtTarget1 + 3
+        XRtTarget2 = XRtStart + XMarginRtTarget
+        XLfRemark = 120
+        X2ndTarget = 450
 
         'Fillerpage Test
 
@@ -354,19 +354,19 @@ Partial Module Rsc
                         FontFamily = CSS.EnumSettingsFonts.Tahoma
                         FontSize = 12.5!
                 End Select
-                ' Letter offsets chain from XBase. XItemDot 140, XWord 170, XDescriptor 185, XRt
-                ' 225, XTarget 240, XTarget2 243, XHiliteContext 303.
-                XRef = XBase
-                XItemDot = XRef + XMarginRefIndent
-                XWord = XItemDot + XSpacerWideForHyphen
-                XDescriptor = XWord + XMarginRtTarget
-                XRt = XDescriptor + WidthHi
-                XTarget = XRt + XHi
-                XTarget2 = XTarget + 3.0!
-                XHiliteContext = XTarget2 + XItemNbr + 5
             Case NorvoVex.ModPrint.EnumPaperSize.A4P3Pg2Cols, NorvoVex.ModPrint.EnumPaperSize.A4P3Pg3Cols
                 FontSize = 9.0!
         End Select 'By Paper Size
+        ' The offsets, the same on every paper size, chain from XBase. XItemDot 140, XWord 170,
+        ' XDescriptor 185, XRt 225, XTarget 240, XTarget2 243, XHiliteContext 303.
+        XRef = XBase
+        XItemDot = XRef + XMarginRefIndent
+        XWord = XItemDot + XSpacerWideForHyphen
+        XDescriptor = XWord + XMarginRtTarget
+        XRt = XDescriptor + WidthHi
+        XTarget = XRt + XHi
+        XTarget2 = XTarget + 3.0!
+        XHiliteContext = XTarget2 + XItemNbr + 5
 
         'Fillerpage Test
 
